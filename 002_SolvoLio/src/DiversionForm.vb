@@ -1,0 +1,45 @@
+Friend Class DiversionForm
+    Friend SmoothVisibility As New modGUI.clsSmoothVisibility
+
+    Public Sub New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        Width = MainWindow.Diversion_UserData.Width
+        ' Height is fixed here and overrides the designer size; only the width follows the stored
+        ' diversion data.
+        Height = 390
+
+    End Sub
+
+    ''' <summary>
+    ''' Closing is always cancelled; the form is kept for reuse and fades to hidden instead.
+    ''' </summary>
+    Private Sub DiversionForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        gForwardPhoneData = Nothing
+        e.Cancel = True
+
+        SmoothVisibility.ChangeVisibilty(Me, modGUI.clsSmoothVisibility.enumVisibility.Hidden, modGUI.clsSmoothVisibility.enumHiddenMode.DoNothing)
+    End Sub
+
+    Private Sub DiversionForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        Try
+
+            Select Case e.KeyCode
+                Case Keys.Escape
+                    ' KeyPreview lets Escape arrive from any child control; it ends in the
+                    ' cancelled close above.
+                    Me.Close()
+            End Select
+
+        Catch
+        End Try
+    End Sub
+    
+    Private Sub DiversionForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+    End Sub
+
+End Class

@@ -1,0 +1,65 @@
+Partial Class PropertiesForm
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents PowerDialer_grpTrunkAccess As System.Windows.Forms.GroupBox
+    Friend WithEvents PowerDialer_radTrunkAccess2 As System.Windows.Forms.RadioButton
+    Friend WithEvents PowerDialer_radTrunkAccess1 As System.Windows.Forms.RadioButton
+    Friend WithEvents PowerDialer_txtTrunkAccess As System.Windows.Forms.TextBox
+    Friend WithEvents Application_TabControl As System.Windows.Forms.TabControl
+    Friend WithEvents Application_TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents Application_TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents Application_TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents Application_grpWeb As System.Windows.Forms.GroupBox
+    Friend WithEvents Application_lblPort As System.Windows.Forms.Label
+    Friend WithEvents Application_txtPort As System.Windows.Forms.TextBox
+    Friend WithEvents Application_chkWebActive As System.Windows.Forms.CheckBox
+    Friend WithEvents Application_llWebExample As System.Windows.Forms.LinkLabel
+    Friend WithEvents Application_lblSample As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_chkOpenBrowser As System.Windows.Forms.CheckBox
+    Friend WithEvents Phonebook_PanelODBC1 As System.Windows.Forms.Panel
+    Friend WithEvents Phonebook_lblODBCTableName As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_lblODBCName As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_cboODBCName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_cboODBCTableName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_txtODBCUser As System.Windows.Forms.TextBox
+    Friend WithEvents Phonebook_lblODBCPW As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_lblODBCUser As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_txtODBCPW As System.Windows.Forms.TextBox
+    Friend WithEvents Phonebook_llWebBooks As System.Windows.Forms.LinkLabel
+    Friend WithEvents Numberingplan_grpFacility As System.Windows.Forms.GroupBox
+    Friend WithEvents Numberingplan_lblPickup As System.Windows.Forms.Label
+    Friend WithEvents Numberingplan_lblCallback As System.Windows.Forms.Label
+    Friend WithEvents Numberingplan_lblCampOn As System.Windows.Forms.Label
+    Friend WithEvents Numberingplan_cboPickup As System.Windows.Forms.ComboBox
+    Friend WithEvents Numberingplan_cboCampOn As System.Windows.Forms.ComboBox
+    Friend WithEvents Numberingplan_cboCallback As System.Windows.Forms.ComboBox
+    Friend WithEvents Numberingplan_lblIntrusion As System.Windows.Forms.Label
+    Friend WithEvents Numberingplan_cboIntrusion As System.Windows.Forms.ComboBox
+    Friend WithEvents Language_llMore As System.Windows.Forms.LinkLabel
+    Friend WithEvents Phone_grpFlag As System.Windows.Forms.GroupBox
+    Friend WithEvents Phone_cboFlag As System.Windows.Forms.ComboBox
+    Friend WithEvents Update_chkOn As System.Windows.Forms.CheckBox
+    Friend WithEvents Application_TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents Protocol_grpMedia As System.Windows.Forms.GroupBox
+    Friend WithEvents Protocol_chkPhysicalPhone As System.Windows.Forms.CheckBox
+    Friend WithEvents Protocol_chkBackStageServer As System.Windows.Forms.CheckBox
+    Friend WithEvents Phonebook_grpIntWeb As System.Windows.Forms.GroupBox
+    Friend WithEvents Phonebook_chkIntWeb As System.Windows.Forms.CheckBox
+    Friend WithEvents Phonebook_cboIntWebBook As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_lblIntWebBook As System.Windows.Forms.Label
+    Friend WithEvents Panel_Phonebook As System.Windows.Forms.Panel
+    Friend WithEvents phonebook_TabControlMain As System.Windows.Forms.TabControl
+    Friend WithEvents phonebook_tabmaingeneral As System.Windows.Forms.TabPage
+    Friend WithEvents phonebook_tabmainadvanced As System.Windows.Forms.TabPage
+    Friend WithEvents Phonebook_PanelGoogle As System.Windows.Forms.Panel
+    Friend WithEvents Phonebook_txtGooglePW As System.Windows.Forms.TextBox
+    Friend WithEvents Phonebook_txtGoogleUser As System.Windows.Forms.TextBox
+    Friend WithEvents Phonebook_lblGooglePW As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_lblGoogleUser As System.Windows.Forms.Label
+    Friend WithEvents Phone_grpClose As System.Windows.Forms.GroupBox
+    Friend WithEvents Phone_cboClose As System.Windows.Forms.ComboBox
+    Friend WithEvents Language_Rad9 As System.Windows.Forms.RadioButton
+    Friend WithEvents Language_Rad8 As System.Windows.Forms.RadioButton
+    Friend WithEvents Language_Rad12 As System.Windows.Forms.RadioButton
+End Class

@@ -1,0 +1,57 @@
+Partial Class PropertiesForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Profile_chkMonday As System.Windows.Forms.CheckBox
+    Friend WithEvents Profile_grpWeekday As System.Windows.Forms.GroupBox
+    Friend WithEvents Profile_txtEndCode As System.Windows.Forms.TextBox
+    Friend WithEvents Profile_txtStartCode As System.Windows.Forms.TextBox
+    Friend WithEvents Profile_lblEndCode As System.Windows.Forms.Label
+    Friend WithEvents Profile_lblStartCode As System.Windows.Forms.Label
+    Friend WithEvents Profile_txtDiversion As System.Windows.Forms.TextBox
+    Friend WithEvents Profile_lblDiversion As System.Windows.Forms.Label
+    Friend WithEvents Profile_lblDefaultTarget As System.Windows.Forms.Label
+    Friend WithEvents Profile_txtDefaultTarget As System.Windows.Forms.TextBox
+    Friend WithEvents Profile_lviewProfiles As System.Windows.Forms.ListView
+    Friend WithEvents Profile_ContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddNewProfileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RemoveProfileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Profile_lblNoProfileSelected As System.Windows.Forms.Label
+    Friend WithEvents Profile_ContextMenuStripCopy As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Profile_DataGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Panel_PresenceInfo As System.Windows.Forms.Panel
+    Friend WithEvents PresenceInfo_Grid As System.Windows.Forms.DataGridView
+    Friend WithEvents PresenceInfo_lblFreeMessage As System.Windows.Forms.Label
+    Friend WithEvents PresenceInfo_txtFreeMessage As System.Windows.Forms.TextBox
+    Friend WithEvents Position As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PredefinedInfo As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents DateTimeFormat As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents Panel_Application As System.Windows.Forms.Panel
+    Friend WithEvents Application_grpKeystroke As System.Windows.Forms.GroupBox
+    Friend WithEvents Application_lblKeyStrokeCode As System.Windows.Forms.Label
+    Friend WithEvents Application_txtKeyStrokeCode As System.Windows.Forms.TextBox
+    Friend WithEvents Application_chkKeyStrokeActive As System.Windows.Forms.CheckBox
+    Friend WithEvents Application_grpDDE As System.Windows.Forms.GroupBox
+    Friend WithEvents Application_chkDDEActive As System.Windows.Forms.CheckBox
+    Friend WithEvents Application_lblDDEApplication As System.Windows.Forms.Label
+    Friend WithEvents Application_txtDDECommand As System.Windows.Forms.TextBox
+    Friend WithEvents Application_txtDDETopic As System.Windows.Forms.TextBox
+    Friend WithEvents Application_txtDDEApplication As System.Windows.Forms.TextBox
+    Friend WithEvents Application_lblDDECommand As System.Windows.Forms.Label
+    Friend WithEvents Application_lblDDETopic As System.Windows.Forms.Label
+    Friend WithEvents Application_cmdMSEXCEL As System.Windows.Forms.Button
+    Friend WithEvents Application_cmdMSACCESS As System.Windows.Forms.Button
+    Friend WithEvents Application_grpTrigger As System.Windows.Forms.GroupBox
+    Friend WithEvents Application_chkOutgoing As System.Windows.Forms.CheckBox
+    Friend WithEvents Application_chkIncoming As System.Windows.Forms.CheckBox
+    Friend WithEvents Panel_Color As System.Windows.Forms.Panel
+    Friend WithEvents Color_cmdTest As System.Windows.Forms.Button
+    Friend WithEvents Panel_Phonebook2 As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainer3 As System.Windows.Forms.SplitContainer
+End Class

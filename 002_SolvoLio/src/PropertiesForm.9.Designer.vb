@@ -1,0 +1,65 @@
+Partial Class PropertiesForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Phonebook_chkCutTrunkAccessCode As System.Windows.Forms.CheckBox
+    Friend WithEvents Buddy_cboDocked As System.Windows.Forms.ComboBox
+    Friend WithEvents Buddy_lblDocked As System.Windows.Forms.Label
+    Friend WithEvents Phone_cmdAudioAdvanced As System.Windows.Forms.Button
+    Friend WithEvents Panel_PowerDialer As System.Windows.Forms.Panel
+    Friend WithEvents PowerDialer_grpInterval As System.Windows.Forms.GroupBox
+    Friend WithEvents PowerDialer_lblInterval As System.Windows.Forms.Label
+    Friend WithEvents PowerDialer_cboInterval As System.Windows.Forms.ComboBox
+    Friend WithEvents PowerDialer_radAfter2 As System.Windows.Forms.RadioButton
+    Friend WithEvents PowerDialer_radAfter1 As System.Windows.Forms.RadioButton
+    Friend WithEvents PowerDialer_grpGeneral As System.Windows.Forms.GroupBox
+    Friend WithEvents PowerDialer_chkIntervalActive As System.Windows.Forms.CheckBox
+    Friend WithEvents PowerDialer_cmdLoadFile As System.Windows.Forms.Button
+    Friend WithEvents PowerDialer_lblAttempts As System.Windows.Forms.Label
+    Friend WithEvents PowerDialer_cboAttempts As System.Windows.Forms.ComboBox
+    Friend WithEvents OpenFileDialogPowerDialer As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents Phonebook_chkAutolink As System.Windows.Forms.CheckBox
+    Friend WithEvents Buddy_cboText As System.Windows.Forms.ComboBox
+    Friend WithEvents Buddy_lblText As System.Windows.Forms.Label
+    Friend WithEvents Buddy_picInfo As System.Windows.Forms.PictureBox
+    Friend WithEvents Buddy_picDiversion As System.Windows.Forms.PictureBox
+    Friend WithEvents Buddy_picLoggedOn As System.Windows.Forms.PictureBox
+    Friend WithEvents Buddy_picCalendar As System.Windows.Forms.PictureBox
+    Friend WithEvents Protocol_chkTAPIModem As System.Windows.Forms.CheckBox
+    Friend WithEvents Phonebook_PanelExcel1 As System.Windows.Forms.Panel
+    Friend WithEvents Phonebook_lblExcelSheetName As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_cboExcelSheetName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_lblExcelFileName As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_cboExcelFileName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_PanelAccess1 As System.Windows.Forms.Panel
+    Friend WithEvents Phonebook_cboAccessTableName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_cboAccessFileName As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_lblAccessTableName As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_lblAccessFileName As System.Windows.Forms.Label
+    Friend WithEvents Protocol_chkBSControl As System.Windows.Forms.CheckBox
+    Friend WithEvents Color_picBackground As System.Windows.Forms.PictureBox
+    Friend WithEvents Phonebook_chkACDLoggedOn As System.Windows.Forms.CheckBox
+    Friend WithEvents Language_Rad6 As System.Windows.Forms.RadioButton
+    Friend WithEvents Color_llMoreBackground As System.Windows.Forms.LinkLabel
+    Friend WithEvents Phonebook_cboFieldAddress3 As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_cboFieldAddress2 As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_lblFieldAddress As System.Windows.Forms.Label
+    Friend WithEvents Phonebook_cboFieldAddress1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Phonebook_cboFieldAddress4 As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel_IPPhone As System.Windows.Forms.Panel
+    Friend WithEvents IPPhone_grpGeneral As System.Windows.Forms.GroupBox
+    Friend WithEvents IPPhone_grpContacts As System.Windows.Forms.GroupBox
+    Friend WithEvents IPPhone_lblPassword As System.Windows.Forms.Label
+    Friend WithEvents IPPhone_lblIPAddress As System.Windows.Forms.Label
+    Friend WithEvents IPPhone_txtPassword As System.Windows.Forms.TextBox
+    Friend WithEvents IPPhone_txtIPAddress As System.Windows.Forms.TextBox
+    Friend WithEvents IPPhone_cboPhonebook As System.Windows.Forms.ComboBox
+    Friend WithEvents IPPhone_cmdSend As System.Windows.Forms.Button
+    Friend WithEvents IPPhone_cmdClear As System.Windows.Forms.Button
+    Friend WithEvents IPPhone_lblPhonebook As System.Windows.Forms.Label
+    Friend WithEvents IPPhone_ProgressBar As System.Windows.Forms.ProgressBar
+    Friend WithEvents Language_Rad7 As System.Windows.Forms.RadioButton
+    Friend WithEvents IPPhone_lblProgress As System.Windows.Forms.Label
+    Friend WithEvents PowerDialer_txtCampaign As System.Windows.Forms.TextBox
+    Friend WithEvents PowerDialer_lblCampaign As System.Windows.Forms.Label
+
+End Class

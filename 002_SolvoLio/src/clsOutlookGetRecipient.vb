@@ -1,0 +1,43 @@
+Public Class clsOutlookGetRecipient
+    Public ResolveThread As System.Threading.Thread
+    Private OL_Name As String
+    Private OL_Recipient As Object
+    Public Event Receipient_Resolved(ByVal OL_Recipient As Object)
+    ''' <summary>
+    ''' Runs on a worker thread, so Receipient_Resolved is raised there and UI handlers must
+    ''' marshal; it fires only when resolved, and failures raise nothing.
+    ''' </summary>
+    Private Sub OL_Resolve()
+        Try
+            Try
+                ' Connects lazily on first use; a failed connect leaves gobjNameSpace Nothing and
+                ' skips resolving.
+                If gobjNameSpace Is Nothing Then
+                    Call OutlookConnect(False, enumOLIntegration.ALL)
+                End If
+            Catch
+            End Try
+            If Not gobjNameSpace Is Nothing Then
+                OL_Recipient = gobjNameSpace.CreateRecipient(OL_Name)
+                OL_Recipient.Resolve()
+                If OL_Recipient.resolved = True Then RaiseEvent Receipient_Resolved(OL_Recipient)
+            End If
+        Catch
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Each call starts a new thread and replaces ResolveThread; the name reaches the thread
+    ''' through OL_Name, not as an argument.
+    ''' </summary>
+    Public Sub StartResolve(ByVal strName As String)
+        Try
+            OL_Name = strName
+            ResolveThread = New System.Threading.Thread(AddressOf OL_Resolve)
+            ResolveThread.Start()
+        Catch
+
+        End Try
+    End Sub
+End Class 'clsOutlookGetRecipient
