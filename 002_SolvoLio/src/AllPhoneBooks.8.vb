@@ -54,6 +54,26 @@ Partial Public Class AllPhoneBooks
         Intern ' for example BSServer
         Queue 'not supportet
         Upgradeable 'not supportet
+        ' Other names the files use. Values 0-7 are stored in the CSV files, so the same kinds
+        ' are aliases and the others follow from 8.
+        Deactivated
+        DELOGIN
+        IP_Phone
+        Gast
+        Hotel
+        Mobil_oGW
+        Speed_dial_Intern
+        BSPersonal
+        Agent
+        Supervisor
+        Attendant
+        VoIP
+        InternalNumber = Intern
+        ACDnumber = Queue
+        Mobil = Mobile
+        Pager = Fax 'external like Home, Business and Mobile ("Attribute 1-4", MainForm.18.vb:813)
+        Telephone = Business
+        Phone = Business
     End Enum
 
     ''' <summary>
@@ -77,6 +97,91 @@ Partial Public Class AllPhoneBooks
         Access
         ODBC
         Google
+        ' Sources that exist under no name above; new values after 15.
+        LocalPhonebooks
+        CompanySearch
+        Phonebook
+        XML
+        GoogleMail
+        IMAP
+        GoogleCalendar
+        MSOutlookCalendar
+        OUTLOOK_INBOX
+        OUTLOOK_TASKS
+        OUTLOOK_JOURNAL
+        OUTLOOK_SENTITEMS
+        OUTLOOK_DRAFTS
+        OUTLOOK_UNREADS
+        ExchangePST
+        ExchangeInternet
+        ACD
+        MSN
+        iPhone
+        GoogleTalk
+        GoogleLatitude
+        LinkedIn
+        OUTLOOK_CALENDAR = MSOutlookCalendar
+        ' The other names the files use for the 16 sources above (same loaders, cache files and
+        ' settings-combo positions; PropertiesForm.6.vb:89-104, AllPhonebooks.4.vb:486-518).
+        ' VB names ignore case, so SQLSERVER is SQLServer.
+        Popup = ResultPhonebook
+        CSVFILE = File
+        PHONEBOOKCSV = File
+        Filename = File
+        IniFile = File
+        LocalDatabase = File
+        LOCAL_XML = File
+        GlobalPhonebooks = File
+        Custom = File
+        Contacts = OutlookContacts
+        Outlook = OutlookContacts
+        OUTLOOKFOLDERID = OutlookContacts
+        OutlookPrivate = OutlookContacts
+        MSOutlook = OutlookContacts
+        OUTLOOK_CONTACTS = OutlookContacts
+        OLContacts = OutlookContacts
+        OutlookPersonalContacts = OutlookContacts
+        OutlookNative = OutlookContacts
+        MAPI = OutlookContacts
+        AddressLists = OutlookAdressList
+        OutlookContact = OutlookAdressList
+        OUTLOOKFOLDERNAME = OutlookAdressList
+        OutlookAddressBook = OutlookAdressList
+        OutlookExpress = OutlookAdressList
+        OLGAL = OutlookAdressList
+        OutlookPublicContacts = OutlookAdressList
+        OpenLooksContacts = OutlookAdressList
+        ExchangeLDAP = OutlookAdressList
+        LotusNotesAdressen = LotusNotesContacts
+        LotusNotes = LotusNotesContacts
+        msLotusNotes = LotusNotesContacts
+        Url = Web
+        LDAPSERVER = LDAP
+        LDAP_AD = LDAP
+        SQLServer = SQL
+        msSQLServer = SQL
+        BusinessPhone = BSServerBMS
+        FritzBox = BSServerBMS
+        TCP = BSServerBMS
+        BS = BSServerBMS
+        POLYBASEINTERN = BSServerBMS
+        SQLServerCE = BSServerBMS
+        SolroViaServerBusinessFamily = BSServerBMS
+        ElbetroCentral = BSServerCentral
+        BBERRYENTERPRISE = BSServerCentral
+        ServerAddressBook = BSServerCentral
+        CentralFile = BSServerCentral
+        POLYBASE = BSServerCentral
+        GmailCOM = BSServerCentral
+        SolroViaServer = BSServerCentral
+        David = DavidContacts
+        TelekomCentral = DavidContacts
+        DavidSphone = DavidContacts
+        MSExcel = Excel
+        MSAccess = Access
+        GoogleContacts = Google
+        GContacts = Google
+        GOOGLE_CONTACTS = Google
     End Enum
 
     Partial Public Class strucPhonebook
@@ -290,6 +395,23 @@ Partial Public Class AllPhoneBooks
         NameNumber
         Number
         NumberWithAnalysis
+        Contains = NameNumber 'entries whose name or number holds the text
+    End Enum
+
+    ''' <summary>_Search's count as the callers read it: 0 hits (use the text as typed), 1 hit (Data(1)).</summary>
+    Public Enum enumAnalysisResult
+        sofieldname = 0
+        soname_list = 1
+    End Enum
+
+    ''' <summary>_Search's count: exactly one entry found.</summary>
+    Public Enum enumSearchResult
+        OK = 1
+    End Enum
+
+    ''' <summary>Index in a result book's Data collection (1-based): the entry found.</summary>
+    Public Enum enumPhoneBookType
+        LOCALPHONEBOOK = 1
     End Enum
 End Class
 

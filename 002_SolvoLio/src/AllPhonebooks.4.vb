@@ -360,7 +360,7 @@ Partial Public Class AllPhoneBooks
 
         Try
             ' Timer gives seconds since midnight, so the difference logged below is in seconds.
-            sngStart = Timer
+            sngStart = DateAndTime.Timer
 
             ' With no rows, imaxcounter is 0, and ReDim to -1 gives an empty array rather than an
             ' error.
@@ -431,7 +431,7 @@ Partial Public Class AllPhoneBooks
         End Try
         Try
             If SettingsBS.TraceTimes Then
-                log_add("TIME", "Sending phonebooks to BS-Server lasted: " & Timer - sngStart & " sec")
+                log_add("TIME", "Sending phonebooks to BS-Server lasted: " & DateAndTime.Timer - sngStart & " sec")
             End If
         Catch
         End Try

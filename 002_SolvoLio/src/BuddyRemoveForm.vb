@@ -9,6 +9,7 @@ Public Class BuddyRemoveForm
 
         [FIELD]
         [LIST]
+        [NULL]
 
     End Enum
 

@@ -387,12 +387,12 @@ Public Class ConnectionInfoForm
             cmdConnect.Tag = "TAG_DISCONNECTED"
         End If
         Try
-            Dim starttimer As Double = Timer
+            Dim starttimer As Double = DateAndTime.Timer
             Dim I As Integer = 1
             For I = 1 To 300 Step 3
                 ' Showing the form inside Load lets the growth be seen while it happens.
                 Me.Visible = True
-                If Timer - starttimer > 1 Then I = Ypos
+                If DateAndTime.Timer - starttimer > 1 Then I = Ypos
                 Me.Height = I
                 Threading.Thread.Sleep(2)
                 Me.Invalidate()

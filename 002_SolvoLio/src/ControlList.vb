@@ -143,6 +143,15 @@ Public Class ControlList
     End Property
 
     ''' <summary>
+    ''' The same lookup as the default property Handle, under the name the callers write.
+    ''' </summary>
+    Public ReadOnly Property Item(ByVal Index As Integer) As System.Windows.Forms.Control
+        Get
+            Return GetHandleAsControl(Index)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The same lookup as Handle, typed as Object for late-bound callers.
     ''' </summary>
     Public Function GetControlAsObject(ByVal Index As Integer) As Object

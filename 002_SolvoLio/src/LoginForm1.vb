@@ -95,10 +95,10 @@ Public Class LoginForm1
 
             Try
                 MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
-                Dim dTimer As Double = Timer
+                Dim dTimer As Double = DateAndTime.Timer
                 ' Waits about 0.2 seconds by the VB Timer (seconds since midnight), pumping
                 ' messages so the forced disconnect can be processed before shutdown.
-                While Timer - dTimer < 0.2
+                While DateAndTime.Timer - dTimer < 0.2
                     Application.DoEvents()
                     Threading.Thread.Sleep(10)
                 End While

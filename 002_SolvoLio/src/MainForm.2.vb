@@ -31,7 +31,7 @@ Partial Public Class MainForm
     ''' Int16 holds at most 32767. Visual Basic checks integer overflow by default, so one increment
     ''' past that value throws an OverflowException instead of wrapping to -32768.
     ''' </summary>
-    Dim JabraErrorCounter As Int16 = 0
+    Friend JabraErrorCounter As Int16 = 0
     ''' <summary>
     ''' The delegate is built once per form instance and bound to this instance's Initiate_MainForm,
     ''' so every caller shares the same delegate object. The connect-info delegate below follows the
@@ -41,7 +41,7 @@ Partial Public Class MainForm
 
     Dim DonNotExecutePainEvent As Boolean = False
 
-    Private objCheckConnectInfo_Delegate As New CheckConnectInfo_Delegate(AddressOf checkConnectInfo)
+    Friend objCheckConnectInfo_Delegate As New CheckConnectInfo_Delegate(AddressOf checkConnectInfo)
 
 #End Region 'FromPart1 - Form_Init
 
@@ -66,7 +66,7 @@ Partial Public Class MainForm
 
 #Region "Power Dialer Timer"
 
-    Dim WithEvents PowerDialerTimer As New System.Windows.Forms.Timer
+    Friend WithEvents PowerDialerTimer As New System.Windows.Forms.Timer
 
 #End Region 'FromPart1 - Power Dialer Timer
 
@@ -129,7 +129,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Shared BuddyPopUpWindows As ArrayList
 
-    Dim WithEvents AddInFileRead_timer As New System.Windows.Forms.Timer
+    Friend WithEvents AddInFileRead_timer As New System.Windows.Forms.Timer
     ''' <summary>
     ''' A Microsoft.VisualBasic.Collection is 1-based: the first item is at index 1 and index 0 is
     ''' not valid.
@@ -159,7 +159,7 @@ Partial Public Class MainForm
 
 #Region "clsWorkStationLock"
 
-    Dim WSlock As New clsWorkStationLock
+    Public WithEvents WSlock As New clsWorkStationLock
     ''' <summary>
     ''' This starts as True, not the Boolean default of False. Any comparison made before the first
     ''' update therefore sees a previous locked state.
@@ -170,7 +170,7 @@ Partial Public Class MainForm
 
 #Region "Communication BSSI"
 
-    Private myWebRequest As New modWeb.clsWebRequest
+    Public WithEvents myWebRequest As New modWeb.clsWebRequest
 
 #End Region 'FromPart1 - Communication BSSI
 
@@ -219,7 +219,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' The same threading and IsBusy rules apply as for the speech recognition worker.
     ''' </summary>
-    Dim WithEvents OutlookAddressListBackGroundWorker As New System.ComponentModel.BackgroundWorker
+    Friend WithEvents OutlookAddressListBackGroundWorker As New System.ComponentModel.BackgroundWorker
 
 #End Region
 
@@ -228,15 +228,15 @@ Partial Public Class MainForm
     ''' <summary>
     ''' The same threading and IsBusy rules apply as for the speech recognition worker.
     ''' </summary>
-    Dim WithEvents OutlookCalendarVisibilityBackGroundWorker As New System.ComponentModel.BackgroundWorker
+    Friend WithEvents OutlookCalendarVisibilityBackGroundWorker As New System.ComponentModel.BackgroundWorker
 
 #End Region
 
 #Region "HotKeys"
 
-    Dim WithEvents Hotkey2 As New MCLHotkey.SystemWideHotkeyComponent
-    Dim WithEvents Hotkey1 As New MCLHotkey.SystemWideHotkeyComponent
-    Dim WithEvents Hotkey3 As New MCLHotkey.SystemWideHotkeyComponent
+    Friend WithEvents Hotkey2 As New MCLHotkey.SystemWideHotkeyComponent
+    Friend WithEvents Hotkey1 As New MCLHotkey.SystemWideHotkeyComponent
+    Friend WithEvents Hotkey3 As New MCLHotkey.SystemWideHotkeyComponent
 
 #End Region
 
@@ -277,9 +277,9 @@ Partial Public Class MainForm
 
 #Region "Header-Logo"
 
-    Public LogoLabel As New System.Windows.Forms.Label
-    Public LogoWelralin As New System.Windows.Forms.PictureBox
-    Public LabelToMeasure As New System.Windows.Forms.Label
+    Public WithEvents LogoLabel As New System.Windows.Forms.Label
+    Public WithEvents LogoWelralin As New System.Windows.Forms.PictureBox
+    Public WithEvents LabelToMeasure As New System.Windows.Forms.Label
 
 
 #End Region
@@ -296,7 +296,7 @@ Partial Public Class MainForm
     Friend WithEvents PowerDialerHeaderTrunkAccessCode As New System.Windows.Forms.Label
     Friend WithEvents PowerDialerPanel As New Panel
 
-    Public ContextMenuPowerDialer As New ContextMenuStrip
+    Public WithEvents ContextMenuPowerDialer As New ContextMenuStrip
     Dim WithEvents PowerDialer_All As New ToolStripLabel
     Dim WithEvents PowerDialer_New As New ToolStripLabel
     Dim WithEvents PowerDialer_InProgress As New ToolStripLabel
@@ -324,7 +324,7 @@ Partial Public Class MainForm
     Friend WithEvents CommToolStrip1 As New clsToolStripEx
     Friend WithEvents CommStrip1Function As New System.Windows.Forms.ToolStripDropDownButton
 
-    Public CommTabPages As New TabPages.PageCollection
+    Public WithEvents CommTabPages As New TabPages.PageCollection
     Friend WithEvents CommPhoneVideo As New CustomPanelControl.CustomPanel
 
     Public WithEvents DisplayUserData As New UserDataDisplay
@@ -346,10 +346,10 @@ Partial Public Class MainForm
     Friend WithEvents PhoneNewToolStrip As New clsToolStripEx
 
     Friend WithEvents ContextMenuNewPhoneTo As New ContextMenuStrip
-    Dim WithEvents CutToolStripMenuItem As New ToolStripMenuItem
-    Dim WithEvents CopyToolStripMenuItem As New ToolStripMenuItem
-    Dim WithEvents PasteToolStripMenuItem As New ToolStripMenuItem
-    Dim WithEvents DeleteToolStripMenuItem As New ToolStripMenuItem
+    Friend WithEvents CutToolStripMenuItem As New ToolStripMenuItem
+    Friend WithEvents CopyToolStripMenuItem As New ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem As New ToolStripMenuItem
+    Friend WithEvents DeleteToolStripMenuItem As New ToolStripMenuItem
 
 
 #End Region 'FromPart1 - CommunicationNew
@@ -398,12 +398,12 @@ Partial Public Class MainForm
 
 #Region "Journal"
 
-    Public JournalPanel1 As New Panel
-    Public JournalPanel2 As New Panel
+    Public WithEvents JournalPanel1 As New Panel
+    Public WithEvents JournalPanel2 As New Panel
     Public HeaderJournal As New clsHeaderTemplate
-    Public JournalView As New ListView
-    Public JournalGridView As New DataGridView
-    Public ContextMenuAddToPhonebook As New ContextMenuStrip
+    Public WithEvents JournalView As New ListView
+    Public WithEvents JournalGridView As New DataGridView
+    Public WithEvents ContextMenuAddToPhonebook As New ContextMenuStrip
 
 #End Region 'FromPart1 - Journal
 
@@ -423,19 +423,19 @@ Partial Public Class MainForm
 
     'Cell[Call-State] is not yet part of BuddyFieldlayout
 
-    Public CellPanelList As New ControlList
+    Public WithEvents CellPanelList As New ControlList
 
     'Not used any more, will be combined in combined state icons
 
-    Public CellPicCallState As New ControlList
-    Public CellPicInfo As New ControlList
-    Public CellPicDiversion As New ControlList
-    Public CellPicCalendar As New ControlList
+    Public WithEvents CellPicCallState As New ControlList
+    Public WithEvents CellPicInfo As New ControlList
+    Public WithEvents CellPicDiversion As New ControlList
+    Public WithEvents CellPicCalendar As New ControlList
 
     '*** Split Buddy-Field in two columns
 
-    Public CellCheckACD As New ControlList
-    Public CellPicLogged As New ControlList
+    Public WithEvents CellCheckACD As New ControlList
+    Public WithEvents CellPicLogged As New ControlList
 
     '*** Split Buddy-Field in two columns
 
@@ -445,15 +445,15 @@ Partial Public Class MainForm
 
 #Region "PhonebookTabPages"
 
-    Public PhonebookTo As New Label
+    Public WithEvents PhonebookTo As New Label
     ''' <summary>
     ''' With no As clause the field is typed Object, so it accepts any value. Member access on it is
     ''' late-bound and resolved at run time, so a misspelled member fails only when that line is
     ''' reached.
     ''' </summary>
     Public PhonebookToResultObject = New Object
-    Public PhonebookPanel1 As New Panel
-    Public PhonebookTabPages As New TabPages.PageCollection
+    Public WithEvents PhonebookPanel1 As New Panel
+    Public WithEvents PhonebookTabPages As New TabPages.PageCollection
 
 #End Region 'FromPart1 - PhonebookTabPages
 
@@ -467,9 +467,9 @@ Partial Public Class MainForm
 
     Public WithEvents UserDataEdit As New UserDataDisplay
     Public PhonebookEdit As New AllPhoneBooks.strucPhonebook
-    Public PhonebookEditClose As New CustomPanelControl.CustomPanel
+    Public WithEvents PhonebookEditClose As New CustomPanelControl.CustomPanel
 
-    Public PhonebookEditToolStrip As New clsToolStripEx
+    Public WithEvents PhonebookEditToolStrip As New clsToolStripEx
     Public WithEvents PhonebookEditButtonAdd As New ToolStripButton
     Public WithEvents PhonebookEditButtonSaveClose As New ToolStripButton
     Public WithEvents PhonebookEditButtonRemove As New ToolStripButton
@@ -480,18 +480,18 @@ Partial Public Class MainForm
 
 #Region "Feature Diversion"
 
-    Public FeaturePanel1 As New Panel
+    Public WithEvents FeaturePanel1 As New Panel
 
-    Public FeatureDiversionPanel As New Panel
-    Public FeatureDiversionPanel2 As New Panel
-    Public FeatureDiversionLayout As New TableLayoutPanel
+    Public WithEvents FeatureDiversionPanel As New Panel
+    Public WithEvents FeatureDiversionPanel2 As New Panel
+    Public WithEvents FeatureDiversionLayout As New TableLayoutPanel
     Public HeaderDiversion As New clsHeaderTemplate
 
 #End Region 'FromPart1 - Feature Diversion
 
 #Region "Feature-Info"
 
-    Public FeatureInfoPanel As New Panel
+    Public WithEvents FeatureInfoPanel As New Panel
     Public HeaderInfo As New clsHeaderTemplate
 
 #End Region 'FromPart1 - Feature-Info
@@ -499,14 +499,14 @@ Partial Public Class MainForm
 #Region "Feature-Edit"
 
     '*** Info & Profile (in future dynamic fields)
-    Public FeatureProfilePanel As New Panel
+    Public WithEvents FeatureProfilePanel As New Panel
 
-    Public FeatureEditToolStrip As New clsToolStripEx
+    Public WithEvents FeatureEditToolStrip As New clsToolStripEx
     Public WithEvents FeatureEditButtonEdit As New ToolStripButton
     Public WithEvents FeatureEditButtonSaveClose As New ToolStripButton
     Public WithEvents FeatureEditButtonClose As New ToolStripButton
 
-    Public FeatureDiversionEditToolStrip As New clsToolStripEx
+    Public WithEvents FeatureDiversionEditToolStrip As New clsToolStripEx
     Public WithEvents FeatureDiversionEditButtonApply As New ToolStripButton
     Public WithEvents FeatureDiversionEditButtonClose As New ToolStripButton
 
@@ -581,30 +581,30 @@ Partial Public Class MainForm
 #Region "Helplist"
 
     '*** Error with ContextMenuStrip
-    Public ContextMenuSystemTray As New ContextMenu
+    Public WithEvents ContextMenuSystemTray As New ContextMenu
 
     ''' <summary>
     ''' The tray items use the older MenuItem type, so they can only be placed in the ContextMenu
     ''' above, not in a ContextMenuStrip.
     ''' </summary>
-    Public Tray_Exit As New MenuItem
-    Public Tray_Dial As New MenuItem
-    Public Tray_NewCommunication As New MenuItem
-    Public Tray_ViewBackStage As New MenuItem
-    Public Tray_ViewBuddies As New MenuItem
+    Public WithEvents Tray_Exit As New MenuItem
+    Public WithEvents Tray_Dial As New MenuItem
+    Public WithEvents Tray_NewCommunication As New MenuItem
+    Public WithEvents Tray_ViewBackStage As New MenuItem
+    Public WithEvents Tray_ViewBuddies As New MenuItem
 
-    Public ContextMenuStripHelp As New ContextMenuStrip
-    Dim WithEvents Help_Help As New ToolStripMenuItem
-    Dim WithEvents Help_HelpOnline As New ToolStripMenuItem
-    Dim WithEvents Help_QuickReferenceGuide As New ToolStripMenuItem
-    Dim WithEvents Help_Trace As New ToolStripMenuItem
-    Dim WithEvents Help_About As New ToolStripMenuItem
+    Public WithEvents ContextMenuStripHelp As New ContextMenuStrip
+    Friend WithEvents Help_Help As New ToolStripMenuItem
+    Friend WithEvents Help_HelpOnline As New ToolStripMenuItem
+    Friend WithEvents Help_QuickReferenceGuide As New ToolStripMenuItem
+    Friend WithEvents Help_Trace As New ToolStripMenuItem
+    Friend WithEvents Help_About As New ToolStripMenuItem
 
 #End Region 'FromPart1 - Helplist
 
 #Region "View_IntegratedWindows"
 
-    Public View_IntegratedWindows As New ToolStripMenuItem
+    Public WithEvents View_IntegratedWindows As New ToolStripMenuItem
 
     ''' <summary>
     ''' These items carry the same commands as the phone control buttons and the Comm_Strip1 items.
@@ -612,26 +612,26 @@ Partial Public Class MainForm
     ''' first. Each menu therefore needs its own instances, and a change to one command must be
     ''' repeated in every set.
     ''' </summary>
-    Dim WithEvents Toolbar_Strip1MSUDial As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1MSUAnswer As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1MSUTransfer As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1MSUDial As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1MSUAnswer As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1MSUTransfer As New ToolStripMenuItem
     Dim WithEvents Toolbar_Strip1MSUSeparator As New ToolStripSeparator
-    Dim WithEvents Toolbar_Strip1Hold As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Deflect As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1DTMF As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Conference As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Pickup As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Callback As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Campon As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Intrusion As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Recording As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Hold As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Deflect As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1DTMF As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Conference As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Pickup As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Callback As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Campon As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Intrusion As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Recording As New ToolStripMenuItem
     Dim WithEvents Toolbar_Strip1SendSMS As New ToolStripMenuItem
     Dim WithEvents Toolbar_Strip1SendUM As New ToolStripMenuItem
-    Dim WithEvents Toolbar_Strip1Mailbox As New ToolStripMenuItem
+    Friend WithEvents Toolbar_Strip1Mailbox As New ToolStripMenuItem
 
-    Dim WithEvents View_IntegrateBuddy As New ToolStripMenuItem
-    Dim WithEvents View_IntegrateVideo As New ToolStripMenuItem
-    Dim WithEvents View_IntegratePowerDialer As New ToolStripMenuItem
+    Friend WithEvents View_IntegrateBuddy As New ToolStripMenuItem
+    Friend WithEvents View_IntegrateVideo As New ToolStripMenuItem
+    Friend WithEvents View_IntegratePowerDialer As New ToolStripMenuItem
     Dim WithEvents View_IntegrateNothing As New ToolStripMenuItem
 
 #End Region 'FromPart1 - View_IntegratedWindows
@@ -640,105 +640,105 @@ Partial Public Class MainForm
 
     Public ToolStripSplitButtonSearchFixedAutoComplete As New AutoCompleteStringCollection()
 
-    Public ToolStripSplitButtonCommunicationNew As New ToolStripSplitButton
+    Public WithEvents ToolStripSplitButtonCommunicationNew As New ToolStripSplitButton
 
 
 #End Region 'FromPart1 - ToolStripSplitButtonSearch
 
 #Region "CommunicationNew"
 
-    Dim PanelCommunicationNew As New Panel
+    Friend WithEvents PanelCommunicationNew As New Panel
 
     Friend WithEvents ContextMenuStripFunction1 As New ContextMenuStrip
     ''' <summary>
     ''' These are the same commands as the Toolbar_Strip1 set, as separate instances because one
     ''' ToolStripItem can belong to only one strip.
     ''' </summary>
-    Dim WithEvents Comm_Strip1MSUDial As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1MSUAnswer As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1MSUTransfer As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1MSUDial As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1MSUAnswer As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1MSUTransfer As New ToolStripMenuItem
     Dim WithEvents Comm_Strip1MSUSeparator As New ToolStripSeparator
-    Dim WithEvents Comm_Strip1Hold As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Deflect As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Up As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Down As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Transfer As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1DTMF As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Conference As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Pickup As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Callback As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Campon As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Intrusion As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Recording As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Hold As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Deflect As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Up As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Down As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Transfer As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1DTMF As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Conference As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Pickup As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Callback As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Campon As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Intrusion As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Recording As New ToolStripMenuItem
     Dim WithEvents Comm_Strip1SendSMS As New ToolStripMenuItem
     Dim WithEvents Comm_Strip1SendUM As New ToolStripMenuItem
-    Dim WithEvents Comm_Strip1Mailbox As New ToolStripMenuItem
+    Friend WithEvents Comm_Strip1Mailbox As New ToolStripMenuItem
 
 #End Region 'FromPart1 - CommunicationNew
 
 #Region "Phonebook Context Menu"
 
-    Dim WithEvents ContextMenuStripPhonebook As New ContextMenuStrip
+    Friend WithEvents ContextMenuStripPhonebook As New ContextMenuStrip
     Dim WithEvents Phonebook_Label1 As New ToolStripMenuItem
     Dim WithEvents Phonebook_Label2 As New ToolStripMenuItem
     Dim WithEvents Phonebook_Label1Separator As New ToolStripSeparator
-    Dim WithEvents Phonebook_AddEntry As New ToolStripMenuItem
-    Dim WithEvents Phonebook_EditEntry As New ToolStripMenuItem
-    Dim WithEvents Phonebook_DeleteEntry As New ToolStripMenuItem
-    Dim WithEvents Phonebook_ShowEntry As New ToolStripMenuItem
-    Dim WithEvents Phonebook_Synchronize As New ToolStripMenuItem
-    Dim WithEvents Phonebook_Dial As New ToolStripMenuItem
+    Friend WithEvents Phonebook_AddEntry As New ToolStripMenuItem
+    Friend WithEvents Phonebook_EditEntry As New ToolStripMenuItem
+    Friend WithEvents Phonebook_DeleteEntry As New ToolStripMenuItem
+    Friend WithEvents Phonebook_ShowEntry As New ToolStripMenuItem
+    Friend WithEvents Phonebook_Synchronize As New ToolStripMenuItem
+    Friend WithEvents Phonebook_Dial As New ToolStripMenuItem
     Dim WithEvents Phonebook_Email As New ToolStripMenuItem
-    Dim WithEvents Phonebook_SMS As New ToolStripMenuItem
-    Dim WithEvents Phonebook_CopyMove As New ToolStripMenuItem
-    Dim WithEvents Phonebook_Copy As New ToolStripMenuItem
-    Dim WithEvents Phonebook_Move As New ToolStripMenuItem
-    Dim WithEvents Phonebook_Properties As New ToolStripMenuItem
+    Friend WithEvents Phonebook_SMS As New ToolStripMenuItem
+    Friend WithEvents Phonebook_CopyMove As New ToolStripMenuItem
+    Friend WithEvents Phonebook_Copy As New ToolStripMenuItem
+    Friend WithEvents Phonebook_Move As New ToolStripMenuItem
+    Friend WithEvents Phonebook_Properties As New ToolStripMenuItem
 
 
 #End Region 'FromPart1 - Phonebook Context Menu
 
 #Region "Journal Context Menu"
 
-    Dim WithEvents ContextMenuStripJournal As New ContextMenuStrip
+    Friend WithEvents ContextMenuStripJournal As New ContextMenuStrip
 
-    Dim WithEvents CMS_Journal_Dial As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_NewCommunication As New ToolStripMenuItem  'NEW: Before it was Neue Rufnummer
+    Friend WithEvents CMS_Journal_Dial As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_NewCommunication As New ToolStripMenuItem  'NEW: Before it was Neue Rufnummer
 
     Dim WithEvents CMS_Journal_MessDial As New ToolStripMenuItem   'Will be visible for ANS-Phones
     Dim WithEvents CMS_Journal_MessResend As New ToolStripMenuItem 'In future this will create a new message with data from this one
     Dim WithEvents CMS_Journal_MessReply As New ToolStripMenuItem
     Dim WithEvents CMS_Journal_Separator0 As New ToolStripSeparator
 
-    Dim WithEvents CMS_Journal_FaxShow As New ToolStripMenuItem ' Yet not any Context-Menu
-    Dim WithEvents CMS_Journal_FaxSave As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_FaxShow As New ToolStripMenuItem ' Yet not any Context-Menu
+    Friend WithEvents CMS_Journal_FaxSave As New ToolStripMenuItem
     Dim WithEvents CMS_Journal_Separator1 As New ToolStripSeparator
 
-    Dim WithEvents CMS_Journal_VoicePlay As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_VoiceStop As New ToolStripMenuItem ' Only visible on active playing
+    Friend WithEvents CMS_Journal_VoicePlay As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_VoiceStop As New ToolStripMenuItem ' Only visible on active playing
     Dim WithEvents CMS_Journal_Separator2 As New ToolStripSeparator
-    Dim WithEvents CMS_Journal_VoicePlaySelect1 As New ToolStripMenuItem ' Only visible on active playing
-    Dim WithEvents CMS_Journal_VoicePlaySelect2 As New ToolStripMenuItem ' Only visible on active playing
-    Dim WithEvents CMS_Journal_VoicePlaySelect3 As New ToolStripMenuItem ' Only visible on active playing
+    Friend WithEvents CMS_Journal_VoicePlaySelect1 As New ToolStripMenuItem ' Only visible on active playing
+    Friend WithEvents CMS_Journal_VoicePlaySelect2 As New ToolStripMenuItem ' Only visible on active playing
+    Friend WithEvents CMS_Journal_VoicePlaySelect3 As New ToolStripMenuItem ' Only visible on active playing
     Dim WithEvents CMS_Journal_Separator3 As New ToolStripSeparator
 
-    Dim WithEvents CMS_Journal_Copy As New ToolStripMenuItem ' Only visible on context-clicked
+    Friend WithEvents CMS_Journal_Copy As New ToolStripMenuItem ' Only visible on context-clicked
     Dim WithEvents CMS_Journal_Copy_Name As New ToolStripMenuItem
     Dim WithEvents CMS_Journal_Copy_Number As New ToolStripMenuItem
 
-    Dim WithEvents CMS_Journal_Export As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_Export_File As New ToolStripMenuItem    'New
-    Dim WithEvents CMS_Journal_Export_Excel As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Export As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Export_File As New ToolStripMenuItem    'New
+    Friend WithEvents CMS_Journal_Export_Excel As New ToolStripMenuItem
 
-    Dim WithEvents CMS_Journal_Filter As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_Filter_CallIn As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_Filter_CallOut As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_Filter_CallIntern As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_Filter_CallExtern As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Filter As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Filter_CallIn As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Filter_CallOut As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Filter_CallIntern As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Filter_CallExtern As New ToolStripMenuItem
     Dim WithEvents CMS_Journal_Separator4 As New ToolStripSeparator
 
-    Dim WithEvents CMS_Journal_Delete As New ToolStripMenuItem
-    Dim WithEvents CMS_Journal_DeleteAll As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_Delete As New ToolStripMenuItem
+    Friend WithEvents CMS_Journal_DeleteAll As New ToolStripMenuItem
     Dim WithEvents CMS_Journal_Separator5 As New ToolStripSeparator
 
 #End Region 'FromPart1 - Journal Context Menu
@@ -786,10 +786,10 @@ Partial Public Class MainForm
 #Region "Search Context Menu"
 
     Friend WithEvents ContextMenuSearch As New ContextMenuStrip
-    Dim WithEvents Search_InString As New ToolStripMenuItem
-    Dim WithEvents Search_MatchCase As New ToolStripMenuItem
-    Dim WithEvents Search_Immediate As New ToolStripMenuItem
-    Dim WithEvents Search_BestMatch As New ToolStripMenuItem
+    Friend WithEvents Search_InString As New ToolStripMenuItem
+    Friend WithEvents Search_MatchCase As New ToolStripMenuItem
+    Friend WithEvents Search_Immediate As New ToolStripMenuItem
+    Friend WithEvents Search_BestMatch As New ToolStripMenuItem
 
 #End Region
 
@@ -806,25 +806,25 @@ Partial Public Class MainForm
     Dim WithEvents Buddylist_BuddyLabel As New ToolStripLabel
     Dim WithEvents Buddylist_BuddyLabelSeparator As New ToolStripSeparator
 
-    Dim WithEvents Buddylist_AddGroup As New ToolStripMenuItem     'In BuddylinstLabelSeparator
-    Dim WithEvents Buddylist_EditEntry As New ToolStripMenuItem
-    Dim WithEvents Buddylist_RenameGroup As New ToolStripMenuItem
-    Dim WithEvents Buddylist_DeleteEntry As New ToolStripMenuItem
+    Friend WithEvents Buddylist_AddGroup As New ToolStripMenuItem     'In BuddylinstLabelSeparator
+    Friend WithEvents Buddylist_EditEntry As New ToolStripMenuItem
+    Friend WithEvents Buddylist_RenameGroup As New ToolStripMenuItem
+    Friend WithEvents Buddylist_DeleteEntry As New ToolStripMenuItem
 
 
-    Dim WithEvents Buddylist_Dial As New ToolStripMenuItem
-    Dim WithEvents Buddylist_Pickup As New ToolStripMenuItem
-    Dim WithEvents Buddylist_DeflectFrom As New ToolStripMenuItem ' This Buddy will be deflected to another selected device
-    Dim WithEvents Buddylist_DeflectTo As New ToolStripMenuItem
-    Dim WithEvents Buddylist_SMSTo As New ToolStripMenuItem
-    Dim WithEvents Buddylist_Diversion As New ToolStripMenuItem
+    Friend WithEvents Buddylist_Dial As New ToolStripMenuItem
+    Friend WithEvents Buddylist_Pickup As New ToolStripMenuItem
+    Friend WithEvents Buddylist_DeflectFrom As New ToolStripMenuItem ' This Buddy will be deflected to another selected device
+    Friend WithEvents Buddylist_DeflectTo As New ToolStripMenuItem
+    Friend WithEvents Buddylist_SMSTo As New ToolStripMenuItem
+    Friend WithEvents Buddylist_Diversion As New ToolStripMenuItem
 
-    Dim WithEvents Buddylist_Info As New ToolStripMenuItem
-    Dim WithEvents Buddylist_OLCalendar As New ToolStripMenuItem
-    Dim WithEvents Buddylist_OLContact As New ToolStripMenuItem
+    Friend WithEvents Buddylist_Info As New ToolStripMenuItem
+    Friend WithEvents Buddylist_OLCalendar As New ToolStripMenuItem
+    Friend WithEvents Buddylist_OLContact As New ToolStripMenuItem
     Dim WithEvents Buddylist_Email As New ToolStripMenuItem
-    Dim WithEvents Buddylist_Communications As New ToolStripMenuItem
-    Dim WithEvents Buddylist_PopUp As New ToolStripMenuItem
+    Friend WithEvents Buddylist_Communications As New ToolStripMenuItem
+    Friend WithEvents Buddylist_PopUp As New ToolStripMenuItem
 
     ''' <summary>
     ''' These start as False and Nothing, and the two references stay Nothing until assigned. Code

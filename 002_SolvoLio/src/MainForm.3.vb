@@ -111,7 +111,5 @@ Partial Public Class MainForm
         End Try
     End Sub
     Public WithEvents Jabra As SolvoLio.JabraForm
-    Public WithEvents WSlock As clsWorkStationLock
-    Public WithEvents myWebRequest As clsWebRequest
     Public WithEvents SpeechListBox1 As SpeechListBox
 End Class

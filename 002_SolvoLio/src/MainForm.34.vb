@@ -43,10 +43,6 @@ Partial Public Class MainForm
         Public myColor1 As System.Drawing.Color
         Public myColor2 As System.Drawing.Color
     End Structure
-    Public Structure strucInfoPredefined
-        Public strDateTime_or_Text As String
-        Public strInfoTyp As String
-    End Structure
     Public Delegate Sub FaxStartTimer_Delegate()
     Public Delegate Sub CheckConnectInfo_Delegate()
     Public Delegate Sub Recording_Delegate(ByVal strsetValue As String, ByVal strRecordState As String)
@@ -60,9 +56,9 @@ Partial Public Class MainForm
         CONNECT_FORCED
         DISCONNECT
         DISCONNECT_FORCED
+        DISCONNECT_FORCED_RELEASENOT
 
     End Enum
-    Public Delegate Sub Initiate_FormMain_Delegate()
     Public Delegate Sub DataReceivedFromServer_Delegate(ByVal sender As clsSocketClient, ByVal Data As String)
     Public Delegate Sub DataReceivedFromWAP_Delegate(ByVal Data As String)
     Public Delegate Sub DataReceivedFromTAPI_Delegate(ByVal TapiEvent As TAPI3Lib.TAPI_EVENT, ByVal pEvent As Object)
@@ -73,6 +69,9 @@ Partial Public Class MainForm
         SMS
         Message
         InstantMessage
+        ' Names of Select_NewCommunicationType for the same entries.
+        Telephony = Phone
+        eMail = Message
     End Enum
 
     Public Delegate Sub DDEExecuteCommand_Delegate(ByVal strCommand As String)

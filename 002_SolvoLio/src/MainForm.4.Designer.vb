@@ -4,12 +4,6 @@ Partial Class MainForm
     Friend WithEvents SplitterU As System.Windows.Forms.Splitter
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents ToolStripContainerM1 As System.Windows.Forms.ToolStripContainer
-    Friend WithEvents ContextMenuSystemTray As System.Windows.Forms.ContextMenu
-    Friend WithEvents Tray_Exit As System.Windows.Forms.MenuItem
-    Friend WithEvents Tray_Dial As System.Windows.Forms.MenuItem
-    Friend WithEvents Tray_NewCommunication As System.Windows.Forms.MenuItem
-    Friend WithEvents Tray_ViewBackStage As System.Windows.Forms.MenuItem
-    Friend WithEvents Tray_ViewBuddies As System.Windows.Forms.MenuItem
     Friend WithEvents ToolStrip3 As Global.SolvoLio.clsToolStripEx
     Friend WithEvents ToolStrip3Communication As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStrip3Journal As System.Windows.Forms.ToolStripButton
@@ -18,9 +12,7 @@ Partial Class MainForm
     Friend WithEvents ToolStrip2SplitButtonView As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStrip2SplitButtonSettings As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStrip2SplitButtonHelp As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ContextMenuStripHelp As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents ContextMenuStripView As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents View_IntegratedWindows As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents View_FunctionsVisible As System.Windows.Forms.ToolStripMenuItem
 
     Public WithEvents ToolStripCommunication As clsToolStripEx

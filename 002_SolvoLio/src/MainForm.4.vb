@@ -1,8 +1,5 @@
 Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form
-    Public WithEvents FeaturePanel1 As System.Windows.Forms.Panel
-    Public WithEvents FeatureDiversionPanel As System.Windows.Forms.Panel
-    Public WithEvents FeatureDiversionPanel2 As System.Windows.Forms.Panel
 
     Private Sub NotifyIconMain_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIconMain.MouseDoubleClick
         ' Only a right double-click toggles the contact list; every other button falls through and
@@ -18,6 +15,4 @@ Partial Public Class MainForm
             End Try
         End If
     End Sub
-    Public WithEvents FeatureInfoPanel As System.Windows.Forms.Panel
-    Public WithEvents FeatureProfilePanel As System.Windows.Forms.Panel
 End Class

@@ -7,8 +7,6 @@ Partial Class MainForm
 	Friend WithEvents ToolStripSplitTextSearch As System.Windows.Forms.ToolStripTextBox
 	Friend WithEvents ToolStripSplitPictureSearch As System.Windows.Forms.PictureBox
 	Friend WithEvents ToolStripSplitButtonFeatureFixed As System.Windows.Forms.ToolStripSplitButton
-	Friend WithEvents ToolStripSplitButtonCommunicationNew As System.Windows.Forms.ToolStripSplitButton
-	Friend WithEvents PanelCommunicationNew As System.Windows.Forms.Panel
 	Public WithEvents ToolStripSplitButtonDiversion As System.Windows.Forms.ToolStripSplitButton
 	Public WithEvents ToolStripSplitButtonInfo As System.Windows.Forms.ToolStripSplitButton
 	Public WithEvents ToolStripSplitButtonProfile As System.Windows.Forms.ToolStripSplitButton

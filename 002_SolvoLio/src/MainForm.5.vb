@@ -232,7 +232,7 @@ Partial Public Class MainForm
                 ' Timer counts seconds since midnight and restarts at zero. For example,
                 ' 23:59:59.5 gives 86399.5 and a call one second later gives about 0.5, so time
                 ' differences that span midnight come out negative.
-                tmpcomm.CallData.TAPI_CorrelationTime = Timer
+                tmpcomm.CallData.TAPI_CorrelationTime = DateAndTime.Timer
 
                 ' Every reader and writer of Comm_TAPI_Correlation has to lock on the same list
                 ' object for this lock to protect it.

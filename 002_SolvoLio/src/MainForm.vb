@@ -22,13 +22,6 @@ Partial Public Class MainForm
     ''' </summary>
     Public Delegate Sub Initiate_FormMain_Delegate()
 
-    ''' <summary>
-    ''' Any method assigned to objCheckConnectInfo_Delegate must take exactly one String. When
-    ''' the delegate is invoked through Control.Invoke, the argument is supplied in an Object
-    ''' array, and a wrong count or type fails only at run time.
-    ''' </summary>
-    Public Delegate Sub CheckConnectInfo_Delegate(ByVal comesfrom As String)
-
     Public PhonebookLastTabPage As TabPages.TabPage
 
     Public forwardcounter As Integer
@@ -63,7 +56,6 @@ Partial Public Class MainForm
     Private frmX As Integer
     Private frmY As Integer
 
-    Friend WithEvents LogoWelralin As System.Windows.Forms.PictureBox
     Public PowerDialerNoteCell As System.Windows.Forms.DataGridViewCell
     Public NewTSI_Resolve As System.Windows.Forms.ToolStripItem
     Public NewUMgrp As System.Windows.Forms.GroupBox
@@ -79,11 +71,6 @@ Partial Public Class MainForm
     ''' the call runs, not a compile error.
     ''' </summary>
     Public gobjTextResult As Object
-    Friend WithEvents PhonebookEditClose As CustomPanelControl.CustomPanel
-    Friend WithEvents PhonebookEditToolStrip As clsToolStripEx
-    Friend WithEvents FeatureDiversionLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents FeatureEditToolStrip As clsToolStripEx
-    Friend WithEvents FeatureDiversionEditToolStrip As clsToolStripEx
 
     Private rcount As Integer
     Private do_not_resize As Boolean
@@ -138,12 +125,5 @@ Partial Public Class MainForm
     ''' </summary>
     Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Integer) As Integer
     Public Declare Function BringWindowToTop Lib "user32" (ByVal hwnd As Integer) As Integer
-    ''' <summary>
-    ''' The Unicode modifier only affects string marshalling, and this signature has no string
-    ''' parameters. A False result means the copy did not happen. Both device contexts must stay
-    ''' valid for the whole call. Any obtained from Graphics.GetHdc must be released with
-    ''' ReleaseHdc before that Graphics is used again.
-    ''' </summary>
-    Private Declare Unicode Function BitBlt Lib "gdi32.DLL" (ByVal hdcDest As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean
 
 End Class

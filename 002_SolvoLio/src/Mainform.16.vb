@@ -19,8 +19,6 @@ Partial Public Class MainForm
 
 #Region " DECLARATIONS"
 
-	Delegate Sub Initiate_FormMain_Delegate()
-
 	Private Sub CellPanelList_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs, ByRef Index As Integer) Handles CellPanelList.MouseEnter
 		Dim Buddy As AllBuddies.strucBuddy
 		Dim BuddyPicture As System.Windows.Forms.PictureBox

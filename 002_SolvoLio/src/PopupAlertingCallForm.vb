@@ -271,7 +271,7 @@ Public Class PopupAlertingCallForm
                 Catch
                 End Try
 
-                fillBrush = New Drawing2D.LinearGradientBrush(Me.ClientRectangle, GUIColorHeader1, GUIColorHeader2, LinearGradientMode.BackwardDiagonal)
+                fillBrush = New Drawing2D.LinearGradientBrush(Me.ClientRectangle, GUIColorHeader1, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                 e.Graphics.FillRectangle(fillBrush, newRectangle)
 
                 Dim c1 As Rectangle = Me.ClientRectangle

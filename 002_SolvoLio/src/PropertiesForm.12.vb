@@ -18,33 +18,6 @@ Partial Public Class PropertiesForm
     Inherits System.Windows.Forms.Form
 
 #Region "Declarations"
-    Private PhonebookCurrent As AllPhoneBooks.strucPhonebook
-
-    Friend WithEvents Application_grpKeystroke As System.Windows.Forms.GroupBox
-    Friend WithEvents Phonebook_lviewPhonebooks As System.Windows.Forms.ListView
-    Friend WithEvents Update_radMode1 As System.Windows.Forms.RadioButton
-    Friend WithEvents Update_radMode0 As System.Windows.Forms.RadioButton
-    Friend WithEvents Update_cmdUpdateNow As System.Windows.Forms.Button
-    Friend WithEvents PresenceInfo_grpInfoBS As System.Windows.Forms.GroupBox
-    Friend WithEvents Phonebook_cboExcelSheetName As System.Windows.Forms.ComboBox
-    Friend WithEvents Phonebook_cboExcelFileName As System.Windows.Forms.ComboBox
-    Friend WithEvents Phonebook_cboAccessTableName As System.Windows.Forms.ComboBox
-    Friend WithEvents Phonebook_cboAccessFileName As System.Windows.Forms.ComboBox
-    Friend WithEvents IPPhone_txtPassword As System.Windows.Forms.TextBox
-    Friend WithEvents IPPhone_txtIPAddress As System.Windows.Forms.TextBox
-    Friend WithEvents IPPhone_cboPhonebook As System.Windows.Forms.ComboBox
-    Friend WithEvents IPPhone_ProgressBar As System.Windows.Forms.ProgressBar
-    Friend WithEvents IPPhone_lblProgress As System.Windows.Forms.Label
-    Friend WithEvents PowerDialer_radTrunkAccess2 As System.Windows.Forms.RadioButton
-    Friend WithEvents PowerDialer_txtTrunkAccess As System.Windows.Forms.TextBox
-    Friend WithEvents Application_lblPort As System.Windows.Forms.Label
-    Friend WithEvents Application_txtPort As System.Windows.Forms.TextBox
-    Friend WithEvents Application_chkWebActive As System.Windows.Forms.CheckBox
-    Friend WithEvents Phonebook_cboODBCName As System.Windows.Forms.ComboBox
-    Friend WithEvents Phonebook_cboODBCTableName As System.Windows.Forms.ComboBox
-    Friend WithEvents Phonebook_txtODBCUser As System.Windows.Forms.TextBox
-    Friend WithEvents Phonebook_txtODBCPW As System.Windows.Forms.TextBox
-    Friend WithEvents Update_chkOn As System.Windows.Forms.CheckBox
 
 #End Region
 

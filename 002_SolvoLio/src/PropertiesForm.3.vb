@@ -6,64 +6,6 @@ Imports TAPI3Lib
 Partial Public Class PropertiesForm
     Inherits System.Windows.Forms.Form
 
-    Dim HeaderProperties As clsHeaderTemplate
-    Dim HeaderLabel As Label
-
-    Friend WithEvents Panel_NumberingPlan As System.Windows.Forms.Panel
-    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
-    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
-    Friend WithEvents Numberingplan_txtAccess As System.Windows.Forms.TextBox
-    Friend WithEvents Panel_Phone As System.Windows.Forms.Panel
-    Friend WithEvents Panel_SMS As System.Windows.Forms.Panel
-    Friend WithEvents SMS_grpGeneral As System.Windows.Forms.GroupBox
-    Friend WithEvents Panel_Password As System.Windows.Forms.Panel
-    Friend WithEvents Panel_Buddy As System.Windows.Forms.Panel
-    Friend WithEvents Buddy_cmdIcon As System.Windows.Forms.Button
-    Friend WithEvents Buddy_lblDeviceState As System.Windows.Forms.Label
-    Friend WithEvents Buddy_chkUseIcon As System.Windows.Forms.CheckBox
-    Friend WithEvents Buddy_chkUseColor As System.Windows.Forms.CheckBox
-    Friend WithEvents Buddy_cboState As System.Windows.Forms.ComboBox
-    Friend WithEvents Buddy_cmdDefaultColors As System.Windows.Forms.Button
-    Friend WithEvents Panel_Mailbox As System.Windows.Forms.Panel
-    Friend WithEvents Mailbox_lblType As System.Windows.Forms.Label
-    Friend WithEvents Mailbox_cboType As System.Windows.Forms.ComboBox
-    Friend WithEvents Mailbox_lblGreetings As System.Windows.Forms.Label
-    Friend WithEvents Mailbox_txtNumber As System.Windows.Forms.TextBox
-    Friend WithEvents Mailbox_lblNumber As System.Windows.Forms.Label
-    Friend WithEvents Mailbox_cboGreetings As System.Windows.Forms.ComboBox
-    Friend WithEvents Panel_Profile As System.Windows.Forms.Panel
-    Friend WithEvents Panel_PresenceInfo As System.Windows.Forms.Panel
-    Friend WithEvents Panel_Application As System.Windows.Forms.Panel
-    Friend WithEvents Panel_Color As System.Windows.Forms.Panel
-    Friend WithEvents Phonebook_lblNoPhonebookSelected As System.Windows.Forms.Label
-    Friend WithEvents Panel_Protocol As System.Windows.Forms.Panel
-    Friend WithEvents Protocol_radPBX_BP As System.Windows.Forms.RadioButton
-    Friend WithEvents Protocol_chkTSAPI As System.Windows.Forms.CheckBox
-    Friend WithEvents Panel_H323 As System.Windows.Forms.Panel
-    Friend WithEvents Panel_SIP As System.Windows.Forms.Panel
-    Friend WithEvents SIP_txtProxy As System.Windows.Forms.TextBox
-    Friend WithEvents Mailbox_grpUMServer As System.Windows.Forms.GroupBox
-    Public WithEvents Protocol_cboBackStageServer As System.Windows.Forms.ComboBox
-    Friend WithEvents Buddy_GridVisible As System.Windows.Forms.DataGridView
-    Friend WithEvents Panel_Language As System.Windows.Forms.Panel
-    Friend WithEvents Panel_Update As System.Windows.Forms.Panel
-    Friend WithEvents PresenceInfo_Tab As System.Windows.Forms.TabControl
-    Friend WithEvents PresenceInfo_TabInfoBP As System.Windows.Forms.TabPage
-    Friend WithEvents PresenceInfo_TabInfoBS As System.Windows.Forms.TabPage
-    Friend WithEvents PresenceInfo_grpInfoBS As System.Windows.Forms.GroupBox
-    Friend WithEvents Update_lblUpToDate As System.Windows.Forms.Label
-    Friend WithEvents Update_lblImageUpToDate As System.Windows.Forms.Label
-    Friend WithEvents Panel_PowerDialer As System.Windows.Forms.Panel
-    Friend WithEvents Protocol_chkTAPIModem As System.Windows.Forms.CheckBox
-    Friend WithEvents Protocol_chkBSControl As System.Windows.Forms.CheckBox
-    Friend WithEvents Panel_IPPhone As System.Windows.Forms.Panel
-    Friend WithEvents IPPhone_cboPhonebook As System.Windows.Forms.ComboBox
-    Friend WithEvents PowerDialer_radTrunkAccess1 As System.Windows.Forms.RadioButton
-    Friend WithEvents Update_chkOn As System.Windows.Forms.CheckBox
-    Friend WithEvents Protocol_chkBackStageServer As System.Windows.Forms.CheckBox
-    Friend WithEvents Panel_Phonebook As System.Windows.Forms.Panel
-    Public WithEvents UMToolStrip As SolvoLio.clsToolStripEx
-
     ''' <summary>
     ''' Each step has its own Try so a failure cannot skip Close or Dispose. Dispose is called
     ''' explicitly because closing a form shown with ShowDialog does not dispose it.

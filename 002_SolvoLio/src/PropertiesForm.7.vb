@@ -8,7 +8,7 @@ Imports System.Drawing.Color
 Imports System.Environment
 Imports System.Resources
 
-Imports Interop.PortSIPCoreLibLib
+Imports PortSIPCoreLibLib
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Management

@@ -17,22 +17,17 @@ Partial Public Class PropertiesForm
 
     Dim HeaderProperties As New clsHeaderTemplate
     Dim HeaderLabel As New Label
-    Dim UMToolStrip As New clsToolStripEx
+    Public WithEvents UMToolStrip As New clsToolStripEx
     Dim UMTSI_Record As New System.Windows.Forms.ToolStripButton
     Dim UMTSI_Stop As New System.Windows.Forms.ToolStripButton
     Dim UMTSI_Play As New System.Windows.Forms.ToolStripButton
     Dim UMTSI_Save As New System.Windows.Forms.ToolStripButton
     Dim UMTSI_Clear As New System.Windows.Forms.ToolStripButton
-    Dim UMTSI_Record_Timer As New System.Windows.Forms.Timer
+    Public WithEvents UMTSI_Record_Timer As New System.Windows.Forms.Timer
     Dim TT_SIP_chkQualityAEC As New System.Windows.Forms.ToolTip
     Dim TT_SIP_chkQualityAGC As New System.Windows.Forms.ToolTip
     Dim TT_SIP_chkQualityCNG As New System.Windows.Forms.ToolTip
     Dim TT_SIP_chkQualityVAD As New System.Windows.Forms.ToolTip
-
-    Delegate Sub BSServerDetection_Delegate()
-    Delegate Sub UMServerDetection_Delegate()
-    Delegate Sub FillTSAPI_Delegate(ByVal strServer As String, ByVal lvItem As ListViewItem)
-    Delegate Sub FillDevice_Delegate(ByVal intAction As Integer, ByVal index As Integer, ByVal Key As String, ByVal ProviderInfo As String, ByVal SwitchInfo As String)
 
     Dim objBSServerDetection_Delegate As New BSServerDetection_Delegate(AddressOf BSServerDetection)
     Dim objUMServerDetection_Delegate As New UMServerDetection_Delegate(AddressOf UMServerDetection)

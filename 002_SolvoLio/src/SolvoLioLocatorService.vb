@@ -39,7 +39,7 @@ Public Class SolvoLioLocatorService
     ''' <summary>
     ''' One row of CC_TLD.TXT: name, top-level domain, country code with "+", national prefix.
     ''' </summary>
-    Private Class clsNumberPlan
+    Friend Class clsNumberPlan
         Public Name As String = ""
         Public TopLevelDomain As String = ""
         Public CountryCode As String = ""
@@ -533,10 +533,10 @@ Public Class SolvoLioLocatorService
 
                         ' Timer counts seconds since midnight; each provider gets up to 10
                         ' seconds, polled every 50 ms.
-                        tmrStart = Timer
+                        tmrStart = DateAndTime.Timer
                         Do While nav.DataReceived = False
                             Threading.Thread.Sleep(50)
-                            If Timer - tmrStart > 10 Then
+                            If DateAndTime.Timer - tmrStart > 10 Then
                                 ' Clearing nav makes the result "Empty" below, even if some
                                 ' contacts already arrived.
                                 nav = Nothing
@@ -875,7 +875,7 @@ Public Class SolvoLioLocatorService
 
     End Function
 
-    Private Function getCountryCodeFromDomain(ByVal Domain As String) As String
+    Friend Function getCountryCodeFromDomain(ByVal Domain As String) As String
 
         Try
             If garrListAreaCodeDomains.Count = 0 Then

@@ -214,7 +214,7 @@ Public Class TraceForm
 
     Private Sub cmdGarbageCollect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGarbageCollect.Click
         Try
-            Dim dblTime As Double = Timer
+            Dim dblTime As Double = DateAndTime.Timer
 
             log_add("SYSTEM", "Memory before Collecting: " & GC.GetTotalMemory(False))
 
@@ -223,7 +223,7 @@ Public Class TraceForm
 
             log_add("SYSTEM", "Memory after Collecting: " & GC.GetTotalMemory(False))
 
-            log_add("SYSTEM", "Collection lastet: " & CStr(Timer - dblTime) & " sec")
+            log_add("SYSTEM", "Collection lastet: " & CStr(DateAndTime.Timer - dblTime) & " sec")
         Catch ex As Exception
 
             log_add("SYSTEM", "Error while Collecting " & ex.Message)
@@ -270,10 +270,10 @@ Public Class TraceForm
                 Try
                     MainWindow.InitializeCommunications((MainForm.enumConnectCommand.DISCONNECT_FORCED))
 
-                    Dim dblTime As Double = Timer
+                    Dim dblTime As Double = DateAndTime.Timer
                     'sit it out
 
-                    Do While Timer - dblTime < 0.1
+                    Do While DateAndTime.Timer - dblTime < 0.1
                         Application.DoEvents()
                         Threading.Thread.Sleep(10)
                     Loop

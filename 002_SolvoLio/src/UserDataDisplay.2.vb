@@ -14,7 +14,6 @@ Partial Public Class UserDataDisplay
 
 #Region " Declarations "
 
-    Private WithEvents OL_EnableIconsTimer As System.Windows.Forms.Timer
     Public Event NameClicked As NameClickedEventHandler
 
 #End Region

@@ -25,7 +25,7 @@ Partial Public Class UserDataDisplay
             Dim oWC As WebClient = Nothing 'WebClient
 
             Dim boolGetFromDisk As Boolean = True
-            Dim oNumberPlan As clsNumberPlan = Nothing
+            Dim oNumberPlan As SolvoLioLocatorService.clsNumberPlan = Nothing
             Dim strFile As String
             Dim strFilePath As String
             Dim strURLPath As String
@@ -69,7 +69,7 @@ Partial Public Class UserDataDisplay
 
                 boolGetFromDisk = True
 
-                Dim o As clsNumberPlan
+                Dim o As SolvoLioLocatorService.clsNumberPlan
                 ' The first plan whose CountryCode prefixes the number wins, so the order of
                 ' garrListAreaCodeDomains decides the result when one code is a prefix of
                 ' another.
@@ -228,12 +228,21 @@ quits:
         DeflectionWindow = 2
         ProfileRoutingBase = 3
         ProfileRoutingTarget = 4
+        ' The names the phone book's Select/Close buttons use for the same callers.
+        MainWindow = Diversion
+        AlertWindow = DeflectionWindow
+        PropertiesProfile = ProfileRoutingBase
+        PropertiesFeature = ProfileRoutingTarget
     End Enum
 
     Public Enum enumExitBehaviour
         Cancel = 0
         CancelQuestion = 1
         Save = 2
+        ' The editor's names for the same three behaviours.
+        No_Save = Cancel
+        Ask_for_save = CancelQuestion
+        Force_save = Save
     End Enum
 
     Public Delegate Sub NameClickedEventHandler(ByVal PhoneData As AllPhoneBooks.strucPhonebookData)

@@ -24,7 +24,7 @@ Partial Public Class AllPhoneBooks
         Dim maxhighestnumber As Integer
         Dim highestnumber As Integer
 
-        searchtime = Timer
+        searchtime = DateAndTime.Timer
 
         ' The result is cleared before the input is checked, so a -1 return still leaves the
         ' caller's previous result empty.
@@ -371,7 +371,7 @@ Partial Public Class AllPhoneBooks
 
 
         Try
-            If SettingsBS.TraceTimes Then log_add("TIME", "  --->Book_Search lastet " & Timer - searchtime & " sec" & "   string = " & SearchFor & "   Hits = " & _Search)
+            If SettingsBS.TraceTimes Then log_add("TIME", "  --->Book_Search lastet " & DateAndTime.Timer - searchtime & " sec" & "   string = " & SearchFor & "   Hits = " & _Search)
         Catch ex2 As Exception
             Try
                 log_add("TSAPI", " --->Exception in Books._Search timer measurement " & ex2.Message & " " & ex2.StackTrace)
@@ -394,7 +394,7 @@ Partial Public Class AllPhoneBooks
         Dim PhoneData As strucPhonebookData
         Dim datarow As DataGridViewRow
 
-        searchtime = Timer
+        searchtime = DateAndTime.Timer
         Try
 
             If ResultPhonebook Is Nothing Then ResultPhonebook = New strucPhonebook
@@ -472,7 +472,7 @@ Partial Public Class AllPhoneBooks
         FillDataGrid(ResultPhonebook)
 
         Try
-            If SettingsBS.TraceTimes Then log_add("TIME", "  --->Book_SearchDevice lastet " & Timer - searchtime & " sec" & "   Device = " & strDevice & "/" & strServer)
+            If SettingsBS.TraceTimes Then log_add("TIME", "  --->Book_SearchDevice lastet " & DateAndTime.Timer - searchtime & " sec" & "   Device = " & strDevice & "/" & strServer)
         Catch ex2 As Exception
             Try
                 log_add("TSAPI", " --->Exception in Books._SearchDevice timer measurement " & ex2.Message & " " & ex2.StackTrace)

@@ -113,11 +113,6 @@ Partial Public Class clsTSAPI
 
 #Region "Tapisrv - SQL variables"
     'Array which will contain the Phonebook-Data
-    Structure strucBMSPhonebook
-        Dim strName As String 'Name
-        Dim strPhone As String 'Number
-    End Structure
-
     Dim arrListPhonebook As New ArrayList 'Array which will contain the Phonebook-Data
 
     ''' <summary>
@@ -215,7 +210,7 @@ Partial Public Class clsTSAPI
             strSQL = "SELECT * FROM atag"
         End If
         log_add("FILE", "SQL-Info: " & strSQL)
-        If myConnection.State = ConnectionState.Open Then
+        If myConnection.State = Data.ConnectionState.Open Then
             'Get the data
             myCommand = New SqlCommand(strSQL, myConnection)
             If matchesfound = True Then myCommand.Parameters.AddWithValue("@ex_id", exname_id)
@@ -243,7 +238,7 @@ Partial Public Class clsTSAPI
                     Try
                         log_add("FILE", "SQL-Error: " & ex2.Message)
                         myCommand.Dispose()
-                        If myConnection.State <> ConnectionState.Closed Then
+                        If myConnection.State <> Data.ConnectionState.Closed Then
                             myConnection.Close()
                         End If
                         myConnection.Dispose()
@@ -287,7 +282,7 @@ Partial Public Class clsTSAPI
             Finally
                 If MyReader2.IsClosed <> True Then MyReader2.Close()  'Close reader
                 myCommand.Dispose()          'Release command
-                If myConnection.State <> ConnectionState.Closed Then
+                If myConnection.State <> Data.ConnectionState.Closed Then
                     myConnection.Close()  'Release connection
                 End If
                 myConnection.Dispose() 'Release connection-object

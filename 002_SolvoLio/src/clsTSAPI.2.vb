@@ -1,18 +1,5 @@
 Partial Public Class clsTSAPI
 
-    ''' <summary>
-    ''' MAKECALLCONFEVENT (24) and P_LIC_GET_REQ (13) are also used as null-padding counts in
-    ''' UM_SessionStreaming.
-    ''' </summary>
-    Public Const MAKECALLCONFEVENT As Integer = &H18S
-    ''' <summary>
-    ''' FORWARDINGCONFEVENT (32) also sizes the private data header, and in getMessProperty it is
-    ''' the &amp;H20 HEARD bit.
-    ''' </summary>
-    Public Const FORWARDINGCONFEVENT As Integer = &H20S
-    Public Const QUEUEDEVENT As Integer = &H40S
-    Public Const P_LIC_GET_REQ As Integer = &HDS
-
     'this sub ensures all call on the device not being the reference call itself are on hold
     Sub SetAllSpeechToHold(ByVal oDevice As clsStrucDevice, ByVal CurComm As AllCommunications.clsCommunication)
         Dim iRet As Integer
@@ -41,8 +28,8 @@ Partial Public Class clsTSAPI
                 ' Timer counts seconds, so this spins about one second on the calling thread to
                 ' give hold confirmations time to arrive. It runs only when at least one hold was
                 ' sent.
-                WaitTime = Timer
-                Do While Timer - WaitTime < 1
+                WaitTime = DateAndTime.Timer
+                Do While DateAndTime.Timer - WaitTime < 1
                 Loop
             End If
 
@@ -376,7 +363,7 @@ Partial Public Class clsTSAPI
             ' Queuing errors are swallowed here so the analysis below still runs.
             Try
                 If protocolvar = enumProtocol.TSAPI_H323 And CurComm.CallData.MessageType = ("EVSTATUPD") Then
-                    CurComm.CallData.TAPI_CorrelationTime = Timer
+                    CurComm.CallData.TAPI_CorrelationTime = DateAndTime.Timer
                     Comm_TSAPI_Correlation.Add(CurComm)
                 End If
             Catch
@@ -384,7 +371,7 @@ Partial Public Class clsTSAPI
             ' This condition is always False, so every message goes to CallDataAnalyse2, including
             ' one just queued above.
             If False And protocolvar = enumProtocol.TSAPI_H323 And CurComm.CallData.MessageType = ("EVSTATUPD") Then
-                CurComm.CallData.TAPI_CorrelationTime = Timer
+                CurComm.CallData.TAPI_CorrelationTime = DateAndTime.Timer
                 Comm_TSAPI_Correlation.Add(CurComm)
             Else
                 CallDataAnalyse2(dwHandle, CurComm, oDevice)

@@ -7,24 +7,6 @@ Imports SolvoLio.clsGeneral
 Partial Public Class clsTSAPI
 
 
-    'Unsolicited Events
-    Public Const DIVERTEDEVENT As Integer = 58
-    Public Const FORWARDINGCONFEVENT As Integer = 32
-    Public Const CSTA_SET_FWD_CONF As Integer = 48
-    Public Const AGENTSTATECONFEVENT As Integer = 34
-    Public Const DONOTDISTURBCONFEVENT As Integer = 30
-    Public Const CLEARCONNECTIONCONFEVENT As Integer = 10
-    Public Const DELIVEREDEVENT As Integer = 57
-
-    'DEV LIC
-    Public Const ESTABLISHEDEVENT As Integer = 59
-    Public Const CONNECTIONCLEAREDEVENT As Integer = 56
-    Public Const ORIGINATEDEVENT As Integer = 63
-    Public Const HELDEVENT As Integer = 61
-    Public Const FAILEDEVENT As Integer = 60
-    Public Const CONFERENCEEVENT As Integer = 55
-    Public Const NETWORKREACHEDEVENT As Integer = 62
-
     'License Messages
 
     Public Function UM_Messagedelete(ByVal strVMreference As String, Optional ByVal sendernumber As String = "") As Integer

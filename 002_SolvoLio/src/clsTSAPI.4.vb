@@ -1,8 +1,5 @@
 Partial Public Class clsTSAPI
 
-    Public Const CLEARCONNECTIONCONFEVENT As Integer = 10
-    Public Const ID As Short = 0
-
     Private Sub journal(ByVal strStatusID As String, ByVal strStatustext As String, ByVal incomoutgoin As Integer, ByVal CurComm As AllCommunications.clsCommunication, oDevice As clsStrucDevice)
         Dim oCallData As AllCommunications.clsCallData = CurComm.CallData
         Dim Anzahl As Integer

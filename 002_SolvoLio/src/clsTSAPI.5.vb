@@ -3,10 +3,6 @@ Option Explicit On
 
 Partial Public Class clsTSAPI
 
-    Public Const FORWARDINGCONFEVENT As Integer = 32
-
-    Public Const ID As Int16 = 0
-
     Private Sub Journal_UM(ByVal NewJournalData As clsJournalData, Optional ByVal NewJournalTag As clsJournalTag = Nothing)
 
         Dim Journaltag2 As clsJournalTag

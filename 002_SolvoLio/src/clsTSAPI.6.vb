@@ -3,10 +3,6 @@ Imports System.DirectoryServices
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Partial Public Class clsTSAPI
-    Public Const CLEARCONNECTIONCONFEVENT = 10
-
-    Public Const ID As Short = 0
-
 
 
     Public Sub monitor_retrial(ByVal strDevice As String)

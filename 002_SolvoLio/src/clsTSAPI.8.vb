@@ -185,11 +185,11 @@ Partial Public Class clsTSAPI
                 If protocolvar = enumProtocol.TSAPI_H323 Then
 
                     Phone_Command("DIAL", Nothing, c1.Device, "", Nothing)
-                    endT = Timer()
+                    endT = DateAndTime.Timer()
                     ' Polls for up to 6 s in 100 ms steps and stops early once
                     ' pickuppossibleextension equals this device. A timeout does not stop the
                     ' pickup.
-                    While (Timer() - endT <= 6)
+                    While (DateAndTime.Timer() - endT <= 6)
                         clsGeneral.WaitEvents(100)
                         If pickuppossibleextension = SettingsBS.devicevar Then Exit While
                     End While
@@ -238,12 +238,12 @@ Partial Public Class clsTSAPI
                     ret = cstaDeflectCall(dwACSHandle, InvokeID, getConnID(c1), gDevice.Device, Nothing)
                     add_ID(ret, gDevice.Device, "cstaDeflectCall", "")
                     a1 = Nothing
-                    endT = Timer()
+                    endT = DateAndTime.Timer()
                     donotring = True
                     Try
                         ' Waits up to 6 s in 300 ms steps for the deflected call to start alerting
                         ' here. On timeout a1 stays Nothing.
-                        While (Timer() - endT <= 6)
+                        While (DateAndTime.Timer() - endT <= 6)
                             clsGeneral.WaitEvents(300)
                             a1 = Communications.GetAlertingCommunication()
                             If a1 Is Nothing = False Then
@@ -321,10 +321,10 @@ Partial Public Class clsTSAPI
                             ret = cstaEscapeService(CInt(ACShandle), InvokeID, buffer)
                             add_ID(ret, gDevice.Device, "cstaEscapeService-send DTMF", "")
                             ' Change to be able to enter DTMF digits faster
-                            endT = Timer()
+                            endT = DateAndTime.Timer()
                             ' Each MDE chunk is followed by a 1.2 s pause. Messages are still
                             ' pumped during the pause, so the window stays responsive.
-                            While (Timer() - endT <= 1.2)
+                            While (DateAndTime.Timer() - endT <= 1.2)
                                 System.Threading.Thread.Sleep(100)
                                 System.Windows.Forms.Application.DoEvents()
                             End While

@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 Partial Public Class clsTSAPI
-    Public Const FORWARDINGCONFEVENT As Integer = 32
-    Public Const CLEARCONNECTIONCONFEVENT As Integer = 10
-
     Public Sub MakeCall(strDevice As String, strTarget As String)
         ' ===============================================================================================
         ' Call the TSAPI Dll
@@ -405,10 +402,10 @@ Partial Public Class clsTSAPI
     Sub WaitForResponse(mywaitInvokeID As Long, Optional waitSeconds As Integer = 5)
         waitInvokeIDOK = False
         waitInvokeID = mywaitInvokeID
-        Dim initMessage As Double = Timer
+        Dim initMessage As Double = DateAndTime.Timer
         log_add("TSAPI", ServerName & " WaitForResponse started for " & waitInvokeID & "(waitInvokeIDOK=" & waitInvokeIDOK & ")")
         Do While waitInvokeIDOK = False
-            If (Timer - initMessage) > waitSeconds Then
+            If (DateAndTime.Timer - initMessage) > waitSeconds Then
                 ' A timeout is signalled only through ResponseErr.UniversialFailure, because
                 ' waitInvokeIDOK is set back to True on exit.
                 ResponseErr.UniversialFailure = 999999
@@ -422,7 +419,7 @@ Partial Public Class clsTSAPI
         If waitInvokeIDOK = False Then
             log_add("TSAPI", ServerName & " WaitforResponse time exceeded " & waitSeconds)
         Else
-            log_add("TSAPI", ServerName & " WaitForResponse ended OK,  receivedID=" & waitInvokeID & "(waitInvokeIDOK=" & waitInvokeIDOK & " after " & Timer - initMessage & " sec )")
+            log_add("TSAPI", ServerName & " WaitForResponse ended OK,  receivedID=" & waitInvokeID & "(waitInvokeIDOK=" & waitInvokeIDOK & " after " & DateAndTime.Timer - initMessage & " sec )")
         End If
         waitInvokeIDOK = True   'avoid being stuck in sync point
     End Sub
@@ -471,7 +468,7 @@ Partial Public Class clsTSAPI
                     log_add("TSAPI", ServerName & " acsGetEventPoll ret=-7  buffer too small")
                 Case Else
                     Try
-                        processinglast = Timer
+                        processinglast = DateAndTime.Timer
                         eventbuf = RTrim(str)
                         receiveprivate = strprivate
                         ' RTrim strips only spaces, so the NUL padding of str survives. A buffer
@@ -507,7 +504,7 @@ Partial Public Class clsTSAPI
 
                     ' 16.11.09 measurement of trace to line 510 lasting only 20msec but with pbx lasting 350msec
                     Try
-                        If SettingsBS.TraceTimes = True Then log_add("TSAPI", ServerName & "  --->BufferAnalyse lasted " & Timer - processinglast & " sec")
+                        If SettingsBS.TraceTimes = True Then log_add("TSAPI", ServerName & "  --->BufferAnalyse lasted " & DateAndTime.Timer - processinglast & " sec")
                     Catch ex As Exception
                         Try : log_add("TSAPI", ServerName & "  --->Exception in getbufferFromDLL timer measurement " & ex.Message & " " & ex.StackTrace) : Catch : End Try
                     End Try

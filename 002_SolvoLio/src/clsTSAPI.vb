@@ -151,6 +151,10 @@ Partial Public Class clsTSAPI
     Public Const CSTA_UNIVERSALFAILURE As Integer = 53
 
     '   Service Event Return codes
+    ''' <summary>
+    ''' MAKECALLCONFEVENT (24) and P_LIC_GET_REQ (13) are also used as null-padding counts in
+    ''' UM_SessionStreaming.
+    ''' </summary>
     Public Const MAKECALLCONFEVENT As Integer = 24
     Public Const CONSULTATIONCALLCONFEVENT As Integer = 14
     Public Const MONITORCONFEVENT As Integer = 114
@@ -167,6 +171,10 @@ Partial Public Class clsTSAPI
     Public Const MESSAGEWAITING As Integer = &H45 + add32
 
     Public Const DIVERTEDEVENT As Integer = &H38 + add32
+    ''' <summary>
+    ''' FORWARDINGCONFEVENT (32) also sizes the private data header, and in getMessProperty it is
+    ''' the &amp;H20 HEARD bit.
+    ''' </summary>
     Public Const FORWARDINGCONFEVENT As Integer = &H1E + add32
     Public Const CSTA_SET_FWD_CONF As Integer = &H2E + add32
     Public Const AGENTSTATECONFEVENT As Integer = &H20 + add32

@@ -8,6 +8,23 @@ Public Class clsWebServer
     Dim serverThread As System.Threading.Thread
 
     ''' <summary>
+    ''' Listens on SettingsBS.WebServerPort; HTTPSession.ProcessThread serves the connections on a
+    ''' background thread until Kill.
+    ''' </summary>
+    Public Sub Main()
+        Try
+            tcpListener = New TcpListener(Net.IPAddress.Any, SettingsBS.WebServerPort)
+            tcpListener.Start()
+            httpSession = New HTTPSession(tcpListener)
+            serverThread = New Thread(AddressOf httpSession.ProcessThread)
+            serverThread.IsBackground = True
+            serverThread.Start()
+        Catch ex As Exception
+            log_add("WebServer", "Exception in clsWebServer.Main: " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Each step has its own Try so that a missing thread or listener does not stop the rest.
     ''' Stopping the listener makes a pending AcceptSocket throw.
     ''' </summary>

@@ -3,7 +3,7 @@ Option Infer Off
 Imports System.Collections.Generic
 Imports System.Threading
 Imports System.Threading.Thread
-Imports interop.TAPI3Lib
+Imports TAPI3Lib
 Imports System.Data
 Imports System.Data.SqlTypes
 Imports System.Data.SqlClient

@@ -920,7 +920,7 @@ Public Module modProfile
         ' Unknown devices and BLF devices have no profiles to check.
         If oDevice Is Nothing Then Exit Sub
         If oDevice.isBLF Then Exit Sub 'no profile for blf objects
-        Dim col As Collection = oDevice.colProfiles()
+        Dim col As Collection = oDevice.colProfiles
         Try
             zn = col.Count
             For i = 1 To zn
