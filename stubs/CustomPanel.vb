@@ -336,17 +336,23 @@ Namespace CustomPanelControl
                 Dim textFont As Font = Font
                 If _textAlignment = enumAlignment.Fit Then
                     Do While textFont.Size > 6 AndAlso TextRenderer.MeasureText(_text, textFont).Width > tr.Width
-                        textFont = New Font(Font.FontFamily, textFont.Size - 0.5F, Font.Style)
+                        Dim smaller As New Font(Font.FontFamily, textFont.Size - 0.5F, Font.Style)
+                        If textFont IsNot Font Then textFont.Dispose()
+                        textFont = smaller
                     Loop
                 End If
                 TextRenderer.DrawText(g, _text, textFont, tr, ForeColor, flags)
+                If textFont IsNot Font Then textFont.Dispose()
             End If
 
             If _barHeight > 0 Then
                 Dim h As Integer = Math.Min(_barHeight * 4, Height)
-                Using b As New SolidBrush(Color.FromArgb(160, ForeColor))
+                Dim state As GraphicsState = g.Save()
+                Using b As New SolidBrush(Color.FromArgb(160, ForeColor)), clip As GraphicsPath = Outline(New Rectangle(0, 0, Width - 1, Height - 1))
+                    g.SetClip(clip, CombineMode.Intersect)
                     g.FillRectangle(b, 0, Height - h, Width, h)
                 End Using
+                g.Restore(state)
             End If
 
             If _borderStyle <> BorderStyle.None AndAlso _borderWidth > 0 Then

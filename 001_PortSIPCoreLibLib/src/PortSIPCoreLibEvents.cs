@@ -386,6 +386,8 @@ namespace PortSIPCoreLibLib
 
     internal sealed partial class _DPortSIPCoreLibEvents_EventProvider
     {
+        // In C# a public add_X/remove_X method pair does not itself implement an interface event,
+        // so each event of _DPortSIPCoreLibEvents_Event is implemented here by forwarding to them.
         event _DPortSIPCoreLibEvents_receivedOptionsEventHandler _DPortSIPCoreLibEvents_Event.receivedOptions
         {
             add { this.add_receivedOptions(value); }

@@ -175,6 +175,8 @@ Partial Public Class MainForm
 	Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim intVar As Integer
 		intVar = intVar
+		' The rest of the start-up (Initiate_MainForm) runs once the window is up.
+		StartupForm_timer.Start()
 	End Sub
 
 	#End Region
@@ -405,12 +407,19 @@ Partial Public Class MainForm
 	''' </summary>
 	Public Sub Initiate_MainForm()
 		BuddyWindow.DoNotResizeCells = False
+		log_add("INTERN", "Start-up: load_MainWindow")
 		load_MainWindow()
+		log_add("INTERN", "Start-up: clsGeneral.OS_Version")
 		clsGeneral.OS_Version()
+		log_add("INTERN", "Start-up: Start_ReadFemaleNames")
 		Start_ReadFemaleNames()
+		log_add("INTERN", "Start-up: Start_VideoMirror")
 		Start_VideoMirror()
+		log_add("INTERN", "Start-up: Journal_Filter_SetSelection")
 		Journal_Filter_SetSelection()
+		log_add("INTERN", "Start-up: read_journal")
 		read_journal()
+		log_add("INTERN", "Start-up: Start_JournalServerRequest")
 		Start_JournalServerRequest()
 
 		Try
@@ -426,26 +435,42 @@ Partial Public Class MainForm
 		gBuddy.PhonebookData.Number = SettingsBS.devicevar
 		gBuddy.PhonebookData.Server = SettingsBS.servernamevar.ToUpper()
 
+		log_add("INTERN", "Start-up: Journal_ColumnOrderApply")
 		Journal_ColumnOrderApply()
+		log_add("INTERN", "Start-up: Start_LoadAllPhonebooks")
 		Start_LoadAllPhonebooks()
 		If Books.isBookTypeAvailable(AllPhoneBooks.enumDataSource.BSServerCentral) Then Start_PhonebookServerRequest_Central()
 		If Books.isBookTypeAvailable(AllPhoneBooks.enumDataSource.BSServerBMS) Then Start_PhonebookServerRequest_Intern()
+		log_add("INTERN", "Start-up: Start_Hotkeys")
 		Start_Hotkeys()
+		log_add("INTERN", "Start-up: Start_DDE")
 		Start_DDE()
+		log_add("INTERN", "Start-up: Color_Set")
 		Color_Set(SettingsBS.intColorType, SettingsBS.strBackgroundImageFile, SettingsBS.intLayout, SettingsBS.strApplyColorImage)
+		log_add("INTERN", "Start-up: Start_BuddyLoadIconsAndColors")
 		Start_BuddyLoadIconsAndColors()
+		log_add("INTERN", "Start-up: Initiate_BuddyField")
 		Initiate_BuddyField()
+		log_add("INTERN", "Start-up: Initiate_BuddyListDataFromPhonebook")
 		Initiate_BuddyListDataFromPhonebook()
+		log_add("INTERN", "Start-up: Buddy_SetIconsAndPictureVisibilityAll")
 		Buddy_SetIconsAndPictureVisibilityAll()
+		log_add("INTERN", "Start-up: Start_GUISplitterbars")
 		Start_GUISplitterbars()
+		log_add("INTERN", "Start-up: Start_GUIGetSizeAndPositionOfWindows")
 		Start_GUIGetSizeAndPositionOfWindows()
 		DonNotExecutePainEvent = False
+		log_add("INTERN", "Start-up: Start_OutlookCalendarTimer")
 		Start_OutlookCalendarTimer()
+		log_add("INTERN", "Start-up: Start_OtherParameters")
 		Start_OtherParameters()
+		log_add("INTERN", "Start-up: Start_EnterDeviceAndComputer")
 		Start_EnterDeviceAndComputer()
+		log_add("INTERN", "Start-up: Start_Jabra")
 		Start_Jabra()
 		BuddyWindow.DoNotResizeCells = False
 		ToolStripContainerM1.Visible = False
+		log_add("INTERN", "Start-up: Select_MainPanel(COMMUNICATION)")
 		Select_MainPanel("COMMUNICATION")
 
 		Try
@@ -474,6 +499,7 @@ Partial Public Class MainForm
 		End Try
 
 		gStartupInProgress = False
+		log_add("INTERN", "Start-up: Initiate_MainForm done")
 	End Sub
 
 #End Region

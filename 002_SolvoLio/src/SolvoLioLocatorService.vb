@@ -58,7 +58,7 @@ Public Class SolvoLioLocatorService
     End Class
 
 
-    Private Enum enumAddressType
+    Friend Enum enumAddressType
         Undefined = 0
         Phonenumber = 1
         IPAddress = 2
@@ -116,7 +116,7 @@ Public Class SolvoLioLocatorService
     Private appPath As String = AppDomain.CurrentDomain.BaseDirectory
     Private gDataReceived As New clsDataReceived
 
-    Private garrListAreaCodeDomains As New ArrayList
+    Friend garrListAreaCodeDomains As New ArrayList
     ''' <summary>
     ''' One list per enumCountry value; 101 slots leave room beyond the 13 values used.
     ''' </summary>
@@ -641,7 +641,7 @@ Public Class SolvoLioLocatorService
 
 
 
-    Private Function getAddresstype(ByVal address As String) As enumAddressType
+    Friend Shared Function getAddresstype(ByVal address As String) As enumAddressType
 
 
         Dim letters As Integer = 0
@@ -752,7 +752,7 @@ Public Class SolvoLioLocatorService
     End Function
 
 
-    Private Sub read_CountryCodesAndTopLevelDomains()
+    Friend Sub read_CountryCodesAndTopLevelDomains()
 
         Dim myReader As StreamReader
         Dim pstrFilePath As String

@@ -23,7 +23,7 @@ Module modApplication
     Public appPathDataBS80 As String = ""
     Public ApplicationName As String = "SolvoLio"
     Public MyVendor As String = "SolvoLio"
-    Public Brand As Integer
+    Public Brand As enumBrand
     Public MyIcon As System.Drawing.Icon
     Public WinDir As String = Environment.GetEnvironmentVariable("windir")
     Public LicensedCompany As String = ""
@@ -38,12 +38,6 @@ Module modApplication
     Public gstrAllFemaleNames As String = ""
     Public PasswordStatus As Integer
 
-    ''' <summary>Values of SettingsBS.ExitModevar (order of the Phone_cboClose items).</summary>
-    Public Enum ExitModeValue
-        EXIT_ALWAYS = 0
-        ASK_ALWAYS = 1
-        BACKGROUND = 2
-    End Enum
 
 #End Region
 
@@ -129,6 +123,8 @@ Module modApplication
     Public PhonebookConsistencyWindow As PhonebookConsistencyForm
     Public PopupAlertingCallWindow As PopupAlertingCallForm
     Public gMediaPlayProcess As System.Diagnostics.Process
+    ''' <summary>DDE helper object (BackStage_DDEHelper.clsDDEHelperClass), created by Start_DDE.</summary>
+    Public oDDEHelper As Object
 
 #End Region
 
@@ -395,13 +391,42 @@ Module modApplication
 
     Private gLocator As SolvoLioLocatorService
 
+    ''' <summary>The one SolvoLioLocatorService that holds the country list (CC_TLD.TXT) for the program.</summary>
+    Private Function Locator() As SolvoLioLocatorService
+        If gLocator Is Nothing Then gLocator = New SolvoLioLocatorService
+        Return gLocator
+    End Function
+
+    ''' <summary>Country list of CC_TLD.TXT (SolvoLioLocatorService.clsNumberPlan items).</summary>
+    Public ReadOnly Property garrListAreaCodeDomains() As ArrayList
+        Get
+            Return Locator().garrListAreaCodeDomains
+        End Get
+    End Property
+
+    ''' <summary>Loads the country list of CC_TLD.TXT (once).</summary>
+    Public Sub read_CountryCodesAndTopLevelDomains()
+        Locator().read_CountryCodesAndTopLevelDomains()
+    End Sub
+
+    ''' <summary>Fills a combo with the countries of CC_TLD.TXT as "Name +code" (e.g. "Germany +49").</summary>
+    Public Sub FillCountryCode(ByVal cbo As ComboBox)
+        Try
+            read_CountryCodesAndTopLevelDomains()
+            cbo.Items.Clear()
+            For Each NumberPlan As SolvoLioLocatorService.clsNumberPlan In garrListAreaCodeDomains
+                cbo.Items.Add(NumberPlan.Name & " " & NumberPlan.CountryCode)
+            Next
+        Catch
+        End Try
+    End Sub
+
     ''' <summary>Country code (CC_TLD.TXT, SolvoLioLocatorService) of the top-level domain of a URL.</summary>
     Public Function getCountryCodeFromDomain(ByVal strURL As String) As String
         Dim strHost As String
         Try
             strHost = New Uri(strURL).Host
-            If gLocator Is Nothing Then gLocator = New SolvoLioLocatorService
-            Return gLocator.getCountryCodeFromDomain(strHost.Substring(strHost.LastIndexOf(".") + 1).ToUpper)
+            Return Locator().getCountryCodeFromDomain(strHost.Substring(strHost.LastIndexOf(".") + 1).ToUpper)
         Catch
         End Try
         Return ""
@@ -414,8 +439,7 @@ Module modApplication
     Public Function GetContactMain(ByVal strNumber As String, ByVal strCountryCode As String) As ArrayList
         Dim arrContacts As New ArrayList
         Try
-            If gLocator Is Nothing Then gLocator = New SolvoLioLocatorService
-            For Each strLine As String In gLocator.GetContact(strNumber, 1, strCountryCode, Nothing).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            For Each strLine As String In Locator().GetContact(strNumber, 1, strCountryCode, Nothing).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                 Dim arrFields() As String = strLine.Split(","c)
                 If arrFields.Length >= 5 Then
                     Dim Contact As New clsNavigate.clsContact
@@ -860,6 +884,217 @@ Module modApplication
         Next
         Return -1
     End Function
+
+    ''' <summary>Records a failed TSAPI stream (server, last ACS handle) in colTSAPIRetrialTable, so the next
+    ''' OpenStream of that server can abort the old stream first.</summary>
+    Public Sub TSAPI_retrial(ByVal strServer As String, ByVal intHandle As Integer)
+        Dim objEntry As clsTSAPIRetrialTable = Nothing
+        Try
+            For Each objItem As clsTSAPIRetrialTable In colTSAPIRetrialTable
+                If UCase(objItem.strComputer) = UCase(strServer) Then objEntry = objItem
+            Next
+            If objEntry Is Nothing Then
+                objEntry = New clsTSAPIRetrialTable
+                objEntry.strComputer = strServer
+                colTSAPIRetrialTable.Add(objEntry)
+            End If
+            objEntry.intLastACDHandle = intHandle
+            objEntry.intTSAPIRetrialCounter += 1
+            objEntry.dblLastTSAPIRetrialTime = DateAndTime.Timer
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>Device field of MDE private data: the device padded with Chr(0) to 12 characters.</summary>
+    Public Function makeMDEDeviceID(ByVal strDevice As String) As String
+        strDevice = Trim(strDevice)
+        If strDevice.Length >= 12 Then Return strDevice.Substring(0, 12)
+        Return strDevice & New String(vbNullChar, 12 - strDevice.Length)
+    End Function
+
+#End Region
+
+#Region "Call buttons"
+
+    ''' <summary>Enable state of the call buttons, computed by ButtonEnabledCheck and shown by ButtonEnabledWrite.</summary>
+    Private Class clsButtonEnabled
+        Public Up As Boolean
+        Public Down As Boolean
+        Public Hold As Boolean
+        Public Transfer As Boolean
+        Public Conference As Boolean
+        Public Deflect As Boolean
+        Public DTMF As Boolean
+        Public Pickup As Boolean
+        Public Callback As Boolean
+        Public Campon As Boolean
+        Public Intrusion As Boolean
+        Public Recording As Boolean
+    End Class
+    Private gButtonEnabled As New clsButtonEnabled
+
+    ''' <summary>
+    ''' Works out which call buttons fit the state of a communication: none or a new one: dial and
+    ''' pickup; alerting: answer, clear, deflect; ringback: clear, callback, camp-on, intrusion;
+    ''' connected: dial (consultation), clear, hold, DTMF, recording, and transfer/conference when
+    ''' another call is held; held: dial, clear, retrieve.
+    ''' </summary>
+    Public Sub ButtonEnabledCheck(ByVal Comm As AllCommunications.clsCommunication)
+        Dim b As New clsButtonEnabled
+        Dim boolOtherHeld As Boolean = False
+        Try
+            b.Up = True
+            b.Pickup = True
+            If Not Comm Is Nothing AndAlso Not Comm.CallData Is Nothing Then
+                Try
+                    For Each c As AllCommunications.clsCommunication In Communications.colCommunications
+                        If Not c Is Comm AndAlso c.CallData.ConnectionState = AllCommunications.enumConnectionState.Hold Then boolOtherHeld = True
+                    Next
+                Catch
+                End Try
+                Select Case Comm.CallData.ConnectionState
+                    Case AllCommunications.enumConnectionState.Alerting
+                        b.Down = True
+                        b.Deflect = True
+                        b.Pickup = False
+                    Case AllCommunications.enumConnectionState.RingBack, AllCommunications.enumConnectionState.Initiate
+                        b.Up = False
+                        b.Pickup = False
+                        b.Down = True
+                        b.Callback = True
+                        b.Campon = True
+                        b.Intrusion = True
+                    Case AllCommunications.enumConnectionState.Connected
+                        b.Pickup = False
+                        b.Down = True
+                        b.Hold = True
+                        b.DTMF = True
+                        b.Recording = True
+                        b.Transfer = boolOtherHeld
+                        b.Conference = boolOtherHeld
+                    Case AllCommunications.enumConnectionState.Hold
+                        b.Pickup = False
+                        b.Down = True
+                        b.Hold = True
+                End Select
+            End If
+        Catch
+        End Try
+        gButtonEnabled = b
+    End Sub
+
+    ''' <summary>Shows the state of ButtonEnabledCheck on the tool-strip buttons and the call menu items.</summary>
+    Public Sub ButtonEnabledWrite(ByVal Comm As AllCommunications.clsCommunication)
+        Dim b As clsButtonEnabled = gButtonEnabled
+        Try
+            With MainWindow
+                .PhoneControlToolStrip_Up.Enabled = b.Up : .Comm_Strip1Up.Enabled = b.Up
+                .PhoneControlToolStrip_Down.Enabled = b.Down : .Comm_Strip1Down.Enabled = b.Down
+                .PhoneControlToolStrip_Hold.Enabled = b.Hold : .Comm_Strip1Hold.Enabled = b.Hold
+                .PhoneControlToolStrip_Transfer.Enabled = b.Transfer : .Comm_Strip1Transfer.Enabled = b.Transfer
+                .PhoneControlToolStrip_Conference.Enabled = b.Conference : .Comm_Strip1Conference.Enabled = b.Conference
+                .PhoneControlToolStrip_Deflect.Enabled = b.Deflect : .Comm_Strip1Deflect.Enabled = b.Deflect
+                .PhoneControlToolStrip_DTMF.Enabled = b.DTMF : .Comm_Strip1DTMF.Enabled = b.DTMF
+                .PhoneControlToolStrip_Pickup.Enabled = b.Pickup : .Comm_Strip1Pickup.Enabled = b.Pickup
+                .PhoneControlToolStrip_Callback.Enabled = b.Callback : .Comm_Strip1Callback.Enabled = b.Callback
+                .PhoneControlToolStrip_Campon.Enabled = b.Campon : .Comm_Strip1Campon.Enabled = b.Campon
+                .PhoneControlToolStrip_Intrusion.Enabled = b.Intrusion : .Comm_Strip1Intrusion.Enabled = b.Intrusion
+                .PhoneControlToolStrip_Recording.Enabled = b.Recording : .Comm_Strip1Recording.Enabled = b.Recording
+            End With
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>ACD buttons (Ready, Clerical, Pause): shown with View_ACDVisible, usable while the device is logged on.</summary>
+    Public Sub ButtonEnabledCheckACD(ByVal Device As clsStrucDevice)
+        Dim boolLoggedOn As Boolean
+        Try
+            boolLoggedOn = Device.ACDData.State <> AllCommunications.enumACDState.Undefined And Device.ACDData.State <> AllCommunications.enumACDState.LoggedOff
+            With MainWindow
+                .PhoneControlToolStrip_Ready.Visible = SettingsBS.ACDvisiblevar
+                .PhoneControlToolStrip_Clerical.Visible = SettingsBS.ACDvisiblevar
+                .PhoneControlToolStrip_Pause.Visible = SettingsBS.ACDvisiblevar
+                .PhoneControlToolStrip_Ready.Enabled = boolLoggedOn
+                .PhoneControlToolStrip_Clerical.Enabled = boolLoggedOn
+                .PhoneControlToolStrip_Pause.Enabled = boolLoggedOn
+            End With
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Applies what depends on the PBX and the view settings: the entries of the new-communication
+    ''' combo (PhoneNewComboSelections) and the ACD buttons (not on a BCM/TAPI-modem PBX).
+    ''' </summary>
+    Public Sub SetPBXspecificParameters(ByVal strPBX As String)
+        Try
+            With MainWindow
+                Dim strText As String = .PhoneNewCombo.Text
+                .PhoneNewCombo.Items.Clear()
+                .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(0), GUIEnumNewCommunicationSelection.newPhone))
+                .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(1), GUIEnumNewCommunicationSelection.newBusinessPhone))
+                .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(2), GUIEnumNewCommunicationSelection.newSMS))
+                .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(3), GUIEnumNewCommunicationSelection.newFax))
+                If strText.Length > 0 Then .PhoneNewCombo.Text = strText
+                .PhoneControlToolStrip_Ready.Visible = SettingsBS.ACDvisiblevar And UCase(strPBX) <> "BCM"
+                .PhoneControlToolStrip_Clerical.Visible = .PhoneControlToolStrip_Ready.Visible
+                .PhoneControlToolStrip_Pause.Visible = .PhoneControlToolStrip_Ready.Visible
+            End With
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>The tool-strip call buttons get the texts of their call menu items as tool tips.</summary>
+    Public Sub ToolTipForMainFunctionButtons()
+        Try
+            With MainWindow
+                .PhoneControlToolStrip_Up.ToolTipText = .Comm_Strip1Up.Text.Replace("&", "")
+                .PhoneControlToolStrip_Down.ToolTipText = .Comm_Strip1Down.Text.Replace("&", "")
+                .PhoneControlToolStrip_Hold.ToolTipText = .Comm_Strip1Hold.Text.Replace("&", "")
+                .PhoneControlToolStrip_Transfer.ToolTipText = .Comm_Strip1Transfer.Text.Replace("&", "")
+                .PhoneControlToolStrip_Conference.ToolTipText = .Comm_Strip1Conference.Text.Replace("&", "")
+                .PhoneControlToolStrip_Deflect.ToolTipText = .Comm_Strip1Deflect.Text.Replace("&", "")
+                .PhoneControlToolStrip_DTMF.ToolTipText = .Comm_Strip1DTMF.Text.Replace("&", "")
+                .PhoneControlToolStrip_Pickup.ToolTipText = .Comm_Strip1Pickup.Text.Replace("&", "")
+                .PhoneControlToolStrip_Callback.ToolTipText = .Comm_Strip1Callback.Text.Replace("&", "")
+                .PhoneControlToolStrip_Campon.ToolTipText = .Comm_Strip1Campon.Text.Replace("&", "")
+                .PhoneControlToolStrip_Intrusion.ToolTipText = .Comm_Strip1Intrusion.Text.Replace("&", "")
+                .PhoneControlToolStrip_Recording.ToolTipText = .Comm_Strip1Recording.Text.Replace("&", "")
+                .PhoneControlToolStrip_Mailbox.ToolTipText = .Comm_Strip1Mailbox.Text.Replace("&", "")
+            End With
+        Catch
+        End Try
+    End Sub
+
+#End Region
+
+#Region "TSAPI start"
+
+    ''' <summary>Opens (or reopens) the TSAPI stream of a server; the stream object is kept in TSAPIs.</summary>
+    Public Function start_TSAPISingle(ByVal strServer As String) As clsTSAPI
+        Dim objTSAPI As clsTSAPI = Nothing
+        Try
+            objTSAPI = getTSAPIfromServer(strServer)
+            If objTSAPI Is Nothing Then
+                objTSAPI = New clsTSAPI
+                TSAPIs.Add(objTSAPI)
+            End If
+            objTSAPI.OpenStream(strServer)
+        Catch ex As Exception
+            log_add("TSAPI", "start_TSAPISingle " & strServer & ": " & ex.Message)
+        End Try
+        Return objTSAPI
+    End Function
+
+    ''' <summary>Monitors the own device and starts monitor and snapshot of all buddy devices.</summary>
+    Public Sub start_MonitorAll_TSAPI()
+        Try
+            If Not goTSAPI Is Nothing AndAlso Not gDevice Is Nothing Then goTSAPI.MonitorDevice(gDevice.Device, False)
+        Catch ex As Exception
+            log_add("TSAPI", "start_MonitorAll_TSAPI: " & ex.Message)
+        End Try
+        Buddy_StartMonitorAndSnapshot_All()
+    End Sub
 
 #End Region
 
