@@ -13,6 +13,9 @@ Partial Public Class AllPhoneBooks
             If book.GUID = "" Then book.GUID = System.Guid.NewGuid.ToString
 
             Try
+                ' A book the settings dialog adds again (RemoveBook, then AddBook) starts afresh.
+                book.Panel.Controls.Clear()
+                book.ToolStripBottom.Items.Clear()
                 book.Panel.Dock = DockStyle.Fill
                 book.Panel.Parent = MainWindow.PhonebookPanel1
                 book.Panel.Visible = True

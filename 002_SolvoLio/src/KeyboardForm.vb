@@ -10,15 +10,15 @@ Public Class KeyboardForm
     Public CommandParameter As clsCommandParameter
 
     Public Sub New()
-        Dim keys() As String = {"1", "2", "3", "4", "5", "6", "7", "8", "9", "*", "0", "#"}
+        Dim digits() As String = {"1", "2", "3", "4", "5", "6", "7", "8", "9", "*", "0", "#"}
         Text = "DTMF"
         FormBorderStyle = FormBorderStyle.FixedToolWindow
         StartPosition = FormStartPosition.CenterScreen
         ShowInTaskbar = False
         ClientSize = New Size(3 * 44 + 4, 4 * 44 + 4)
-        For i As Integer = 0 To keys.Length - 1
+        For i As Integer = 0 To digits.Length - 1
             Dim key As New Button
-            key.Text = keys(i)
+            key.Text = digits(i)
             key.Name = "Key" & i
             key.Size = New Size(40, 40)
             key.Location = New Point(4 + (i Mod 3) * 44, 4 + (i \ 3) * 44)

@@ -293,7 +293,7 @@ Partial Public Class MainForm
                 ' setting is on.
                 If pCallMediaEvent.Event = TAPI3Lib.CALL_MEDIA_EVENT.CME_STREAM_INACTIVE Then
                     If (pStream.Direction = TAPI3Lib.TERMINAL_DIRECTION.TD_CAPTURE) And (pStream.MediaType = 32768) Then
-                        If modApplication.SettingsBS.VideoShowMirrorvar Then ModCap.VideoMirrorStart()
+                        If modApplication.SettingsBS.VideoShowMirrorvar Then modApplication.VideoMirrorStart()
                     End If
                 End If
 

@@ -40,6 +40,66 @@ Partial Class MainForm
         Me.ImageListGeneral15 = New System.Windows.Forms.ImageList(Me.components)
         Me.imgMan = New System.Windows.Forms.PictureBox
         Me.imgWoman = New System.Windows.Forms.PictureBox
+        Me.Panel2 = New System.Windows.Forms.Panel
+        Me.Logo1 = New System.Windows.Forms.PictureBox
+        Me.LogoAastra = New System.Windows.Forms.PictureBox
+        Me.lblLogoTop = New System.Windows.Forms.Label
+        Me.ToolStrip3 = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStrip3Communication = New System.Windows.Forms.ToolStripButton
+        Me.ToolStrip3Journal = New System.Windows.Forms.ToolStripButton
+        Me.ToolStrip3Phonebooks = New System.Windows.Forms.ToolStripButton
+        Me.ToolStrip2 = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStrip2SplitButtonView = New System.Windows.Forms.ToolStripButton
+        Me.ToolStrip2SplitButtonSettings = New System.Windows.Forms.ToolStripButton
+        Me.ToolStrip2SplitButtonHelp = New System.Windows.Forms.ToolStripButton
+        Me.SplitterU = New System.Windows.Forms.Splitter
+        Me.PanelL = New System.Windows.Forms.Panel
+        Me.Panel3 = New System.Windows.Forms.Panel
+        Me.ToolStripSearch = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonSearchFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripSplitTextSearch = New System.Windows.Forms.ToolStripTextBox
+        Me.ToolStripSplitPictureSearch = New System.Windows.Forms.PictureBox
+        Me.PanelL1 = New System.Windows.Forms.Panel
+        Me.ToolStripCommunication = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonCommunicationFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripJournal = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonJournalFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripPhonebook = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonPhonebookFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripFeature = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonFeatureFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripSplitButtonDiversion = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripSplitButtonInfo = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripSplitButtonProfile = New System.Windows.Forms.ToolStripSplitButton
+        Me.ToolStripDummy = New Global.SolvoLio.clsToolStripEx
+        Me.ToolStripSplitButtonDummyFixed = New System.Windows.Forms.ToolStripSplitButton
+        Me.SplitterL = New System.Windows.Forms.Splitter
+        Me.PanelL2 = New System.Windows.Forms.Panel
+        Me.SplitterLM = New System.Windows.Forms.Splitter
+        Me.PanelR = New System.Windows.Forms.Panel
+        Me.SplitterMR = New System.Windows.Forms.Splitter
+        Me.PanelM1 = New System.Windows.Forms.Panel
+        Me.ToolStripContainerM1 = New System.Windows.Forms.ToolStripContainer
+        Me.SplitterM = New System.Windows.Forms.Splitter
+        Me.PanelM2 = New System.Windows.Forms.Panel
+        Me.lblGrip = New System.Windows.Forms.Label
+        Me.ContextMenuStripView = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.View_BuddyVisible = New System.Windows.Forms.ToolStripMenuItem
+        Me.View_VolumeVisible = New System.Windows.Forms.ToolStripMenuItem
+        Me.View_ACDVisible = New System.Windows.Forms.ToolStripMenuItem
+        Me.View_FunctionsVisible = New System.Windows.Forms.ToolStripMenuItem
+        Me.ContextMenuStripCommunication = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.Communication_Properties = New System.Windows.Forms.ToolStripMenuItem
+        Me.NewTSI_Resolve = New System.Windows.Forms.ToolStripButton
+        Me.NewUMgrp = New System.Windows.Forms.GroupBox
+        Me.NewUMradCallback = New System.Windows.Forms.RadioButton
+        Me.NewUMradText = New System.Windows.Forms.RadioButton
+        Me.NewUMradVoice = New System.Windows.Forms.RadioButton
+        Me.NewUMText = New System.Windows.Forms.TextBox
+        Me.NewUMToolStrip = New Global.SolvoLio.clsToolStripEx
+        Me.NewUMTSI_Record = New System.Windows.Forms.ToolStripButton
+        Me.NewUMTSI_Stop = New System.Windows.Forms.ToolStripButton
+        Me.NewUMTSI_Play = New System.Windows.Forms.ToolStripButton
         CType(Me.imgMan, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.imgWoman, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -322,6 +382,311 @@ Partial Class MainForm
         Me.imgWoman.TabStop = False
         Me.imgWoman.Visible = False
         '
+        'Panel2: caption (icon, title, window buttons) and the main tool bars
+        '
+        Me.Panel2.Controls.Add(Me.ToolStrip2)
+        Me.Panel2.Controls.Add(Me.ToolStrip3)
+        Me.Panel2.Controls.Add(Me.lblLogoTop)
+        Me.Panel2.Controls.Add(Me.LogoAastra)
+        Me.Panel2.Controls.Add(Me.Logo1)
+        Me.Panel2.Controls.Add(Me.WindowsClose)
+        Me.Panel2.Controls.Add(Me.WindowsMaximize)
+        Me.Panel2.Controls.Add(Me.WindowsMinimize)
+        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(649, 66)
+        Me.Logo1.Location = New System.Drawing.Point(6, 3)
+        Me.Logo1.Name = "Logo1"
+        Me.Logo1.Size = New System.Drawing.Size(16, 16)
+        Me.Logo1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.Logo1.BackColor = System.Drawing.Color.Transparent
+        Me.LogoAastra.Location = New System.Drawing.Point(26, 3)
+        Me.LogoAastra.Name = "LogoAastra"
+        Me.LogoAastra.Size = New System.Drawing.Size(96, 16)
+        Me.LogoAastra.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
+        Me.LogoAastra.Visible = False
+        Me.lblLogoTop.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lblLogoTop.BackColor = System.Drawing.Color.Transparent
+        Me.lblLogoTop.ForeColor = System.Drawing.Color.White
+        Me.lblLogoTop.Location = New System.Drawing.Point(26, 0)
+        Me.lblLogoTop.Name = "lblLogoTop"
+        Me.lblLogoTop.Size = New System.Drawing.Size(540, 22)
+        Me.lblLogoTop.Text = "SolvoLio"
+        Me.lblLogoTop.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.WindowsMinimize.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.WindowsMinimize.Location = New System.Drawing.Point(573, 2)
+        Me.WindowsMinimize.Name = "WindowsMinimize"
+        Me.WindowsMinimize.Size = New System.Drawing.Size(18, 18)
+        Me.WindowsMaximize.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.WindowsMaximize.Location = New System.Drawing.Point(599, 2)
+        Me.WindowsMaximize.Name = "WindowsMaximize"
+        Me.WindowsMaximize.Size = New System.Drawing.Size(18, 18)
+        Me.WindowsClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.WindowsClose.Location = New System.Drawing.Point(625, 2)
+        Me.WindowsClose.Name = "WindowsClose"
+        Me.WindowsClose.Size = New System.Drawing.Size(18, 18)
+        AddHandler Me.WindowsClose.Paint, AddressOf modGUI.WindowsClosePaint
+        AddHandler Me.WindowsMinimize.Paint, AddressOf modGUI.WindowsMinimizePaint
+        AddHandler Me.WindowsMaximize.Paint, AddressOf modGUI.WindowsMaximizePaint
+        '
+        'ToolStrip3: Communication / Journal / Phonebooks (Select_MainPanel)
+        '
+        Me.ToolStrip3.Dock = System.Windows.Forms.DockStyle.None
+        Me.ToolStrip3.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.ToolStrip3.BackColor = System.Drawing.Color.Transparent
+        Me.ToolStrip3.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStrip3Communication, Me.ToolStrip3Journal, Me.ToolStrip3Phonebooks})
+        Me.ToolStrip3.Location = New System.Drawing.Point(4, 23)
+        Me.ToolStrip3.Name = "ToolStrip3"
+        Me.ToolStrip3Communication.Name = "ToolStrip3Communication"
+        Me.ToolStrip3Communication.Text = "Communications"
+        Me.ToolStrip3Journal.Name = "ToolStrip3Journal"
+        Me.ToolStrip3Journal.Text = "Journal"
+        Me.ToolStrip3Phonebooks.Name = "ToolStrip3Phonebooks"
+        Me.ToolStrip3Phonebooks.Text = "Phonebooks"
+        '
+        'ToolStrip2: View / Settings / Help (placed left of the minimize button on resize)
+        '
+        Me.ToolStrip2.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ToolStrip2.Dock = System.Windows.Forms.DockStyle.None
+        Me.ToolStrip2.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.ToolStrip2.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStrip2SplitButtonView, Me.ToolStrip2SplitButtonSettings, Me.ToolStrip2SplitButtonHelp})
+        Me.ToolStrip2.Location = New System.Drawing.Point(420, 28)
+        Me.ToolStrip2.Name = "ToolStrip2"
+        Me.ToolStrip2SplitButtonView.Name = "ToolStrip2SplitButtonView"
+        Me.ToolStrip2SplitButtonView.Text = "View"
+        Me.ToolStrip2SplitButtonSettings.Name = "ToolStrip2SplitButtonSettings"
+        Me.ToolStrip2SplitButtonSettings.Text = "Settings"
+        Me.ToolStrip2SplitButtonHelp.Name = "ToolStrip2SplitButtonHelp"
+        Me.ToolStrip2SplitButtonHelp.Text = "Help"
+        '
+        'SplitterU
+        '
+        Me.SplitterU.Dock = System.Windows.Forms.DockStyle.Top
+        Me.SplitterU.Name = "SplitterU"
+        Me.SplitterU.Size = New System.Drawing.Size(649, 3)
+        Me.SplitterU.TabStop = False
+        '
+        'PanelL: search, the navigation strips (PanelL1) and PanelL2 below SplitterL
+        '
+        Me.PanelL.Controls.Add(Me.PanelL1)
+        Me.PanelL.Controls.Add(Me.Panel3)
+        Me.PanelL.Controls.Add(Me.SplitterL)
+        Me.PanelL.Controls.Add(Me.PanelL2)
+        Me.PanelL.Dock = System.Windows.Forms.DockStyle.Left
+        Me.PanelL.Name = "PanelL"
+        Me.PanelL.Size = New System.Drawing.Size(200, 300)
+        Me.Panel3.Controls.Add(Me.ToolStripSplitPictureSearch)
+        Me.Panel3.Controls.Add(Me.ToolStripSearch)
+        Me.Panel3.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Panel3.Name = "Panel3"
+        Me.Panel3.Size = New System.Drawing.Size(200, 28)
+        Me.ToolStripSearch.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ToolStripSearch.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.ToolStripSearch.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonSearchFixed, Me.ToolStripSplitTextSearch})
+        Me.ToolStripSearch.Name = "ToolStripSearch"
+        Me.ToolStripSplitButtonSearchFixed.Name = "ToolStripSplitButtonSearchFixed"
+        Me.ToolStripSplitButtonSearchFixed.Tag = New strucButtonTag
+        Me.ToolStripSplitTextSearch.AutoSize = False
+        Me.ToolStripSplitTextSearch.Name = "ToolStripSplitTextSearch"
+        Me.ToolStripSplitTextSearch.Size = New System.Drawing.Size(140, 23)
+        Me.ToolStripSplitPictureSearch.Name = "ToolStripSplitPictureSearch"
+        Me.ToolStripSplitPictureSearch.Size = New System.Drawing.Size(16, 16)
+        Me.ToolStripSplitPictureSearch.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.PanelL1.AutoScroll = True
+        Me.PanelL1.Controls.Add(Me.ToolStripDummy)
+        Me.PanelL1.Controls.Add(Me.ToolStripFeature)
+        Me.PanelL1.Controls.Add(Me.ToolStripPhonebook)
+        Me.PanelL1.Controls.Add(Me.ToolStripJournal)
+        Me.PanelL1.Controls.Add(Me.ToolStripCommunication)
+        Me.PanelL1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PanelL1.Name = "PanelL1"
+        Me.PanelL1.Size = New System.Drawing.Size(200, 269)
+        '
+        'Navigation strips: item 0 is the fixed header, the entries follow (indented by the left padding)
+        '
+        For Each NavigationStrip As ToolStrip In New ToolStrip() {Me.ToolStripCommunication, Me.ToolStripJournal, Me.ToolStripPhonebook, Me.ToolStripFeature, Me.ToolStripDummy}
+            NavigationStrip.Dock = System.Windows.Forms.DockStyle.Top
+            NavigationStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+            NavigationStrip.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.VerticalStackWithOverflow
+        Next
+        Me.ToolStripCommunication.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonCommunicationFixed, Me.ToolStripSplitButtonCommunicationNew})
+        Me.ToolStripCommunication.Name = "ToolStripCommunication"
+        Me.ToolStripJournal.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonJournalFixed})
+        Me.ToolStripJournal.Name = "ToolStripJournal"
+        Me.ToolStripPhonebook.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonPhonebookFixed})
+        Me.ToolStripPhonebook.Name = "ToolStripPhonebook"
+        Me.ToolStripFeature.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonFeatureFixed, Me.ToolStripSplitButtonDiversion, Me.ToolStripSplitButtonInfo, Me.ToolStripSplitButtonProfile})
+        Me.ToolStripFeature.Name = "ToolStripFeature"
+        Me.ToolStripDummy.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSplitButtonDummyFixed})
+        Me.ToolStripDummy.Name = "ToolStripDummy"
+        Me.ToolStripSplitButtonCommunicationFixed.Name = "ToolStripSplitButtonCommunicationFixed"
+        Me.ToolStripSplitButtonCommunicationFixed.Text = "Communications"
+        Me.ToolStripSplitButtonCommunicationNew.Name = "ToolStripSplitButtonCommunicationNew"
+        Me.ToolStripSplitButtonCommunicationNew.Padding = New System.Windows.Forms.Padding(40, 0, 0, 0)
+        Me.ToolStripSplitButtonCommunicationNew.Text = "New communication"
+        Me.ToolStripSplitButtonJournalFixed.Name = "ToolStripSplitButtonJournalFixed"
+        Me.ToolStripSplitButtonJournalFixed.Text = "Journal"
+        Me.ToolStripSplitButtonPhonebookFixed.Name = "ToolStripSplitButtonPhonebookFixed"
+        Me.ToolStripSplitButtonPhonebookFixed.Text = "Phonebooks"
+        Me.ToolStripSplitButtonFeatureFixed.Name = "ToolStripSplitButtonFeatureFixed"
+        Me.ToolStripSplitButtonFeatureFixed.Text = "Commands"
+        Me.ToolStripSplitButtonDiversion.Name = "ToolStripSplitButtonDiversion"
+        Me.ToolStripSplitButtonDiversion.Padding = New System.Windows.Forms.Padding(40, 0, 0, 0)
+        Me.ToolStripSplitButtonDiversion.Text = "Diversion"
+        Me.ToolStripSplitButtonInfo.Name = "ToolStripSplitButtonInfo"
+        Me.ToolStripSplitButtonInfo.Padding = New System.Windows.Forms.Padding(40, 0, 0, 0)
+        Me.ToolStripSplitButtonInfo.Text = "Info"
+        Me.ToolStripSplitButtonProfile.Name = "ToolStripSplitButtonProfile"
+        Me.ToolStripSplitButtonProfile.Padding = New System.Windows.Forms.Padding(40, 0, 0, 0)
+        Me.ToolStripSplitButtonProfile.Text = "Profile"
+        Me.ToolStripSplitButtonDummyFixed.Name = "ToolStripSplitButtonDummyFixed"
+        ' Every item of these strips carries a strucButtonTag (Form_GetLastSelectedControl reads it).
+        For Each NavigationItem As ToolStripItem In New ToolStripItem() {Me.ToolStripSplitButtonCommunicationFixed, Me.ToolStripSplitButtonCommunicationNew, Me.ToolStripSplitButtonJournalFixed, Me.ToolStripSplitButtonPhonebookFixed, Me.ToolStripSplitButtonFeatureFixed, Me.ToolStripSplitButtonDiversion, Me.ToolStripSplitButtonInfo, Me.ToolStripSplitButtonProfile, Me.ToolStripSplitButtonDummyFixed}
+            NavigationItem.Tag = New strucButtonTag
+        Next
+        Me.SplitterL.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.SplitterL.Name = "SplitterL"
+        Me.SplitterL.Size = New System.Drawing.Size(200, 3)
+        Me.SplitterL.TabStop = False
+        Me.PanelL2.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.PanelL2.Name = "PanelL2"
+        Me.PanelL2.Size = New System.Drawing.Size(200, 0)
+        '
+        'SplitterLM (width of PanelL = toolbarwidthvar), PanelR (buddy or video field) and SplitterMR
+        '
+        Me.SplitterLM.Dock = System.Windows.Forms.DockStyle.Left
+        Me.SplitterLM.Name = "SplitterLM"
+        Me.SplitterLM.Size = New System.Drawing.Size(3, 300)
+        Me.SplitterLM.TabStop = False
+        Me.PanelR.Dock = System.Windows.Forms.DockStyle.Right
+        Me.PanelR.Name = "PanelR"
+        Me.PanelR.Size = New System.Drawing.Size(200, 300)
+        Me.SplitterMR.Dock = System.Windows.Forms.DockStyle.Right
+        Me.SplitterMR.Name = "SplitterMR"
+        Me.SplitterMR.Size = New System.Drawing.Size(3, 300)
+        Me.SplitterMR.TabStop = False
+        '
+        'PanelM1: communication area (ToolStripContainerM1) or the journal, feature and phonebook
+        'panels; PanelM2 below SplitterM (journal details, power dialer)
+        '
+        Me.PanelM1.Controls.Add(Me.ToolStripContainerM1)
+        Me.PanelM1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PanelM1.Name = "PanelM1"
+        Me.PanelM1.Size = New System.Drawing.Size(237, 250)
+        Me.ToolStripContainerM1.ContentPanel.Controls.Add(Me.PanelCommunicationNew)
+        Me.ToolStripContainerM1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ToolStripContainerM1.Name = "ToolStripContainerM1"
+        Me.PanelCommunicationNew.Controls.Add(Me.NewUMgrp)
+        Me.PanelCommunicationNew.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PanelCommunicationNew.Name = "PanelCommunicationNew"
+        Me.SplitterM.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.SplitterM.Name = "SplitterM"
+        Me.SplitterM.Size = New System.Drawing.Size(237, 3)
+        Me.SplitterM.TabStop = False
+        Me.PanelM2.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.PanelM2.Name = "PanelM2"
+        Me.PanelM2.Size = New System.Drawing.Size(237, 0)
+        '
+        'StatusStrip1 and the resize grip at the lower right corner (placed on resize)
+        '
+        Me.StatusStrip1.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.StatusStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.StatusStrip1.Name = "StatusStrip1"
+        Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusConnect, Me.StatusConnectWarning, Me.StatusForward, Me.StatusProfile, Me.StatusInfo, Me.StatusMuteSeparator1, Me.StatusMute, Me.StatusMuteSeparator2, Me.StatusVolumeSelect, Me.StatusVolumeUp, Me.StatusVolumeDown, Me.StatusProgressLabel, Me.StatusProgressBar})
+        Me.lblGrip.BackColor = System.Drawing.Color.Transparent
+        Me.lblGrip.Name = "lblGrip"
+        Me.lblGrip.Size = New System.Drawing.Size(16, 16)
+        '
+        'NewUMgrp: unified message type (callback, text, voice) in the new-communication panel
+        '
+        Me.NewUMgrp.Controls.Add(Me.NewUMToolStrip)
+        Me.NewUMgrp.Controls.Add(Me.NewUMText)
+        Me.NewUMgrp.Controls.Add(Me.NewUMradVoice)
+        Me.NewUMgrp.Controls.Add(Me.NewUMradText)
+        Me.NewUMgrp.Controls.Add(Me.NewUMradCallback)
+        Me.NewUMgrp.Location = New System.Drawing.Point(10, 90)
+        Me.NewUMgrp.Name = "NewUMgrp"
+        Me.NewUMgrp.Size = New System.Drawing.Size(320, 100)
+        Me.NewUMgrp.Visible = False
+        Me.NewUMradCallback.Checked = True
+        Me.NewUMradCallback.Location = New System.Drawing.Point(10, 20)
+        Me.NewUMradCallback.Name = "NewUMradCallback"
+        Me.NewUMradCallback.Size = New System.Drawing.Size(110, 20)
+        Me.NewUMradText.Location = New System.Drawing.Point(10, 44)
+        Me.NewUMradText.Name = "NewUMradText"
+        Me.NewUMradText.Size = New System.Drawing.Size(110, 20)
+        Me.NewUMradVoice.Location = New System.Drawing.Point(10, 68)
+        Me.NewUMradVoice.Name = "NewUMradVoice"
+        Me.NewUMradVoice.Size = New System.Drawing.Size(110, 20)
+        AddHandler Me.NewUMradText.Click, AddressOf Me.NewUMradCallback_Click
+        AddHandler Me.NewUMradVoice.Click, AddressOf Me.NewUMradCallback_Click
+        Me.NewUMText.Enabled = False
+        Me.NewUMText.Location = New System.Drawing.Point(130, 43)
+        Me.NewUMText.MaxLength = 40
+        Me.NewUMText.Name = "NewUMText"
+        Me.NewUMText.Size = New System.Drawing.Size(180, 20)
+        Me.NewUMToolStrip.Dock = System.Windows.Forms.DockStyle.None
+        Me.NewUMToolStrip.Enabled = False
+        Me.NewUMToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.NewUMToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewUMTSI_Record, Me.NewUMTSI_Stop, Me.NewUMTSI_Play})
+        Me.NewUMToolStrip.Location = New System.Drawing.Point(130, 66)
+        Me.NewUMToolStrip.Name = "NewUMToolStrip"
+        Me.NewUMTSI_Record.Image = Me.ImageListGeneral16.Images("RECORD")
+        Me.NewUMTSI_Record.Name = "NewUMTSI_Record"
+        Me.NewUMTSI_Record.Tag = "RED"
+        Me.NewUMTSI_Stop.Image = Me.ImageListGeneral16.Images("STOP")
+        Me.NewUMTSI_Stop.Name = "NewUMTSI_Stop"
+        Me.NewUMTSI_Play.Image = Me.ImageListGeneral16.Images("PLAY")
+        Me.NewUMTSI_Play.Name = "NewUMTSI_Play"
+        Me.PhoneNewToolStrip.Items.Add(Me.NewTSI_Resolve)
+        Me.NewTSI_Resolve.Name = "NewTSI_Resolve"
+        '
+        'ContextMenuStripView (ToolStrip2SplitButtonView) with the tool bar functions and the
+        'integrated windows; ContextMenuStripHelp; ContextMenuStripCommunication
+        '
+        Me.ContextMenuStripView.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.View_BuddyVisible, Me.View_VolumeVisible, Me.View_ACDVisible, Me.View_FunctionsVisible, Me.View_IntegratedWindows})
+        Me.ContextMenuStripView.Name = "ContextMenuStripView"
+        Me.View_BuddyVisible.Name = "View_BuddyVisible"
+        Me.View_VolumeVisible.Name = "View_VolumeVisible"
+        Me.View_ACDVisible.Name = "View_ACDVisible"
+        Me.View_ACDVisible.Text = "ACD"
+        Me.View_FunctionsVisible.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Toolbar_Strip1MSUDial, Me.Toolbar_Strip1MSUAnswer, Me.Toolbar_Strip1MSUTransfer, Me.Toolbar_Strip1MSUSeparator, Me.Toolbar_Strip1Hold, Me.Toolbar_Strip1Deflect, Me.Toolbar_Strip1DTMF, Me.Toolbar_Strip1Conference, Me.Toolbar_Strip1Pickup, Me.Toolbar_Strip1Callback, Me.Toolbar_Strip1Campon, Me.Toolbar_Strip1Intrusion, Me.Toolbar_Strip1Recording, Me.Toolbar_Strip1Mailbox})
+        Me.View_FunctionsVisible.Name = "View_FunctionsVisible"
+        Me.Toolbar_Strip1MSUDial.Name = "Toolbar_Strip1MSUDial"
+        Me.Toolbar_Strip1MSUAnswer.Name = "Toolbar_Strip1MSUAnswer"
+        Me.Toolbar_Strip1MSUTransfer.Name = "Toolbar_Strip1MSUTransfer"
+        Me.Toolbar_Strip1Hold.Name = "Toolbar_Strip1Hold"
+        Me.Toolbar_Strip1Deflect.Name = "Toolbar_Strip1Deflect"
+        Me.Toolbar_Strip1DTMF.Name = "Toolbar_Strip1DTMF"
+        Me.Toolbar_Strip1Conference.Name = "Toolbar_Strip1Conference"
+        Me.Toolbar_Strip1Pickup.Name = "Toolbar_Strip1Pickup"
+        Me.Toolbar_Strip1Callback.Name = "Toolbar_Strip1Callback"
+        Me.Toolbar_Strip1Campon.Name = "Toolbar_Strip1Campon"
+        Me.Toolbar_Strip1Intrusion.Name = "Toolbar_Strip1Intrusion"
+        Me.Toolbar_Strip1Recording.Name = "Toolbar_Strip1Recording"
+        Me.Toolbar_Strip1Mailbox.Name = "Toolbar_Strip1Mailbox"
+        Me.View_IntegratedWindows.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.View_IntegrateBuddy, Me.View_IntegrateVideo, Me.View_IntegratePowerDialer})
+        Me.View_IntegratedWindows.Name = "View_IntegratedWindows"
+        Me.View_IntegrateBuddy.Name = "View_IntegrateBuddy"
+        Me.View_IntegrateVideo.Name = "View_IntegrateVideo"
+        Me.View_IntegratePowerDialer.Name = "View_IntegratePowerDialer"
+        Me.ContextMenuStripHelp.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Help_Help, Me.Help_HelpOnline, Me.Help_QuickReferenceGuide, Me.Help_Trace, Me.Help_About})
+        Me.Help_Help.Name = "Help_Help"
+        Me.Help_HelpOnline.Name = "Help_HelpOnline"
+        Me.Help_QuickReferenceGuide.Name = "Help_QuickReferenceGuide"
+        Me.Help_Trace.Name = "Help_Trace"
+        Me.Help_About.Name = "Help_About"
+        Me.ContextMenuStripCommunication.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Communication_Properties})
+        Me.ContextMenuStripCommunication.Name = "ContextMenuStripCommunication"
+        Me.Communication_Properties.Name = "Communication_Properties"
+        Me.Communication_Properties.Text = "Properties..."
+        '
+        'NotifyIconMain: tray menu
+        '
+        Me.ContextMenuSystemTray.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.Tray_NewCommunication, Me.Tray_Dial, Me.Tray_ViewBackStage, Me.Tray_ViewBuddies, Me.Tray_Exit})
+        Me.NotifyIconMain.ContextMenu = Me.ContextMenuSystemTray
+        Me.NotifyIconMain.Text = "SolvoLio"
+        '
         'MainForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -331,6 +696,17 @@ Partial Class MainForm
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ClientSize = New System.Drawing.Size(657, 441)
         Me.ControlBox = False
+        Me.Controls.Add(Me.lblGrip)
+        Me.Controls.Add(Me.PanelM1)
+        Me.Controls.Add(Me.SplitterM)
+        Me.Controls.Add(Me.PanelM2)
+        Me.Controls.Add(Me.SplitterMR)
+        Me.Controls.Add(Me.PanelR)
+        Me.Controls.Add(Me.SplitterLM)
+        Me.Controls.Add(Me.PanelL)
+        Me.Controls.Add(Me.SplitterU)
+        Me.Controls.Add(Me.Panel2)
+        Me.Controls.Add(Me.StatusStrip1)
         Me.Controls.Add(Me.imgWoman)
         Me.Controls.Add(Me.imgMan)
         Me.DoubleBuffered = True

@@ -247,7 +247,9 @@ Partial Public Class PropertiesForm
             ' Each protocol value maps to a fixed set of checkboxes. A value matching no case
             ' leaves the designer states.
             Select Case protocolvar
-                Case enumProtocol.TAPI
+                ' OK_Button_Click writes TSAPI for TSAPI alone and TAPI for the TAPI modem
+                ' (PropertiesForm.2.vb), so those are the values read back here.
+                Case enumProtocol.TSAPI
                     Protocol_chkTSAPI.Checked = True
                     Protocol_chkH323.Checked = False
                     Protocol_chkSIP.Checked = False
@@ -272,7 +274,7 @@ Partial Public Class PropertiesForm
                     Protocol_chkH323.Checked = False
                     Protocol_chkSIP.Checked = True
                     Protocol_chkTAPIModem.Checked = False
-                Case enumProtocol.TAPIMODEM
+                Case enumProtocol.TAPIMODEM, enumProtocol.TAPI
                     Protocol_chkTSAPI.Checked = False
                     Protocol_chkH323.Checked = False
                     Protocol_chkSIP.Checked = False

@@ -69,7 +69,7 @@ Public Class SolvoLioLocatorService
     ''' <summary>
     ''' Values index garrListAreaCode, so they must stay unique and below 101.
     ''' </summary>
-    Private Enum enumCountry
+    Friend Enum enumCountry
         DE = 0
         AT = 1
         CH = 2
@@ -120,7 +120,7 @@ Public Class SolvoLioLocatorService
     ''' <summary>
     ''' One list per enumCountry value; 101 slots leave room beyond the 13 values used.
     ''' </summary>
-    Private garrListAreaCode(100) As ArrayList
+    Friend garrListAreaCode(100) As ArrayList
 
     Public Function GetLicenseParameter() As String
         GetLicenseParameter = ""
@@ -945,7 +945,7 @@ Public Class SolvoLioLocatorService
 
     End Function
 
-    Private Sub read_areacode(ByVal onlyfilename As String, ByVal eCountry As enumCountry)
+    Friend Sub read_areacode(ByVal onlyfilename As String, ByVal eCountry As enumCountry)
 
         Dim areacode As New clsAreaCode
         Dim arrAreacode() As String

@@ -42,14 +42,14 @@ Partial Module modApplication
     End Enum
 
     ''' <summary>
-    ''' clsTSAPI.UMSessionState: 0 no session, 1 waiting (UM states 0, 4, 130), 2 playing (1, 5),
-    ''' 3 recorded (3); clsTSAPI.7.vb:508-538.
+    ''' clsTSAPI.UMSessionState (0-3, clsTSAPI.7.vb:508-538) as UM_SetMessageButtons reads it; the
+    ''' same numbers as PropertiesForm.UM_SetGreetingButtons, where 3 (wait) starts the record blink.
     ''' </summary>
     Public Enum UMStates
         access = 0
-        wait = 1
-        play = 2
-        record = 3
+        play = 1
+        record = 2
+        wait = 3
     End Enum
 
     ''' <summary>

@@ -38,7 +38,6 @@ Module modApplication
     Public gstrAllFemaleNames As String = ""
     Public PasswordStatus As Integer
 
-
 #End Region
 
 #Region "Main objects and connections"
@@ -91,12 +90,31 @@ Module modApplication
     End Class
     Public gFeatureDataSupportedByServer As New clsFeatureDataSupportedByServer
 
-    Public AutoStart_Timer As New System.Windows.Forms.Timer
+    ''' <summary>Automatic connect (SettingsBS.webdialervar), started by Start_AutoStartConnection: every 4 s, every 20 s after a disconnect.</summary>
+    Public WithEvents AutoStart_Timer As New System.Windows.Forms.Timer
     Public RingPlay_Timer As New System.Windows.Forms.Timer
     Public BSServerKeepAlive_Timer As New System.Windows.Forms.Timer
     Public VoiceRecording_Timer As New System.Windows.Forms.Timer
 
 #End Region
+
+    ''' <summary>
+    ''' Polls while the program is not connected: each tick tries to connect
+    ''' (InitializeCommunications CONNECT); once connected the timer stops. A disconnect starts it
+    ''' again (MainForm.InitializeCommunications).
+    ''' </summary>
+    Private Sub AutoStart_Timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AutoStart_Timer.Tick
+        Try
+            If ShutdownInProgress Or ConnectionInitializeInProgress Then Exit Sub
+            If Not ConnectInfo.AllConnected Then
+                log_add("INTERN", "Automatic connect")
+                MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT)
+            End If
+            If ConnectInfo.AllConnected Then AutoStart_Timer.Stop()
+        Catch ex As Exception
+            log_add("INTERN", "Automatic connect: " & ex.Message)
+        End Try
+    End Sub
 
 #Region "Forms"
 
@@ -158,11 +176,13 @@ Module modApplication
 #Region "Trace"
 
     ''' <summary>
-    ''' Adds a line to the trace window and, with SettingsBS.TraceOn, to SolvoLioLog.txt in
-    ''' appPathData. Safe to call from any thread.
+    ''' Adds a line "TYPE: text" to the trace window (the last TraceScrollLines lines are kept) and,
+    ''' with SettingsBS.TraceOn, with date and time to SolvoLioLog.txt in appPathData. Calls from
+    ''' other threads are passed to the trace window's thread.
     ''' </summary>
     Public Sub log_add(ByVal strType As String, ByVal strErrorText As String)
         Dim strLine As String
+        Dim strTimedLine As String
         Try
             If Not TraceWindow Is Nothing Then
                 If TraceWindow.InvokeRequired Then
@@ -172,11 +192,12 @@ Module modApplication
             End If
 
             strLine = strType & ": " & strErrorText
-            If SettingsBS.TraceTimes Then strLine = Format(Now, "yyyy-MM-dd HH:mm:ss.fff") & "  " & strLine
+            strTimedLine = Format(Now, "yyyy-MM-dd HH:mm:ss.fff") & "  " & strLine
 
             If Not TraceWindow Is Nothing Then
                 Try
-                    TraceWindow.lstTrace.Items.Add(strLine)
+                    ' "Show Times" (TraceTimes) puts the time in front of the screen line.
+                    TraceWindow.lstTrace.Items.Add(IIf(SettingsBS.TraceTimes, strTimedLine, strLine))
                     If SettingsBS.TraceScrollLines > 0 Then
                         Do While TraceWindow.lstTrace.Items.Count > SettingsBS.TraceScrollLines
                             TraceWindow.lstTrace.Items.RemoveAt(0)
@@ -189,13 +210,13 @@ Module modApplication
 
             If SettingsBS.TraceOn Then
                 If TraceWindow Is Nothing Then
-                    File.AppendAllText(appPathData & "SolvoLioLog.txt", strLine & vbCrLf)
+                    File.AppendAllText(appPathData & "SolvoLioLog.txt", strTimedLine & vbCrLf)
                 Else
                     If TraceWindow.oStreamWriter Is Nothing Then
                         TraceWindow.oStreamWriter = New StreamWriter(appPathData & "SolvoLioLog.txt", True)
                         TraceWindow.oStreamWriter.AutoFlush = True
                     End If
-                    TraceWindow.oStreamWriter.WriteLine(strLine)
+                    TraceWindow.oStreamWriter.WriteLine(strTimedLine)
                 End If
             End If
         Catch
@@ -208,8 +229,10 @@ Module modApplication
 
     ''' <summary>
     ''' Hands a call command (DIAL, ANSWER, CLEAR, TRANSFER, PICKUP, DTMF, HOLD, DEFLECT ...) to the
-    ''' dispatcher of the protocol in use (protocolvar): SIP → goSIP.SIPcommand, TAPI (TAPI modem) →
-    ''' goTAPIModem.TAPIMODEMcommand, CTI_TAPI → goTAPI.TAPIcommand, all others → goTSAPI.TSAPIcommand.
+    ''' dispatcher of the protocol in use (protocolvar): SIP, ACCESSSIP, SIPV6 -> goSIP.SIPcommand;
+    ''' TAPI (the TAPI modem check box), TAPIMODEM -> goTAPIModem.TAPIMODEMcommand; CTI_TAPI and the
+    ''' protocols without TSAPI H323, H323V6 (Windows TAPI 3) -> goTAPI.TAPIcommand; all others
+    ''' (TSAPI and its H323/SIP/TAPI variants, JTAPI, NFON, ...) -> goTSAPI.TSAPIcommand.
     ''' The connected, alerting and held communications are taken from Communications.
     ''' ParamObject is the number (DIAL, DEFLECT) or the communication to pick up (PICKUP);
     ''' ParamObject2 the phone-book data of the number; CommandParameter the DTMF digits for SIP.
@@ -243,7 +266,7 @@ Module modApplication
                     goSIP.SIPcommand(command, CurComm, ActiveComm, AlertComm, HoldComm, LastHoldComm, ParamObject, CommandParameter)
                 Case enumProtocol.TAPI, enumProtocol.TAPIMODEM
                     goTAPIModem.TAPIMODEMcommand(command, CurComm, ActiveComm, AlertComm, HoldComm, LastHoldComm, ParamObject)
-                Case enumProtocol.CTI_TAPI
+                Case enumProtocol.CTI_TAPI, enumProtocol.H323, enumProtocol.H323V6
                     goTAPI.TAPIcommand(command, CurComm, ActiveComm, AlertComm, HoldComm, LastHoldComm, ParamObject)
                 Case Else
                     goTSAPI.TSAPIcommand(command, CurComm, ActiveComm, AlertComm, HoldComm, LastHoldComm, ParamObject, ParamObject2)
@@ -309,13 +332,13 @@ Module modApplication
     ''' separators removed, "+" form turned into national/international form, and the line access
     ''' code (strLineAccess) put in front of external numbers. Numbers of at most
     ''' intMaxDigitInternalNumber digits and entries with attribute Intern are internal. SIP
-    ''' addresses (with "@") are returned trimmed.
+    ''' addresses (with "@") and IP addresses (H.323) are returned trimmed.
     ''' </summary>
     Public Function prepare_number(ByVal strNumber As String, Optional ByVal PhoneData As AllPhoneBooks.strucPhonebookData = Nothing) As String
         Try
             If (strNumber Is Nothing OrElse strNumber.Trim.Length = 0) AndAlso Not PhoneData Is Nothing Then strNumber = PhoneData.Number
             If strNumber Is Nothing Then Return ""
-            If strNumber.Contains("@") Then Return strNumber.Trim
+            If strNumber.Contains("@") OrElse clsGeneral.getAddresstype(strNumber) = clsGeneral.enumAddressType.IPAddress Then Return strNumber.Trim
 
             strNumber = InternationalToDialable(CleanNumber(strNumber))
             If strNumber.Length = 0 Then Return strNumber
@@ -372,7 +395,7 @@ Module modApplication
 
     ''' <summary>
     ''' Number found on a web page of the country with code strCountryCode (e.g. "+43"): a national
-    ''' number of another country gets that country code ("01234" → "+431234"); own-country and
+    ''' number of another country gets that country code ("01234" -> "+431234"); own-country and
     ''' international numbers stay as they are (prepare_number follows).
     ''' </summary>
     Public Function prepare_number_WebBook(ByVal strNumber As String, ByVal strCountryCode As String) As String
@@ -393,7 +416,10 @@ Module modApplication
 
     ''' <summary>The one SolvoLioLocatorService that holds the country list (CC_TLD.TXT) for the program.</summary>
     Private Function Locator() As SolvoLioLocatorService
-        If gLocator Is Nothing Then gLocator = New SolvoLioLocatorService
+        If gLocator Is Nothing Then
+            gLocator = New SolvoLioLocatorService
+            gLocator.appPathData = appPathData
+        End If
         Return gLocator
     End Function
 
@@ -552,17 +578,52 @@ Module modApplication
     End Sub
 
     ''' <summary>
+    ''' Sets a field of a phone-book definition from a "_Key=value" line of Create_INIString (the key
+    ''' is the field name; SourceType, AccessTable and ODBCTable are DataSource, AccessTableName and
+    ''' ODBCTableName). FieldPhone ("name||attribute,...") also fills arrFieldPhoneList.
+    ''' </summary>
+    Private Sub INISetPhonebookValue(ByVal Book As AllPhoneBooks.strucPhonebook, ByVal strKey As String, ByVal strValue As String)
+        Dim fi As Reflection.FieldInfo
+        Try
+            Select Case strKey
+                Case "SourceType" : strKey = "DataSource"
+                Case "AccessTable" : strKey = "AccessTableName"
+                Case "ODBCTable" : strKey = "ODBCTableName"
+            End Select
+            fi = GetType(AllPhoneBooks.strucPhonebook).GetField(strKey, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
+            If fi Is Nothing Then Exit Sub
+            fi.SetValue(Book, INIStringToValue(strValue, fi.FieldType))
+            If fi.Name = "FieldPhone" Then
+                Book.arrFieldPhoneList.Clear()
+                For Each strField As String In strValue.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim FieldPhoneData As New AllPhoneBooks.clsFieldPhoneData
+                    Dim arrParts() As String = Split(strField, "||")
+                    FieldPhoneData.FieldName = arrParts(0)
+                    If UBound(arrParts) > 0 Then FieldPhoneData.Attribute = CType(CInt(Val(arrParts(1))), AllPhoneBooks.enumAttribute)
+                    Book.arrFieldPhoneList.Add(FieldPhoneData)
+                Next
+            End If
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Reads a settings file (key=value lines; bare names are in appPathData) into SettingsBS.
     ''' boolDefaults starts from a fresh clsStructINISettings; boolIncorporate marks the optional
-    ''' SolvoLio_incorporate.ini (its keys override, a missing file is normal). Also reads the
-    ''' protocol (key protocolvar) and the buddy groups (BuddyGroup= / _Buddy= lines).
+    ''' SolvoLio_incorporate.ini (its keys override, its books and buddy groups are added, a missing
+    ''' file is normal). Also reads the protocol (key protocolvar), the phone-book definitions
+    ''' ("Phonebook=" blocks of Create_INIString, queued in colPhonebooksToBeInitialize while no book
+    ''' is loaded yet) and the buddy groups ("BuddyGroup=" lines, each followed by "_Buddy=" lines,
+    ''' into gcolBuddyGroups).
     ''' </summary>
     Public Sub read_ini_BS(ByVal strFile As String, ByVal boolDefaults As Boolean, ByVal boolIncorporate As Boolean)
         Dim strLine As String
         Dim strKey As String
         Dim strValue As String
         Dim GroupNode As TreeNode = Nothing
-        Dim boolBuddiesRead As Boolean = False
+        Dim Book As AllPhoneBooks.strucPhonebook = Nothing
+        Dim boolBuddiesRead As Boolean = boolIncorporate
+        Dim boolBooksRead As Boolean = boolIncorporate
         Try
             If Not File.Exists(INIPath(strFile)) Then
                 If Not boolIncorporate Then log_add("FILE", "Settings file not found: " & INIPath(strFile))
@@ -579,11 +640,27 @@ Module modApplication
                         Select Case strKey
                             Case "protocolvar"
                                 protocolvar = CInt(Val(strValue))
+                            Case "Phonebook"
+                                GroupNode = Nothing
+                                Book = Nothing
+                                ' Only before the books are loaded (Start_LoadAllPhonebooks adds the queued ones).
+                                If Books Is Nothing OrElse Books.colPhonebooks.Count = 0 Then
+                                    If Not boolBooksRead Then colPhonebooksToBeInitialize.Clear()
+                                    boolBooksRead = True
+                                    Book = New AllPhoneBooks.strucPhonebook
+                                    Book.Name = strValue
+                                    colPhonebooksToBeInitialize.Add(Book)
+                                End If
                             Case "BuddyGroup"
                                 If Not boolBuddiesRead Then gcolBuddyGroups.Clear()
                                 boolBuddiesRead = True
                                 GroupNode = New TreeNode(strValue)
+                                GroupNode.ImageKey = "GROUP"
+                                GroupNode.SelectedImageKey = GroupNode.ImageKey
+                                GroupNode.Tag = New AllBuddies.strucBuddy
+                                CType(GroupNode.Tag, AllBuddies.strucBuddy).BuddyName = strValue
                                 gcolBuddyGroups.Add(GroupNode)
+                                Book = Nothing
                             Case "_Buddy"
                                 If Not GroupNode Is Nothing AndAlso Not Buddies Is Nothing Then
                                     Dim Buddy As AllBuddies.strucBuddy = Buddies.CreateBuddyfromString(strValue)
@@ -596,7 +673,11 @@ Module modApplication
                                     End If
                                 End If
                             Case Else
-                                INISetValue(SettingsBS, strKey, strValue)
+                                If strKey.StartsWith("_") Then
+                                    If Not Book Is Nothing Then INISetPhonebookValue(Book, strKey.Substring(1), strValue)
+                                Else
+                                    INISetValue(SettingsBS, strKey, strValue)
+                                End If
                         End Select
                     End If
                 Loop
@@ -609,7 +690,8 @@ Module modApplication
 
     ''' <summary>
     ''' Writes SettingsBS, the protocol, the phone-book configuration (Books.Create_INIString) and the
-    ''' buddy groups to SolvoLio.ini in appPathData (UTF-16, as the RA server copy is stored).
+    ''' buddy groups (AllBuddies.CreateStringfromBuddy per buddy) to SolvoLio.ini in appPathData
+    ''' (UTF-16, as the RA server copy is stored).
     ''' Every caller passes False; no caller shows what True would mean.
     ''' </summary>
     Public Sub write_ini(ByVal boolParam As Boolean)
@@ -623,7 +705,10 @@ Module modApplication
             End Try
             Try
                 If Not Buddies Is Nothing Then
-                    For Each GroupNode As TreeNode In gcolBuddyGroups
+                    ' The buddy list shown (BuddyTreeView) once it holds the groups, else the groups read.
+                    Dim colGroups As IEnumerable = gcolBuddyGroups
+                    If Not MainWindow Is Nothing AndAlso MainWindow.BuddyTreeView.Nodes.Count > 0 Then colGroups = MainWindow.BuddyTreeView.Nodes
+                    For Each GroupNode As TreeNode In colGroups
                         arrLines.Add("BuddyGroup=" & GroupNode.Text)
                         For Each BuddyNode As TreeNode In GroupNode.Nodes
                             arrLines.Add("_Buddy=" & Buddies.CreateStringfromBuddy(BuddyNode.Tag))
@@ -1094,6 +1179,135 @@ Module modApplication
             log_add("TSAPI", "start_MonitorAll_TSAPI: " & ex.Message)
         End Try
         Buddy_StartMonitorAndSnapshot_All()
+    End Sub
+
+#End Region
+
+#Region "Voice recording and video mirror"
+
+    ''' <summary>
+    ''' Call recording on/off (SettingsBS.VoiceRecOnOff): boolSet sets it to boolOn, otherwise it is
+    ''' toggled. The menu item and the tool-strip button show the state; switching on sends the
+    ''' start-recording request of the TSAPI stream (clsTSAPI.VoiceRecording).
+    ''' </summary>
+    Public Sub VoiceRecord_Press(ByVal boolSet As Boolean, ByVal boolOn As Boolean)
+        Try
+            If boolSet Then
+                SettingsBS.VoiceRecOnOff = boolOn
+            Else
+                SettingsBS.VoiceRecOnOff = Not SettingsBS.VoiceRecOnOff
+            End If
+            MainWindow.Comm_Strip1Recording.Checked = SettingsBS.VoiceRecOnOff
+            If SettingsBS.VoiceRecOnOff Then
+                MainWindow.PhoneControlToolStrip_Recording.ForeColor = GUIColorChecked
+                If Not goTSAPI Is Nothing Then goTSAPI.VoiceRecording()
+            Else
+                MainWindow.PhoneControlToolStrip_Recording.ForeColor = GUIColorText1
+            End If
+            log_add("INTERN", "Voice recording " & IIf(SettingsBS.VoiceRecOnOff, "on", "off"))
+        Catch ex As Exception
+            log_add("INTERN", "VoiceRecord_Press: " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>MainForm.Recording_Delegate form of VoiceRecord_Press: "1"/"0" for set and for on.</summary>
+    Public Sub VoiceRecord_Press_forDelegate(ByVal strsetValue As String, ByVal strRecordState As String)
+        VoiceRecord_Press(strsetValue = "1", strRecordState = "1")
+    End Sub
+
+    ''' <summary>Shows the self view (mirror) frame of the video window; the video stack renders into it.</summary>
+    Public Sub VideoMirrorStart()
+        VideoMirrorShow(True)
+    End Sub
+
+    ''' <summary>Hides the self view (mirror) frame of the video window.</summary>
+    Public Sub VideoMirrorStop()
+        VideoMirrorShow(False)
+    End Sub
+
+    Private Sub VideoMirrorShow(ByVal boolShow As Boolean)
+        Try
+            If VideoWindow Is Nothing OrElse VideoWindow.IsDisposed Then Exit Sub
+            VideoWindow.CMShowMirror.Checked = boolShow
+            VideoWindow.custSend.Visible = boolShow
+            VideoWindow.lblSend.Visible = boolShow
+            VideoWindow.lblSIPSend.Visible = boolShow
+            VideoWindow.SetOptimalSize()
+        Catch
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Area codes"
+
+    ''' <summary>
+    ''' Loads the area codes of the own country (CC_TLD.TXT entry of SettingsBS.strCountryCode, file
+    ''' PPL_Areacodes_[TLD].txt in appPathData) into SolvoLioLocatorService, for the countries it knows.
+    ''' </summary>
+    Public Sub read_areacode()
+        Dim eCountry As SolvoLioLocatorService.enumCountry
+        Try
+            read_CountryCodesAndTopLevelDomains()
+            For Each NumberPlan As SolvoLioLocatorService.clsNumberPlan In garrListAreaCodeDomains
+                If NumberPlan.CountryCode.Replace("+", "") = OwnCountryCode() Then
+                    If [Enum].TryParse(NumberPlan.TopLevelDomain.ToUpper, eCountry) Then
+                        If Locator().garrListAreaCode(eCountry) Is Nothing Then Locator().garrListAreaCode(eCountry) = New ArrayList
+                        Locator().read_areacode("PPL_Areacodes_" & NumberPlan.TopLevelDomain.ToUpper & ".txt", eCountry)
+                    End If
+                    Exit For
+                End If
+            Next
+        Catch ex As Exception
+            log_add("FILE", "read_areacode: " & ex.Message)
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Buddy field"
+
+    ''' <summary>
+    ''' Icons and photo of one buddy cell: the call-state icon is shown when buddies use icons
+    ''' (blfuseiconvar), the ACD check box when the buddy has an ACD group, and the photo
+    ''' (PicturePathName) as the cell's foreground picture when BuddyPhotoBehaviour is 1 or 2
+    ''' (0 hides it, 3 and 4 show it only while the mouse is over the cell).
+    ''' </summary>
+    Public Sub Buddy_SetIconsAndPictureVisibilitySingle(ByVal Buddy As AllBuddies.strucBuddy)
+        Dim BuddyPanel As CustomPanelControl.CustomPanel
+        Dim BuddyImage As System.Drawing.Image = Nothing
+        Try
+            If Buddy Is Nothing OrElse Buddy.CellListIndex < 0 Then Exit Sub
+            MainWindow.CellPicCallState(Buddy.CellListIndex).Visible = SettingsBS.blfuseiconvar
+            MainWindow.CellCheckACD(Buddy.CellListIndex).Visible = (Buddy.ACDgroup.Trim.Length > 0)
+            BuddyPanel = CType(MainWindow.CellPanelList(Buddy.CellListIndex), CustomPanelControl.CustomPanel)
+            Select Case SettingsBS.BuddyPhotoBehaviour
+                Case 1, 2
+                    If Buddy.PhonebookData.PicturePathName.Length > 0 Then
+                        Try
+                            BuddyImage = System.Drawing.Image.FromStream(Net.WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse().GetResponseStream())
+                        Catch
+                        End Try
+                    End If
+                    BuddyPanel.ForeGroundImage = BuddyImage
+                Case Else
+                    BuddyPanel.ForeGroundImage = Nothing
+            End Select
+            BuddyPanel.Invalidate()
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>Buddy_SetIconsAndPictureVisibilitySingle for every buddy of the buddy list that has a cell.</summary>
+    Public Sub Buddy_SetIconsAndPictureVisibilityAll()
+        Try
+            For Each GroupNode As TreeNode In MainWindow.BuddyTreeView.Nodes
+                For Each BuddyNode As TreeNode In GroupNode.Nodes
+                    If TypeOf BuddyNode.Tag Is AllBuddies.strucBuddy Then Buddy_SetIconsAndPictureVisibilitySingle(CType(BuddyNode.Tag, AllBuddies.strucBuddy))
+                Next
+            Next
+        Catch
+        End Try
     End Sub
 
 #End Region
