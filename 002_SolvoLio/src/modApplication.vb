@@ -24,7 +24,7 @@ Module modApplication
     Public ApplicationName As String = "SolvoLio"
     Public MyVendor As String = "SolvoLio"
     Public Brand As enumBrand
-    Public MyIcon As System.Drawing.Icon
+    Public MyIcon As System.Drawing.Icon = My.Resources.SolvoLio.SOLVOLIO
     Public WinDir As String = Environment.GetEnvironmentVariable("windir")
     Public LicensedCompany As String = ""
     Public firsttimerun As Boolean
