@@ -1,5 +1,8 @@
 Imports System.IO
 
+' The tests share the program's globals (modApplication), so they run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Shared plumbing of the tests: temp folders and programs started as a user starts them (mono under Xvfb).
 Public Module TestHelpers
 
