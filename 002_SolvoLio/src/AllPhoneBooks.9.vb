@@ -25,21 +25,34 @@ Partial Public Class AllPhoneBooks
                 book.Header.Parent = book.Panel
 
                 ' Select and Close serve the select mode of every book; the browser buttons only
-                ' exist for Web books (modResourceLoad.vb:708 sets the texts of those that exist).
+                ' exist for Web books.
                 book.ToolStripBottom.Dock = DockStyle.Bottom
                 book.ToolStripBottom.Visible = False
-                book.Bottom_Select = New ToolStripButton(arrRes(SettingsBS.resvar, 1269))
-                book.Bottom_Close = New ToolStripButton(arrRes(SettingsBS.resvar, 32))
+                book.Bottom_Select = New ToolStripButton
+                book.Bottom_Close = New ToolStripButton
                 If book.DataSource = enumDataSource.Web Then
-                    book.Bottom_Back = New ToolStripButton(arrRes(SettingsBS.resvar, 1268))
-                    book.Bottom_Home = New ToolStripButton(arrRes(SettingsBS.resvar, 1267))
-                    book.Bottom_Dial = New ToolStripButton(arrRes(SettingsBS.resvar, 11))
-                    book.Bottom_CreateContact = New ToolStripSplitButton(arrRes(SettingsBS.resvar, 1093))
+                    book.Bottom_Back = New ToolStripButton
+                    book.Bottom_Home = New ToolStripButton
+                    book.Bottom_Dial = New ToolStripButton
+                    book.Bottom_CreateContact = New ToolStripSplitButton
                     book.Bottom_CreateContact.Enabled = False
                     book.ToolStripBottom.Items.AddRange(New ToolStripItem() {book.Bottom_Back, book.Bottom_Home, book.Bottom_Dial, book.Bottom_CreateContact})
                 End If
                 book.ToolStripBottom.Items.AddRange(New ToolStripItem() {book.Bottom_Select, book.Bottom_Close})
                 book.ToolStripBottom.Parent = book.Panel
+            Catch
+            End Try
+
+            Try
+                ' The texts as modResourceLoad.vb:710-715 gives them.
+                book.Bottom_Select.Text = arrRes(SettingsBS.resvar, 1269)
+                book.Bottom_Close.Text = arrRes(SettingsBS.resvar, 32)
+                If book.DataSource = enumDataSource.Web Then
+                    book.Bottom_Back.Text = arrRes(SettingsBS.resvar, 1268)
+                    book.Bottom_Home.Text = arrRes(SettingsBS.resvar, 1267)
+                    book.Bottom_Dial.Text = arrRes(SettingsBS.resvar, 11)
+                    book.Bottom_CreateContact.Text = arrRes(SettingsBS.resvar, 1093)
+                End If
             Catch
             End Try
 
