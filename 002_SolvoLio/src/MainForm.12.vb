@@ -134,9 +134,14 @@ Partial Public Class MainForm
                 End Try
 
                 Try
-                    ' Connecting needs the BS server connection. Without it AllConnected stays
-                    ' False, and the warning window below is shown.
-                    If ConnectInfo.BSServerconnected Then
+                    ' A named BS server is connected first: handshake, settings, features, profile.
+                    If (OnOff = enumConnectCommand.CONNECT Or OnOff = enumConnectCommand.CONNECT_FORCED) And Not ConnectInfo.BSServerconnected And SettingsBS.BSServerNamevar.Trim.Length > 0 Then
+                        oTCPConnection.StartUpServer()
+                    End If
+                    ' Connecting needs the BS server connection when one is named (as in
+                    ' checkConnectInfo). Without it AllConnected stays False, and the warning
+                    ' window below is shown.
+                    If ConnectInfo.BSServerconnected Or SettingsBS.BSServerNamevar.Trim.Length = 0 Then
                         Select Case OnOff
                             Case enumConnectCommand.CONNECT, enumConnectCommand.CONNECT_FORCED
                                 ' A plain CONNECT is ignored when already fully connected.
@@ -160,12 +165,14 @@ Partial Public Class MainForm
                                         Select Case protocolvar
                                             Case enumProtocol.TAPI, enumProtocol.NFON_TAPI
                                                 goTAPI = New clsTAPI
+                                                goTAPI.objDataReceivedFromTAPI_Delegate = New DataReceivedFromTAPI_Delegate(AddressOf DataReceivedFromTAPI)
 
                                             Case enumProtocol.SIP, enumProtocol.ACCESSSIP
 
                                                 '=====================
                                                 ' TEMPORÄRER WORKAROUND
                                                 '=====================
+                                                If goTSAPI Is Nothing Then goTSAPI = New clsTSAPI
                                                 goSIP = New clsSIP2
                                                 Call goSIP.Initialize()
                                                 Call goSIP.Register()
@@ -193,9 +200,10 @@ Partial Public Class MainForm
 
                                                     CheckWIBU = WIBU_CheckMain()
 
-                                                    If Not goTAPIModem Is Nothing Then
+                                                    If goTAPIModem Is Nothing Then
                                                         goTAPIModem = New clsTAPIModem
                                                     End If
+                                                    goTAPIModem.objDataReceivedFromTAPIModem_Delegate = New DataReceivedFromTAPIModem_Delegate(AddressOf DataReceivedFromTAPIModem)
                                                     ConnectInfo.TAPIconnected = goTAPIModem.Initialize(SettingsBS.servernamevar)
 
                                                     MainWindow.ToolStripSplitButtonCommunicationNew.PerformButtonClick()

@@ -35,7 +35,7 @@ Partial Public Class MainForm
                     End If
                 ' The SIP-only case never looks at the BS server. When SIP is down, mute is
                 ' switched off.
-                Case enumProtocol.SIP
+                Case enumProtocol.SIP, enumProtocol.ACCESSSIP
                     If ConnectInfo.SIPConnected = True Then
                         ConnectInfo.AllConnected = True
                     Else

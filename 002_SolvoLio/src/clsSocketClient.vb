@@ -140,12 +140,12 @@ Public Class clsSocketClient
             If Not strm Is Nothing Then
                 Dim sw As StreamWriter
                 ' "0" sends UTF-16, "2" URL-encodes in the system code page, and any other
-                ' value sends plain system code page.
+                ' value sends plain system code page (Mono's is UTF-8: sent without its byte order mark).
                 Select Case Coding2Client
                     Case "0"
                         sw = New StreamWriter(strm, Encoding.Unicode)
                     Case "2"
-                        sw = New StreamWriter(strm, Encoding.Default)
+                        sw = New StreamWriter(strm, If(Encoding.Default.CodePage = 65001, New UTF8Encoding(False), Encoding.Default))
                         If Data.EndsWith(vbCr) Then
                             ' The trailing CR stays unencoded so it still ends the line, e.g.
                             ' "a b"+CR becomes "a+b"+CR.
@@ -153,7 +153,7 @@ Public Class clsSocketClient
                         Else : Data = HttpUtility.UrlEncode(Data)
                         End If
                     Case Else
-                        sw = New StreamWriter(strm, Encoding.Default)
+                        sw = New StreamWriter(strm, If(Encoding.Default.CodePage = 65001, New UTF8Encoding(False), Encoding.Default))
                 End Select
                 ' The writer is flushed, not disposed, since disposing it would close the
                 ' shared stream.

@@ -84,6 +84,12 @@ Public Class clsTAPI
     ''' </summary>
     Private Const TAPI3_ALL_TAPI_EVENTS As Integer = &H1FFFF
 
+    ''' <summary>Makes the terminal slots and registers for incoming calls.</summary>
+    Public Sub New()
+        ReDim gobjTerminal(AUDIO_CAPTURE)
+        RegisterForReceiveCall()
+    End Sub
+
     ''' <summary>
     ''' Re-initialises TAPI, wires events and takes ownership of incoming audio and video calls on
     ''' gobjAddress. Errors are ignored; failure shows only as H323connected = False or a zero
@@ -298,8 +304,6 @@ Public Class clsTAPI
         Dim index2 As Integer
         Dim upBound As Integer
         Try
-            ' UBound throws if gobjTerminal was never dimensioned. The outer Catch then skips all
-            ' matching.
             upBound = VB.UBound(gobjTerminal)
 
             ' Every slot is cleared first, so a terminal from an earlier address or setting cannot

@@ -15,7 +15,7 @@ Public Class clsTAPIModem
     End Structure
     Public objDataReceivedFromTAPIModem_Delegate As MainForm.DataReceivedFromTAPIModem_Delegate
 
-    Public WithEvents Manager As TapiManager
+    Public WithEvents Manager As New TapiManager(ApplicationName)
 
     Public Line As TapiLine
 

@@ -41,6 +41,9 @@ Public Class clsTCPConnection
         Dim strTempResponseKey As String = ""
         Dim sent As Boolean
         Try
+            TCPCLient = New TcpClient(SettingsBS.BSServerNamevar.Trim, SettingsBS.BSServerPortvar)
+            objDataReceivedFromServer_Delegate = New MainForm.DataReceivedFromServer_Delegate(AddressOf MainWindow.DataReceivedFromServer)
+            SocketClient = New clsSocketClient(TCPCLient)
             ' The response key combines the logon password with five random characters and is sent
             ' only with GETSETTINGS.
             strTempResponseKey = clsGeneral.leRA3(SettingsBS.LogonPassword, clsGeneral.RandomStringGenerator(5, True))

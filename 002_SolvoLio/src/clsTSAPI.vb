@@ -16,16 +16,16 @@ Partial Public Class clsTSAPI
     ''' Adding an existing key a second time throws ArgumentException. The same holds for every
     ''' Collection table in this class.
     ''' </summary>
-    Public colMonXTable As Collection
-    Public colInvokeIDTable As Collection
+    Public colMonXTable As New Collection
+    Public colInvokeIDTable As New Collection
     ''' <summary>
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread unless SynchronizingObject is
     ''' set. Its handler can therefore run at the same time as the Windows Forms timers and touch
     ''' the same collections and flags.
     ''' </summary>
     Public WithEvents mytimerMonitorRetrial As System.Timers.Timer
-    Public colMonRetrialTable As Collection
-    Public colUMTextReqTable As Collection
+    Public colMonRetrialTable As New Collection
+    Public colUMTextReqTable As New Collection
     Public BPLicense As structBPLicense
     Public BPVersion As structBPVersion
     Public TerminalType() As String
@@ -40,7 +40,7 @@ Partial Public Class clsTSAPI
     ''' it before then throws NullReferenceException.
     ''' </summary>
     Public arrListJournal() As ArrayList
-    Public arrListJournals As Collection
+    Public arrListJournals As New Collection
     Private MonitorRetryPeriod As Integer
     Private MonitorRetrycounter As Integer
     Private WithEvents mytimer_SQLread As System.Windows.Forms.Timer
@@ -324,7 +324,7 @@ Partial Public Class clsTSAPI
     'Following strings were taken from W314.H include file
     Public ACSreturn() As String
 
-    Private Universalerror() As String ' Error messages for err
+    Private Universalerror(100) As String ' Error messages for err
 
     '   Datatypes used to receive private data structures
     'used in MonitorCrossRef and PollEvent

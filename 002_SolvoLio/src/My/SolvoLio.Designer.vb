@@ -9,7 +9,7 @@ Namespace My.Resources
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    resourceMan = New Global.System.Resources.ResourceManager("SolvoLio.SolvoLio", GetType(SolvoLio).Assembly)
+                    resourceMan = New Global.System.Resources.ResourceManager("SolvoLio.My.SolvoLio", GetType(SolvoLio).Assembly)
                 End If
                 Return resourceMan
             End Get
