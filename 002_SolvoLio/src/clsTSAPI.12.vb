@@ -78,6 +78,14 @@ Partial Public Class clsTSAPI
                     journal("0", "", 0, CurComm, oDevice)
                     CurComm.WindowsCloseClick_Communication(Nothing, Nothing)
             End Select
+            ' A new call comes to the front while only the new-communication page is shown; the
+            ' call buttons follow the state of the shown communication.
+            Select Case oCallData.ConnectionState
+                Case AllCommunications.enumConnectionState.Alerting, AllCommunications.enumConnectionState.Initiate, AllCommunications.enumConnectionState.RingBack
+                    If Communications.GetSelected() Is Communications.NewCommunication Then CurComm.Tab.PerformButtonClick()
+            End Select
+            ButtonEnabledCheck(Communications.GetSelected())
+            ButtonEnabledWrite(Communications.GetSelected())
         Catch ex As Exception
             log_add("TSAPI", "Exception in CallDataAnalyse2: " & ex.Message)
         End Try
