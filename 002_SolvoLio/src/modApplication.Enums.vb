@@ -4,7 +4,8 @@ Partial Module modApplication
     ''' <summary>
     ''' protocolvar. 1 (H323) and 5 (SIP) are the protocols without TSAPI (clsTSAPI.5.vb:441).
     ''' The settings dialog loads TAPIH323/TAPISIP and saves TSAPI_H323/TSAPI_SIP for the same
-    ''' check boxes, and checkConnectInfo tests TSAPIandSIP: these names are one value each.
+    ''' check boxes, and checkConnectInfo tests TSAPIandSIP and TSAPIandTAPI (TSAPI with the TAPI 3
+    ''' H.323 object goTAPI): these names are one value each.
     ''' </summary>
     Public Enum enumProtocol
         TSAPI = 0
@@ -13,7 +14,6 @@ Partial Module modApplication
         TSAPI_SIP = 3
         TAPI = 4
         SIP = 5
-        TSAPIandTAPI = 6
         TAPIMODEM = 7
         H323V6 = 8
         SIPV6 = 9
@@ -39,6 +39,7 @@ Partial Module modApplication
         TAPIH323 = TSAPI_H323
         TAPISIP = TSAPI_SIP
         TSAPIandSIP = TSAPI_SIP
+        TSAPIandTAPI = TSAPI_H323
     End Enum
 
     ''' <summary>

@@ -1,0 +1,208 @@
+Imports System.Linq
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports System.Windows.Forms
+Imports SolvoLio
+Imports Xunit
+
+' The SIP call jobs end to end: the program's own SIP stack (started by MainForm.InitializeCommunications with
+' protocol SIP) talks SIP over UDP to sipp (Debian package sip-tester) on 127.0.0.1.
+Public Class SipCallTests
+
+    Private Shared mainForm As MainForm
+
+    ' Placing a call: Phone_Command DIAL reaches a sipp UAS, the call shows connected in Communications,
+    ' Phone_Command CLEAR ends it with a BYE that sipp sees (sipp exits 0 only after BYE/200).
+    <Fact>
+    Public Sub Sip_Dial_ConnectsToUas_AndClearSendsBye()
+        Dim sippPort As Integer = FreeUdpPort(1)
+        RunWithSipStack(sippPort,
+            Sub(localPort)
+                ' sipp starts after the stack: a sipp UAS aborts on the REGISTER that the stack sends at its start.
+                Using sipp As New Sipp("-sn uas -m 1", sippPort)
+                    modApplication.Phone_Command("DIAL", Nothing, "200")
+                    Dim call1 As AllCommunications.clsCommunication = WaitForCall(AllCommunications.enumConnectionState.Connected)
+                    Assert.NotNull(call1)
+                    Assert.True(call1.CallData.IamTheCaller)
+                    Assert.Equal("200", call1.CallData.CTI_Caller)
+                    Assert.Equal(AllCommunications.enumConnectionState.Connected, TabState(call1))
+
+                    modApplication.Phone_Command("CLEAR", call1)
+                    Assert.Equal(AllCommunications.enumConnectionState.Idle, call1.CallData.ConnectionState)
+                    Assert.Equal(0, sipp.WaitExit())
+                    Assert.DoesNotContain(call1, modApplication.Communications.colCommunications.Cast(Of Object))
+                End Using
+            End Sub)
+    End Sub
+
+    ' An incoming call: sipp's INVITE shows an alerting call; Phone_Command ANSWER connects it (sipp's ACK),
+    ' sipp's BYE makes it idle, and sipp exits 0 only when the whole call went through.
+    <Fact>
+    Public Sub Sip_IncomingCall_Alerts_AnswerConnects_ByeIdles()
+        Dim sippPort As Integer = FreeUdpPort(1)
+        RunWithSipStack(FreeUdpPort(1),
+            Sub(localPort)
+                Using sipp As New Sipp("-sn uac -s 100 -d 2000 -m 1 127.0.0.1:" & localPort, sippPort)
+                    Dim call1 As AllCommunications.clsCommunication = WaitForCall(AllCommunications.enumConnectionState.Alerting)
+                    Assert.NotNull(call1)
+                    Assert.False(call1.CallData.IamTheCaller)
+                    Assert.Equal(AllCommunications.enumConnectionState.Alerting, TabState(call1))
+
+                    modApplication.Phone_Command("ANSWER", call1)
+                    Assert.Same(call1, WaitForCall(AllCommunications.enumConnectionState.Connected))
+                    Assert.Equal(AllCommunications.enumConnectionState.Connected, TabState(call1))
+                    Assert.Equal(0, sipp.WaitExit())
+                    Assert.True(PumpUntil(Function() call1.CallData.ConnectionState = AllCommunications.enumConnectionState.Idle))
+                    Assert.DoesNotContain(call1, modApplication.Communications.colCommunications.Cast(Of Object))
+                End Using
+            End Sub)
+    End Sub
+
+    ' Starts the SIP stack as the Connect button does (protocol SIP, registrar 127.0.0.1:registrarPort), runs
+    ' body with the program's local SIP port, then disconnects and puts the globals back.
+    Private Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer))
+        Dim oldContext As SynchronizationContext = SynchronizationContext.Current
+        Dim oldSettings As clsStructINISettings = modApplication.SettingsBS
+        Dim oldProtocol As Integer = modApplication.protocolvar
+        Dim oldMain As MainForm = modApplication.MainWindow
+        Dim oldComms As AllCommunications = modApplication.Communications
+        Dim oldDevice As clsStrucDevice = modApplication.gDevice
+        Dim oldBooks As AllPhoneBooks = modApplication.Books
+        Dim oldBuddies As AllBuddies = modApplication.Buddies
+        Dim oldBuddy As AllBuddies.strucBuddy = modApplication.gBuddy
+        Dim oldSIP As clsSIP2 = modApplication.goSIP
+        Dim oldTSAPI As clsTSAPI = modApplication.goTSAPI
+        Dim oldInfo As strucConnectInfo = modApplication.ConnectInfo
+        ' SIP events come on the thread that created the SIP control; this thread pumps them (DoEvents).
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim localPort As Integer = FreeUdpPort(2)
+        Try
+            modApplication.SettingsBS = New clsStructINISettings With {.devicevar = "100", .SIPRegistrar = "127.0.0.1",
+                .SIPPortRegistrar = registrarPort, .SIPLocalPort = localPort, .Jabra = False}
+            modApplication.protocolvar = enumProtocol.SIP
+            ' The global objects that MainApplication creates at start.
+            modApplication.Books = New AllPhoneBooks
+            modApplication.Buddies = New AllBuddies
+            modApplication.Communications = New AllCommunications
+            modApplication.gDevice = New clsStrucDevice
+            modApplication.gBuddy = New AllBuddies.strucBuddy
+            ' One main window for all tests: disposing it ends the process (Main_Disposed).
+            If mainForm Is Nothing Then mainForm = New MainForm
+            modApplication.MainWindow = mainForm
+            ' The BS server session is done (InitializeCommunications connects only after it).
+            modApplication.ConnectInfo = New strucConnectInfo With {.BSServerconnected = True}
+
+            modApplication.MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+            Assert.NotNull(modApplication.goSIP)
+            Assert.True(modApplication.ConnectInfo.SIPConnected)
+            Assert.True(modApplication.ConnectInfo.AllConnected)
+
+            body(localPort)
+        Finally
+            Try
+                modApplication.MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
+            Catch
+            End Try
+            modApplication.AutoStart_Timer.Stop()
+            modApplication.goSIP = oldSIP
+            modApplication.goTSAPI = oldTSAPI
+            modApplication.SettingsBS = oldSettings
+            modApplication.protocolvar = oldProtocol
+            modApplication.MainWindow = oldMain
+            modApplication.Communications = oldComms
+            modApplication.gDevice = oldDevice
+            modApplication.Books = oldBooks
+            modApplication.Buddies = oldBuddies
+            modApplication.gBuddy = oldBuddy
+            modApplication.ConnectInfo = oldInfo
+            SynchronizationContext.SetSynchronizationContext(oldContext)
+        End Try
+    End Sub
+
+    ' Pumps the SIP events until a call of the program is in the given state (at most 10 s).
+    Private Shared Function WaitForCall(ByVal state As AllCommunications.enumConnectionState) As AllCommunications.clsCommunication
+        Dim found As AllCommunications.clsCommunication = Nothing
+        PumpUntil(Function()
+                      found = modApplication.Communications.colCommunications.Cast(Of AllCommunications.clsCommunication)().FirstOrDefault(Function(c) c.CallData.ConnectionState = state)
+                      Return found IsNot Nothing
+                  End Function)
+        Return found
+    End Function
+
+    ' Pumps the events of this thread (the SIP control's) until done() holds, at most seconds long.
+    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
+        Dim deadline As DateTime = Now.AddSeconds(seconds)
+        Do
+            Application.DoEvents()
+            If done() Then Return True
+            Thread.Sleep(20)
+        Loop While Now < deadline
+        Return False
+    End Function
+
+    ' The state the call's tab shows.
+    Private Shared Function TabState(ByVal c As AllCommunications.clsCommunication) As AllCommunications.enumConnectionState
+        Return CType(c.Tab.Tag, strucButtonTag).ConnectionState
+    End Function
+
+    ' A UDP port on 127.0.0.1 that is free together with the (count - 1) ports above it.
+    Private Shared Function FreeUdpPort(ByVal count As Integer) As Integer
+        Do
+            Dim first As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            Dim port As Integer = CType(first.Client.LocalEndPoint, IPEndPoint).Port
+            Dim held As New List(Of UdpClient) From {first}
+            Try
+                For i As Integer = 1 To count - 1
+                    held.Add(New UdpClient(New IPEndPoint(IPAddress.Any, port + i)))
+                Next
+                Return port
+            Catch
+            Finally
+                For Each u As UdpClient In held
+                    u.Close()
+                Next
+            End Try
+        Loop
+    End Function
+
+    ' sipp on 127.0.0.1, started by the test, ended by its pid.
+    Private NotInheritable Class Sipp
+        Implements IDisposable
+
+        Private ReadOnly proc As Process
+        Private ReadOnly dir As String = TestHelpers.NewTempDir()
+
+        Public Sub New(ByVal args As String, ByVal port As Integer)
+            Dim psi As New ProcessStartInfo("sipp", "-i 127.0.0.1 -p " & port & " -mp " & FreeUdpPort(4) & " -nostdin -timeout 20s " & args)
+            psi.WorkingDirectory = dir
+            psi.UseShellExecute = False
+            psi.RedirectStandardOutput = True
+            psi.RedirectStandardError = True
+            proc = Process.Start(psi)
+            proc.BeginOutputReadLine()
+            proc.BeginErrorReadLine()
+            ' Ready once it holds its port.
+            PumpUntil(Function()
+                          Try
+                              Using New UdpClient(New IPEndPoint(IPAddress.Loopback, port))
+                              End Using
+                              Return proc.HasExited
+                          Catch
+                              Return True
+                          End Try
+                      End Function, 5)
+        End Sub
+
+        ' Pumps the program's SIP events while sipp runs to its end; its exit code (-1: still running after 15 s).
+        Public Function WaitExit() As Integer
+            Return If(PumpUntil(Function() proc.HasExited, 15), proc.ExitCode, -1)
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            TestHelpers.EndProcess(proc)
+            IO.Directory.Delete(dir, True)
+        End Sub
+    End Class
+
+End Class
