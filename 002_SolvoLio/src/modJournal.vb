@@ -737,6 +737,62 @@ Module modJournal
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Gives MainWindow.JournalGridView its 20 columns (enumJournalColumn: pictures at 0, 2, 4 and 18,
+    ''' the values they stand for and the sort/ID columns hidden) and puts it with HeaderJournal into
+    ''' JournalPanel1; right-click opens ContextMenuStripJournal. Runs before load_MainWindow names
+    ''' the headers and Journal_ColumnOrderApply sets order and widths.
+    ''' </summary>
+    Public Sub Journal_GridCreate()
+        Dim col As DataGridViewColumn
+        Try
+            With MainWindow.JournalGridView
+                .Font = MyFonts.FontNormal
+                .BackgroundColor = GUIColorList1
+                .BorderStyle = BorderStyle.None
+                .CellBorderStyle = DataGridViewCellBorderStyle.None
+                .RowHeadersVisible = False
+                .RowTemplate.Height = 20
+                .SelectionMode = DataGridViewSelectionMode.FullRowSelect
+                .AllowUserToResizeRows = False
+                .AllowUserToDeleteRows = False
+                .AllowUserToAddRows = False
+                .AllowUserToOrderColumns = True
+                .EditMode = DataGridViewEditMode.EditProgrammatically
+                .Dock = DockStyle.Fill
+                .ColumnHeadersHeight = 23
+                .ColumnHeadersDefaultCellStyle.Font = MyFonts.FontSmall
+                .ContextMenuStrip = MainWindow.ContextMenuStripJournal
+                .Columns.Clear()
+                For i As Integer = 0 To 19
+                    Select Case i
+                        Case enumJournalColumn.POS_DIRECTION_PIC, enumJournalColumn.POS_TYP_FINE_PIC, enumJournalColumn.POS_TYP_ROUGH_PIC, enumJournalColumn.POS_ATTRIBUTE_PIC
+                            col = New DataGridViewImageColumn
+                            col.DefaultCellStyle.NullValue = Nothing
+                        Case Else
+                            col = New DataGridViewTextBoxColumn
+                            col.DefaultCellStyle.NullValue = ""
+                    End Select
+                    col.Name = [Enum].GetName(GetType(enumJournalColumn), i)
+                    col.HeaderText = ""
+                    ' Header clicks sort through Journal_SortNow (picture column -> its value column).
+                    col.SortMode = DataGridViewColumnSortMode.Programmatic
+                    Select Case i
+                        Case enumJournalColumn.POS_DIRECTION, enumJournalColumn.POS_TYP_FINE, enumJournalColumn.POS_TYP_ROUGH, enumJournalColumn.POS_ORDERDATE, _
+                             enumJournalColumn.POS_ID, enumJournalColumn.POS_PREV_ID, enumJournalColumn.POS_OUTLOOK_ID, enumJournalColumn.POS_STATUSID, enumJournalColumn.POS_ATTRIBUTE
+                            col.Visible = False
+                    End Select
+                    .Columns.Add(col)
+                Next
+            End With
+            MainWindow.HeaderJournal.Parent = MainWindow.JournalPanel1
+            MainWindow.JournalGridView.Parent = MainWindow.JournalPanel1
+            MainWindow.JournalGridView.BringToFront()
+        Catch ex As Exception
+            log_add("INTERN", "Journal grid could not be created: " & ex.Message)
+        End Try
+    End Sub
+
     Public Sub Journal_ColumnOrderApply()
         Dim PosStrings() As String
         Dim WidthStrings() As String
