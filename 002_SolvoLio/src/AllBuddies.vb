@@ -1369,6 +1369,7 @@ Public Class AllBuddies
                 Catch
                 End Try
                 If oComm.CallData.ConnectionState = AllCommunications.enumConnectionState.Alerting Then
+                    foundAlerting = True
                     foundActiveCalls = True
                     myButtontag.Blink = RingIconVisible
                     oComm.Tab.Invalidate()

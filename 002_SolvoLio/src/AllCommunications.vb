@@ -270,7 +270,7 @@ Public Class AllCommunications
             Try
                 Tab.Visible = Owner.Expanded
                 MainWindow.ToolStripCommunication.Items.Add(Tab)
-                MainWindow.PanelM1.Controls.Add(Panel)
+                MainWindow.ToolStripContainerM1.ContentPanel.Controls.Add(Panel)
                 MainWindow.CommTabPages.Add(TabPage)
                 AddHandler MainWindow.CommTabPages.CurrentPageChanged, AddressOf CommTabPages_CurrentPageChanged
             Catch
@@ -356,6 +356,8 @@ Public Class AllCommunications
         For i As Integer = 1 To colCommunications.Count
             If colCommunications(i) Is Communication Then
                 colCommunications.Remove(i)
+                ' An SMS tab's sent and failed rows go to the journal before its grid goes.
+                If Communication.CommTyp = enumCommTyp.SMS Then SMS_Journal(Communication)
                 Communication.DisposeGUI()
                 Communication.Owner = Nothing
                 RaiseEvent Communication_Released(Communication)

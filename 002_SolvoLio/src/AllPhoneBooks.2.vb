@@ -21,6 +21,8 @@ Partial Public Class AllPhoneBooks
 			.ScrollBars = ScrollBars.Both
 			' Cells can be changed only from code, never by typing in the grid.
 			.EditMode = DataGridViewEditMode.EditProgrammatically
+			' ReadOnly keeps this also where a click would otherwise start editing (Mono).
+			.ReadOnly = True
 			.Dock = DockStyle.Fill
 			.ColumnHeadersHeight = 23
 			.ColumnHeadersDefaultCellStyle.Font = MyFonts.FontSmall

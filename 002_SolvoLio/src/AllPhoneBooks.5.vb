@@ -256,8 +256,8 @@ Partial Public Class AllPhoneBooks
                 Select Case book.DataSource
                     Case enumDataSource.CSVFILE
                         dateiName = book.FileName
-                        ' A name without a backslash is taken relative to appPathData.
-                        If InStr(dateiName, "\") = 0 Then dateiName = appPathData & dateiName
+                        ' A name without a backslash (or the system's path separator) is taken relative to appPathData.
+                        If InStr(dateiName, "\") = 0 And InStr(dateiName, IO.Path.DirectorySeparatorChar) = 0 Then dateiName = appPathData & dateiName
                     Case enumDataSource.OUTLOOKFOLDERID
                         dateiName = appPathData & book.OutlookFolderID & ".csv"
                     Case enumDataSource.OUTLOOKFOLDERNAME

@@ -72,7 +72,7 @@ Partial Public Class AllPhoneBooks
         ACDnumber = Queue
         Mobil = Mobile
         Pager = Fax 'external like Home, Business and Mobile ("Attribute 1-4", MainForm.18.vb:813)
-        Telephone = Business
+        Telephone = Intern ' the devices the BS server monitors (clsStartUpItemViaBSServer; its callers pass Intern)
         Phone = Business
     End Enum
 

@@ -26,7 +26,7 @@ Partial Public Class AllPhoneBooks
 
         Dim b As strucButtonTag = sender.tag
 
-        MsgBox("Phonebook Tab pressed")
+        'MsgBox("Phonebook Tab pressed")
         Try
             Dim Button As ToolStripSplitButton
 
@@ -59,6 +59,7 @@ Partial Public Class AllPhoneBooks
                 Try
                     If sender Is Phonebook.Tab Then
                         Phonebook.Panel.Visible = True
+                        MainWindow.PhonebookTabPages.CurrentPage = Phonebook.TabPage
                         Phonebook.ColumnOrderWidthCorrect()
                         Select Case Phonebook.DataSource
                             Case enumDataSource.File

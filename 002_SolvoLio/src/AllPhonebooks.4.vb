@@ -486,9 +486,10 @@ Partial Public Class AllPhoneBooks
                     Select Case objPhonebook.DataSource 'As File, created by this App
                         Case enumDataSource.File ' File, created by this App
                             strFile = objPhonebook.FileName
-                            ' A file name without a backslash is taken as relative to appPathData;
+                            ' A file name without a backslash or the system's path separator is taken
+                            ' as relative to appPathData;
                             ' one with a backslash is used as given.
-                            If InStr(strFile, "\") = 0 Then
+                            If InStr(strFile, "\") = 0 And InStr(strFile, IO.Path.DirectorySeparatorChar) = 0 Then
                                 strFile = appPathData & strFile
                             End If
                         Case enumDataSource.Outlook

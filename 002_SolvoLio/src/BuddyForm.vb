@@ -208,7 +208,7 @@ Public Class BuddyForm
 	End Sub
 
 	Private Sub WindowsClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WindowsClose.Click
-		MainWindow.View_BuddyVisible.PerformClick()
+		PerformItemClick(MainWindow.View_BuddyVisible)
 	End Sub
 
 	Private Sub WindowsMaximize_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WindowsMaximize.Click

@@ -223,7 +223,7 @@ Public Class LoginForm1
             Protocol_cboBackStageServer.Items.Clear()
             ' Broadcast to port 2621. The list is cleared first because BSServerDetection adds
             ' entries without checking for duplicates.
-            UDP1.UDP_Send("255.255.255.255", 2621, "LOOKUPRASERVER")
+            UDP1.UDP_Send(SettingsBS.DetectBroadcastAddress, 2621, "LOOKUPRASERVER")
 
 
         Catch ex As Exception

@@ -597,7 +597,7 @@ Partial Public Class MainForm
         ' Only direct children are visited. Controls nested in a child container follow that
         ' container's Enabled state.
         For Each ctl In FeatureDiversionPanel.Controls
-            If ctl Is FeatureEditToolStrip Then
+            If ctl Is FeatureDiversionEditToolStrip Then
                 ctl.Enabled = True
             Else
                 ctl.Enabled = Control_Enabled

@@ -401,8 +401,11 @@ Partial Public Class MainForm
             CellLeft = 0
         Next
 
-        ' Mouse events on call-state icons go to the same handlers as the cells. Each call of this
-        ' method adds these handlers again.
+        ' Mouse events on call-state icons go to the same handlers as the cells. The list outlives
+        ' a rebuild, so the handlers of the previous call are removed before they are added.
+        RemoveHandler CellPicCallState.MouseDown, AddressOf CellPanelList_MouseDown
+        RemoveHandler CellPicCallState.MouseEnter, AddressOf CellPanelList_MouseEnter
+        RemoveHandler CellPicCallState.MouseLeave, AddressOf CellPanelList_MouseLeave
         AddHandler CellPicCallState.MouseDown, AddressOf CellPanelList_MouseDown
         AddHandler CellPicCallState.MouseEnter, AddressOf CellPanelList_MouseEnter
         AddHandler CellPicCallState.MouseLeave, AddressOf CellPanelList_MouseLeave

@@ -53,8 +53,10 @@ Partial Public Class MainForm
     ''' Forms timers like this one raise Tick on the UI thread that created the form, so their
     ''' handlers may touch controls directly. Each one starts disabled with the default Interval of
     ''' 100 ms until code sets an interval and starts it.
+    ''' This one runs from the start: the fax monitor (myWebRequest_Data_Received, not on the UI
+    ''' thread) only queues in colFaxData, and the tick hands the queue to Fax_Journal.
     ''' </summary>
-    Dim WithEvents FaxAddtoJournal_timer As New System.Windows.Forms.Timer
+    Dim WithEvents FaxAddtoJournal_timer As New System.Windows.Forms.Timer With {.Interval = 1000, .Enabled = True}
 
 #End Region 'FromPart1 - FaxTimer
 
@@ -398,7 +400,7 @@ Partial Public Class MainForm
 
 #Region "Journal"
 
-    Public WithEvents JournalPanel1 As New Panel
+    Public WithEvents JournalPanel1 As New Panel With {.Dock = DockStyle.Fill}
     Public WithEvents JournalPanel2 As New Panel
     Public HeaderJournal As New clsHeaderTemplate
     Public WithEvents JournalView As New ListView
@@ -452,7 +454,7 @@ Partial Public Class MainForm
     ''' reached.
     ''' </summary>
     Public PhonebookToResultObject = New Object
-    Public WithEvents PhonebookPanel1 As New Panel
+    Public WithEvents PhonebookPanel1 As New Panel With {.Dock = DockStyle.Fill}
     Public WithEvents PhonebookTabPages As New TabPages.PageCollection
 
 #End Region 'FromPart1 - PhonebookTabPages
@@ -845,6 +847,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        ContextMenus_Create()
         ' Any exception while reading or assigning modApplication.MyIcon is caught and dropped.
         ' Construction always completes, and the form keeps the icon it already had.
         Try

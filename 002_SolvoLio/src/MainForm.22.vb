@@ -219,7 +219,7 @@ Partial Public Class MainForm
                     End If
 
                     CommTabPages.CurrentPage = CommTabPages.TabPages(0)
-                    ToolStrip3Communication.PerformClick()
+                    PerformItemClick(ToolStrip3Communication)
 
                 Case Phonebook_Email.Name
                     '----- Auswahl e-mailen

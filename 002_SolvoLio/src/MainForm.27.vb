@@ -584,7 +584,7 @@ Partial Public Class MainForm
                 Case Windows.Forms.MouseButtons.Left
                     ' Left click runs the calendar menu item; right click opens the same menu as
                     ' the buddy cell.
-                    Buddylist_OLCalendar.PerformClick()
+                    PerformItemClick(Buddylist_OLCalendar)
                     Exit Sub
                 Case Windows.Forms.MouseButtons.Right
                     CellPanelList_MouseDown(CellPanelList, e, Index)

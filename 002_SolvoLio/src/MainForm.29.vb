@@ -384,43 +384,43 @@ Partial Public Class MainForm
             Select Case e.ClickedItem.Name
 
                 Case PhoneControlToolStrip_Callback.Name
-                    Comm_Strip1Callback.PerformClick()
+                    PerformItemClick(Comm_Strip1Callback)
 
                 Case PhoneControlToolStrip_Campon.Name
-                    Comm_Strip1Campon.PerformClick()
+                    PerformItemClick(Comm_Strip1Campon)
 
                 Case PhoneControlToolStrip_Conference.Name
-                    Comm_Strip1Conference.PerformClick()
+                    PerformItemClick(Comm_Strip1Conference)
 
                 Case PhoneControlToolStrip_Deflect.Name
-                    Comm_Strip1Deflect.PerformClick()
+                    PerformItemClick(Comm_Strip1Deflect)
 
                 Case PhoneControlToolStrip_DTMF.Name
-                    Comm_Strip1DTMF.PerformClick()
+                    PerformItemClick(Comm_Strip1DTMF)
 
                 Case PhoneControlToolStrip_Hold.Name
-                    Comm_Strip1Hold.PerformClick()
+                    PerformItemClick(Comm_Strip1Hold)
 
                 Case PhoneControlToolStrip_Intrusion.Name
-                    Comm_Strip1Intrusion.PerformClick()
+                    PerformItemClick(Comm_Strip1Intrusion)
 
                 Case PhoneControlToolStrip_MSUAnswer.Name
-                    Comm_Strip1MSUAnswer.PerformClick()
+                    PerformItemClick(Comm_Strip1MSUAnswer)
 
                 Case PhoneControlToolStrip_MSUDial.Name
-                    Comm_Strip1MSUDial.PerformClick()
+                    PerformItemClick(Comm_Strip1MSUDial)
 
                 Case PhoneControlToolStrip_MSUTransfer.Name
-                    Comm_Strip1MSUTransfer.PerformClick()
+                    PerformItemClick(Comm_Strip1MSUTransfer)
 
                 Case PhoneControlToolStrip_Pickup.Name
-                    Comm_Strip1Pickup.PerformClick()
+                    PerformItemClick(Comm_Strip1Pickup)
 
                 Case PhoneControlToolStrip_Recording.Name
-                    Comm_Strip1Recording.PerformClick()
+                    PerformItemClick(Comm_Strip1Recording)
 
                 Case PhoneControlToolStrip_Mailbox.Name
-                    Comm_Strip1Mailbox.PerformClick()
+                    PerformItemClick(Comm_Strip1Mailbox)
 
             End Select
         Catch

@@ -415,6 +415,7 @@ Partial Public Class MainForm
             strucB = Books.GetSelected
             ' The bottom toolbar is shown in select mode or for web data sources.
             strucB.ToolStripBottom.Visible = PhonebookSelectMode Or (strucB.DataSource = enumDataSource.Web)
+            strucB.Panel.Visible = True
             strucB.Panel.BringToFront()
             strucB.Panel.Refresh()
         Catch ex As Exception

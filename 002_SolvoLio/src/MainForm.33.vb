@@ -66,20 +66,25 @@ Partial Public Class MainForm
         ' Each layout step has its own Try, so one failing control doesn't stop the rest from
         ' being placed.
         Try
+            ToolStrip2SplitButtonHelp.AutoSize = True
+            ToolStrip2SplitButtonView.AutoSize = True
+            ToolStrip2SplitButtonSettings.AutoSize = True
+            ' Switching AutoSize on and then off sizes each button to its current text once, then
+            ' fixes that width until the next resize. The strip is placed and rounded after that,
+            ' so its region covers the buttons' new width. The size is also set from the text:
+            ' Mono lays a button without AutoSize out at the size last set to it.
+            ToolStrip2SplitButtonHelp.Size = ToolStrip2SplitButtonHelp.GetPreferredSize(Size.Empty)
+            ToolStrip2SplitButtonView.Size = ToolStrip2SplitButtonView.GetPreferredSize(Size.Empty)
+            ToolStrip2SplitButtonSettings.Size = ToolStrip2SplitButtonSettings.GetPreferredSize(Size.Empty)
+            ToolStrip2SplitButtonHelp.AutoSize = False
+            ToolStrip2SplitButtonView.AutoSize = False
+            ToolStrip2SplitButtonSettings.AutoSize = False
             ' This keeps a 10-px gap left of WindowsMinimize. With Left 500 and width 120,
             ' ToolStrip2 goes to 370.
             ToolStrip2.Left = WindowsMinimize.Left - ToolStrip2.Width - 10
             ToolStrip2.Visible = True
             roundOffLabel(ToolStrip2, 10)
             ToolStrip2.BringToFront()
-            ToolStrip2SplitButtonHelp.AutoSize = True
-            ToolStrip2SplitButtonView.AutoSize = True
-            ToolStrip2SplitButtonSettings.AutoSize = True
-            ' Switching AutoSize on and then off sizes each button to its current text once, then
-            ' fixes that width until the next resize.
-            ToolStrip2SplitButtonHelp.AutoSize = False
-            ToolStrip2SplitButtonView.AutoSize = False
-            ToolStrip2SplitButtonSettings.AutoSize = False
 
         Catch ex As Exception
 
@@ -200,7 +205,7 @@ Partial Public Class MainForm
                         Case AllCommunications.enumConnectionState.Onhold
                             PhoneControlToolStrip_Up.PerformClick()
                         Case AllCommunications.enumConnectionState.OnholdbyOrig, AllCommunications.enumConnectionState.OnholdbyTrans
-                            Comm_Strip1Hold.PerformClick()
+                            PerformItemClick(Comm_Strip1Hold)
                     End Select
 
                 Catch

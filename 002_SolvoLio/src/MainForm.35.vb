@@ -108,4 +108,47 @@ Partial Public Class MainForm
         Next
     End Sub
 
+    ''' <summary>
+    ''' Puts the phone-book and journal context-menu items and the phone-book edit card's strip
+    ''' (fields of MainForm.2.vb) into place. ContextMenuStripPhonebook_ItemClicked and
+    ''' PhonebookEditToolStrip_ItemClicked tell their items apart by Name, so these get their field
+    ''' names; the book items of the Copy and Move submenus (FillPhonebooksDropDownCopyMove) go to the
+    ''' same handler. The journal menu itself is refilled on every opening; its Copy, Export and
+    ''' Filter submenus hold their items from here (Filter in the order of SettingsBS.JournalFilter).
+    ''' The edit card (UserDataEdit, put in by its callers) sits with its strip in PhonebookPanel2Edit
+    ''' in PanelM2, hidden until an entry is added, edited or shown.
+    ''' </summary>
+    Private Sub ContextMenus_Create()
+        Try
+            Dim PhonebookItems() As ToolStripItem = {Phonebook_Label1, Phonebook_Label1Separator, Phonebook_AddEntry, Phonebook_EditEntry, Phonebook_ShowEntry, Phonebook_DeleteEntry, _
+                                                     Phonebook_Dial, Phonebook_SMS, Phonebook_Email, Phonebook_CopyMove, Phonebook_Synchronize, Phonebook_Properties}
+            Dim PhonebookNames() As String = {"Phonebook_Label1", "Phonebook_Label1Separator", "Phonebook_AddEntry", "Phonebook_EditEntry", "Phonebook_ShowEntry", "Phonebook_DeleteEntry", _
+                                              "Phonebook_Dial", "Phonebook_SMS", "Phonebook_Email", "Phonebook_CopyMove", "Phonebook_Synchronize", "Phonebook_Properties"}
+            For i As Integer = 0 To PhonebookItems.Length - 1
+                PhonebookItems(i).Name = PhonebookNames(i)
+            Next
+            Phonebook_Copy.Name = "Phonebook_Copy"
+            Phonebook_Move.Name = "Phonebook_Move"
+            Phonebook_CopyMove.DropDownItems.AddRange(New ToolStripItem() {Phonebook_Copy, Phonebook_Move})
+            ContextMenuStripPhonebook.Items.AddRange(PhonebookItems)
+            AddHandler Phonebook_Copy.DropDownItemClicked, AddressOf ContextMenuStripPhonebook_ItemClicked
+            AddHandler Phonebook_Move.DropDownItemClicked, AddressOf ContextMenuStripPhonebook_ItemClicked
+
+            CMS_Journal_Copy.DropDownItems.AddRange(New ToolStripItem() {CMS_Journal_Copy_Name, CMS_Journal_Copy_Number})
+            CMS_Journal_Export.DropDownItems.AddRange(New ToolStripItem() {CMS_Journal_Export_File, CMS_Journal_Export_Excel})
+            CMS_Journal_Filter.DropDownItems.AddRange(New ToolStripItem() {CMS_Journal_Filter_CallIntern, CMS_Journal_Filter_CallExtern, CMS_Journal_Filter_CallIn, CMS_Journal_Filter_CallOut})
+
+            PhonebookEditButtonSaveClose.Name = "PhonebookEditButtonSaveClose"
+            PhonebookEditButtonRemove.Name = "PhonebookEditButtonRemove"
+            PhonebookEditButtonClose.Name = "PhonebookEditButtonClose"
+            PhonebookEditToolStrip.Items.AddRange(New ToolStripItem() {PhonebookEditButtonSaveClose, PhonebookEditButtonRemove, PhonebookEditButtonClose})
+            PhonebookEditToolStrip.Dock = DockStyle.Bottom
+            PhonebookEditToolStrip.Parent = PhonebookPanel2Edit
+            PhonebookPanel2Edit.Dock = DockStyle.Fill
+            PhonebookPanel2Edit.Visible = False
+            PhonebookPanel2Edit.Parent = PanelM2
+        Catch
+        End Try
+    End Sub
+
 End Class

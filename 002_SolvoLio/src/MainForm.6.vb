@@ -460,9 +460,9 @@ Partial Public Class MainForm
             Else
                 Select Case e.KeyCode
                     Case Keys.Escape
-                        If Me.PhonebookPanel2Edit.Visible Then Me.PhonebookEditButtonClose.PerformClick()
-                        If Me.FeatureDiversionPanel.Visible Then Me.FeatureDiversionEditButtonClose.PerformClick()
-                        If Me.FeatureInfoPanel.Visible Then Me.FeatureEditButtonClose.PerformClick()
+                        If Me.PhonebookPanel2Edit.Visible Then PerformItemClick(Me.PhonebookEditButtonClose)
+                        If Me.FeatureDiversionPanel.Visible Then PerformItemClick(Me.FeatureDiversionEditButtonClose)
+                        If Me.FeatureInfoPanel.Visible Then PerformItemClick(Me.FeatureEditButtonClose)
                     Case Keys.Delete
                         If Me.PhonebookPanel2Edit.Visible Then
                             If UserDataEdit.txtName.SelectionLength > 0 Or UserDataEdit.cboPhone.SelectionLength > 0 Or UserDataEdit.cboServer.SelectionLength > 0 Or _
@@ -488,7 +488,7 @@ Partial Public Class MainForm
                         Me.PhoneControlToolStrip_Transfer.PerformClick()
 
                     Case Keys.F6
-                        Me.Help_Trace.PerformClick()
+                        PerformItemClick(Me.Help_Trace)
                     Case Keys.F7
                         Me.ToolStripSplitButtonCommunicationFixed.PerformButtonClick()
 

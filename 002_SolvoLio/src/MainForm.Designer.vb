@@ -486,6 +486,15 @@ Partial Class MainForm
         Me.ToolStripSearch.Name = "ToolStripSearch"
         Me.ToolStripSplitButtonSearchFixed.Name = "ToolStripSplitButtonSearchFixed"
         Me.ToolStripSplitButtonSearchFixed.Tag = New strucButtonTag
+        Me.ContextMenuSearch.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Search_InString, Me.Search_MatchCase, Me.Search_Immediate, Me.Search_BestMatch})
+        Me.ContextMenuSearch.Name = "ContextMenuSearch"
+        For Each SearchOption As ToolStripMenuItem In Me.ContextMenuSearch.Items
+            SearchOption.CheckOnClick = True
+        Next
+        Me.Search_InString.Name = "Search_InString"
+        Me.Search_MatchCase.Name = "Search_MatchCase"
+        Me.Search_Immediate.Name = "Search_Immediate"
+        Me.Search_BestMatch.Name = "Search_BestMatch"
         Me.ToolStripSplitTextSearch.AutoSize = False
         Me.ToolStripSplitTextSearch.Name = "ToolStripSplitTextSearch"
         Me.ToolStripSplitTextSearch.Size = New System.Drawing.Size(140, 23)
@@ -604,7 +613,7 @@ Partial Class MainForm
         Me.NewUMgrp.Controls.Add(Me.NewUMradVoice)
         Me.NewUMgrp.Controls.Add(Me.NewUMradText)
         Me.NewUMgrp.Controls.Add(Me.NewUMradCallback)
-        Me.NewUMgrp.Location = New System.Drawing.Point(10, 90)
+        Me.NewUMgrp.Location = New System.Drawing.Point(80, 106)
         Me.NewUMgrp.Name = "NewUMgrp"
         Me.NewUMgrp.Size = New System.Drawing.Size(320, 100)
         Me.NewUMgrp.Visible = False
@@ -639,7 +648,160 @@ Partial Class MainForm
         Me.NewUMTSI_Play.Image = Me.ImageListGeneral16.Images("PLAY")
         Me.NewUMTSI_Play.Name = "NewUMTSI_Play"
         Me.PhoneNewToolStrip.Items.Add(Me.NewTSI_Resolve)
+        Me.NewTSI_Resolve.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.NewTSI_Resolve.Image = Me.ImageListGeneral16.Images("RESOLVE")
         Me.NewTSI_Resolve.Name = "NewTSI_Resolve"
+        '
+        'PanelCommunicationNew: header, type of the new communication (PhoneNewCombo), recipients
+        '(PhonebookTo, PhoneRichtTextTo with PhoneNewToolStrip above its right end), SMS text and
+        'instant message below (sized in PanelCommunicationNew_Resize)
+        '
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneInstantMessage)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneSMSText)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneSMSTextBorder)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneSMSLabel)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneNewToolStrip)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneRichtTextTo)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhonebookTo)
+        Me.PanelCommunicationNew.Controls.Add(Me.PhoneNewCombo)
+        Me.PanelCommunicationNew.Controls.Add(Me.HeaderNewCommunication)
+        Me.HeaderNewCommunication.Name = "HeaderNewCommunication"
+        Me.PhoneNewCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PhoneNewCombo.ImageList = Me.ImageListCommunication16
+        Me.PhoneNewCombo.Location = New System.Drawing.Point(10, 46)
+        Me.PhoneNewCombo.Name = "PhoneNewCombo"
+        Me.PhoneNewCombo.Size = New System.Drawing.Size(180, 21)
+        Me.PhonebookTo.Location = New System.Drawing.Point(10, 80)
+        Me.PhonebookTo.Name = "PhonebookTo"
+        Me.PhonebookTo.Size = New System.Drawing.Size(68, 20)
+        Me.PhoneRichtTextTo.AllowDrop = True
+        Me.PhoneRichtTextTo.ContextMenuStrip = Me.ContextMenuNewPhoneTo
+        Me.PhoneRichtTextTo.Location = New System.Drawing.Point(80, 76)
+        Me.PhoneRichtTextTo.Multiline = False
+        Me.PhoneRichtTextTo.Name = "PhoneRichtTextTo"
+        Me.PhoneRichtTextTo.Size = New System.Drawing.Size(230, 24)
+        Me.PhoneNewToolStrip.Dock = System.Windows.Forms.DockStyle.None
+        Me.PhoneNewToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.PhoneNewToolStrip.Name = "PhoneNewToolStrip"
+        Me.PhoneSMSLabel.Location = New System.Drawing.Point(80, 106)
+        Me.PhoneSMSLabel.Name = "PhoneSMSLabel"
+        Me.PhoneSMSLabel.Size = New System.Drawing.Size(300, 16)
+        Me.PhoneSMSLabel.Visible = False
+        Me.PhoneSMSTextBorder.Name = "PhoneSMSTextBorder"
+        Me.PhoneSMSText.Location = New System.Drawing.Point(80, 124)
+        Me.PhoneSMSText.Name = "PhoneSMSText"
+        Me.PhoneSMSText.Size = New System.Drawing.Size(230, 60)
+        Me.PhoneSMSText.Visible = False
+        Me.PhoneInstantMessage.Location = New System.Drawing.Point(80, 106)
+        Me.PhoneInstantMessage.Name = "PhoneInstantMessage"
+        Me.PhoneInstantMessage.Visible = False
+        Me.ContextMenuNewPhoneTo.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CutToolStripMenuItem, Me.CopyToolStripMenuItem, Me.PasteToolStripMenuItem, Me.DeleteToolStripMenuItem})
+        Me.ContextMenuNewPhoneTo.Name = "ContextMenuNewPhoneTo"
+        Me.CutToolStripMenuItem.Name = "CutToolStripMenuItem"
+        Me.CopyToolStripMenuItem.Name = "CopyToolStripMenuItem"
+        Me.PasteToolStripMenuItem.Name = "PasteToolStripMenuItem"
+        Me.DeleteToolStripMenuItem.Name = "DeleteToolStripMenuItem"
+        '
+        'CommTabPages: tab 0 is the new communication, the calls add theirs (AllCommunications)
+        '
+        Me.ToolStripContainerM1.ContentPanel.Controls.Add(Me.CommTabPages)
+        Me.CommTabPages.Add(New TabPages.TabPage("New communication") With {.CanClose = False})
+        Me.CommTabPages.Dock = System.Windows.Forms.DockStyle.Top
+        Me.CommTabPages.Name = "CommTabPages"
+        '
+        'CommToolStrip1: phone control buttons below the communication (PhoneControlPosition 0 =
+        'bottom); the function menu ContextMenuStripFunction1 opens from CommStrip1Function
+        '
+        Me.ToolStripContainerM1.BottomToolStripPanel.Controls.Add(Me.CommToolStrip1)
+        Me.CommToolStrip1.Dock = System.Windows.Forms.DockStyle.None
+        Me.CommToolStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.CommToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PhoneControlToolStrip_Up, Me.PhoneControlToolStrip_Down, Me.PhoneControlToolStrip_Transfer, Me.PhoneControlToolStrip_SendSMS, Me.PhoneControlToolStrip_SendUM, Me.PhoneControlToolStrip_SendIM, Me.PhoneControlToolStrip_DeleteIM, Me.PhoneControlToolStrip_Ready, Me.PhoneControlToolStrip_Clerical, Me.PhoneControlToolStrip_Pause, Me.PhoneControlToolStrip_MSUDial, Me.PhoneControlToolStrip_MSUAnswer, Me.PhoneControlToolStrip_MSUTransfer, Me.PhoneControlToolStrip_Hold, Me.PhoneControlToolStrip_Deflect, Me.PhoneControlToolStrip_DTMF, Me.PhoneControlToolStrip_Conference, Me.PhoneControlToolStrip_Pickup, Me.PhoneControlToolStrip_Callback, Me.PhoneControlToolStrip_Campon, Me.PhoneControlToolStrip_Intrusion, Me.PhoneControlToolStrip_Recording, Me.PhoneControlToolStrip_Mailbox, Me.CommStrip1Function})
+        Me.CommToolStrip1.Name = "CommToolStrip1"
+        Me.PhoneControlToolStrip_Up.Image = Me.ImageList42_26.Images("UP")
+        Me.PhoneControlToolStrip_Up.Name = "PhoneControlToolStrip_Up"
+        Me.PhoneControlToolStrip_Down.Image = Me.ImageList42_26.Images("DOWN")
+        Me.PhoneControlToolStrip_Down.Name = "PhoneControlToolStrip_Down"
+        Me.PhoneControlToolStrip_Transfer.Image = Me.ImageList42_26.Images("TRANSFER")
+        Me.PhoneControlToolStrip_Transfer.Name = "PhoneControlToolStrip_Transfer"
+        Me.PhoneControlToolStrip_SendSMS.Name = "PhoneControlToolStrip_SendSMS"
+        Me.PhoneControlToolStrip_SendUM.Name = "PhoneControlToolStrip_SendUM"
+        Me.PhoneControlToolStrip_SendIM.Name = "PhoneControlToolStrip_SendIM"
+        Me.PhoneControlToolStrip_DeleteIM.Name = "PhoneControlToolStrip_DeleteIM"
+        Me.PhoneControlToolStrip_Ready.Name = "PhoneControlToolStrip_Ready"
+        Me.PhoneControlToolStrip_Clerical.Name = "PhoneControlToolStrip_Clerical"
+        Me.PhoneControlToolStrip_Pause.Name = "PhoneControlToolStrip_Pause"
+        Me.PhoneControlToolStrip_MSUDial.Name = "PhoneControlToolStrip_MSUDial"
+        Me.PhoneControlToolStrip_MSUAnswer.Name = "PhoneControlToolStrip_MSUAnswer"
+        Me.PhoneControlToolStrip_MSUTransfer.Name = "PhoneControlToolStrip_MSUTransfer"
+        Me.PhoneControlToolStrip_Hold.Name = "PhoneControlToolStrip_Hold"
+        Me.PhoneControlToolStrip_Deflect.Name = "PhoneControlToolStrip_Deflect"
+        Me.PhoneControlToolStrip_DTMF.Name = "PhoneControlToolStrip_DTMF"
+        Me.PhoneControlToolStrip_Conference.Name = "PhoneControlToolStrip_Conference"
+        Me.PhoneControlToolStrip_Pickup.Name = "PhoneControlToolStrip_Pickup"
+        Me.PhoneControlToolStrip_Callback.Name = "PhoneControlToolStrip_Callback"
+        Me.PhoneControlToolStrip_Campon.Name = "PhoneControlToolStrip_Campon"
+        Me.PhoneControlToolStrip_Intrusion.Name = "PhoneControlToolStrip_Intrusion"
+        Me.PhoneControlToolStrip_Recording.Name = "PhoneControlToolStrip_Recording"
+        Me.PhoneControlToolStrip_Mailbox.Image = Me.ImageList42_26.Images("MAILBOX")
+        Me.PhoneControlToolStrip_Mailbox.Name = "PhoneControlToolStrip_Mailbox"
+        Me.CommStrip1Function.Name = "CommStrip1Function"
+        Me.ContextMenuStripFunction1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Comm_Strip1Up, Me.Comm_Strip1Down, Me.Comm_Strip1Transfer, Me.Comm_Strip1Mailbox, Me.Comm_Strip1MSUSeparator, Me.Comm_Strip1MSUDial, Me.Comm_Strip1MSUAnswer, Me.Comm_Strip1MSUTransfer, Me.Comm_Strip1Hold, Me.Comm_Strip1Deflect, Me.Comm_Strip1DTMF, Me.Comm_Strip1Conference, Me.Comm_Strip1Pickup, Me.Comm_Strip1Callback, Me.Comm_Strip1Campon, Me.Comm_Strip1Intrusion, Me.Comm_Strip1Recording})
+        Me.ContextMenuStripFunction1.Name = "ContextMenuStripFunction1"
+        Me.Comm_Strip1Up.Name = "Comm_Strip1Up"
+        Me.Comm_Strip1Down.Name = "Comm_Strip1Down"
+        Me.Comm_Strip1Transfer.Name = "Comm_Strip1Transfer"
+        Me.Comm_Strip1Mailbox.Name = "Comm_Strip1Mailbox"
+        Me.Comm_Strip1MSUDial.Name = "Comm_Strip1MSUDial"
+        Me.Comm_Strip1MSUAnswer.Name = "Comm_Strip1MSUAnswer"
+        Me.Comm_Strip1MSUTransfer.Name = "Comm_Strip1MSUTransfer"
+        Me.Comm_Strip1Hold.Name = "Comm_Strip1Hold"
+        Me.Comm_Strip1Deflect.Name = "Comm_Strip1Deflect"
+        Me.Comm_Strip1DTMF.Name = "Comm_Strip1DTMF"
+        Me.Comm_Strip1Conference.Name = "Comm_Strip1Conference"
+        Me.Comm_Strip1Pickup.Name = "Comm_Strip1Pickup"
+        Me.Comm_Strip1Callback.Name = "Comm_Strip1Callback"
+        Me.Comm_Strip1Campon.Name = "Comm_Strip1Campon"
+        Me.Comm_Strip1Intrusion.Name = "Comm_Strip1Intrusion"
+        Me.Comm_Strip1Recording.Name = "Comm_Strip1Recording"
+        '
+        'Status strip items (matched by Name) and the volume menu: item 0 speaker, item 1 microphone
+        '
+        Me.StatusConnect.Name = "StatusConnect"
+        Me.StatusConnectWarning.Name = "StatusConnectWarning"
+        Me.StatusForward.Name = "StatusForward"
+        Me.StatusProfile.Name = "StatusProfile"
+        Me.StatusInfo.Name = "StatusInfo"
+        Me.StatusMute.Name = "StatusMute"
+        Me.StatusVolumeSelect.Name = "StatusVolumeSelect"
+        Me.StatusVolumeSelect.DropDownItems.Add("Headphone", Me.ImageListGeneral24.Images("LOUDSPEAKER")).Tag = "SPEAKER"
+        Me.StatusVolumeSelect.DropDownItems.Add("Handset", Me.ImageListGeneral24.Images("MICROPHONE")).Tag = "MICROPHONE"
+        Me.StatusVolumeUp.Image = Me.ImageListGeneral24.Images("VOLUMEUP")
+        Me.StatusVolumeUp.Name = "StatusVolumeUp"
+        Me.StatusVolumeDown.Image = Me.ImageListGeneral32.Images("VOLUMEDOWN")
+        Me.StatusVolumeDown.Name = "StatusVolumeDown"
+        Me.StatusProgressLabel.Name = "StatusProgressLabel"
+        Me.StatusProgressBar.Name = "StatusProgressBar"
+        '
+        'ContextMenuStripBuddylist (filled by BuddyTreeviewFieldOpenContext, clicks matched by Name)
+        '
+        Me.ContextMenuStripBuddylist.Name = "ContextMenuStripBuddylist"
+        Me.Buddylist_BuddyLabel.Name = "Buddylist_BuddyLabel"
+        Me.Buddylist_AddGroup.Name = "Buddylist_AddGroup"
+        Me.Buddylist_EditEntry.Name = "Buddylist_EditEntry"
+        Me.Buddylist_RenameGroup.Name = "Buddylist_RenameGroup"
+        Me.Buddylist_DeleteEntry.Name = "Buddylist_DeleteEntry"
+        Me.Buddylist_Dial.Name = "Buddylist_Dial"
+        Me.Buddylist_Pickup.Name = "Buddylist_Pickup"
+        Me.Buddylist_DeflectFrom.Name = "Buddylist_DeflectFrom"
+        Me.Buddylist_DeflectTo.Name = "Buddylist_DeflectTo"
+        Me.Buddylist_SMSTo.Name = "Buddylist_SMSTo"
+        Me.Buddylist_Diversion.Name = "Buddylist_Diversion"
+        Me.Buddylist_Info.Name = "Buddylist_Info"
+        Me.Buddylist_OLCalendar.Name = "Buddylist_OLCalendar"
+        Me.Buddylist_OLContact.Name = "Buddylist_OLContact"
+        Me.Buddylist_Email.Name = "Buddylist_Email"
+        Me.Buddylist_Communications.Name = "Buddylist_Communications"
+        Me.Buddylist_PopUp.Name = "Buddylist_PopUp"
         '
         'ContextMenuStripView (ToolStrip2SplitButtonView) with the tool bar functions and the
         'integrated windows; ContextMenuStripHelp; ContextMenuStripCommunication
@@ -680,6 +842,164 @@ Partial Class MainForm
         Me.ContextMenuStripCommunication.Name = "ContextMenuStripCommunication"
         Me.Communication_Properties.Name = "Communication_Properties"
         Me.Communication_Properties.Text = "Properties..."
+        '
+        'FeaturePanel1 (parent PanelM1 in Select_MainPanel): diversion, info and profile panels
+        '
+        Me.FeaturePanel1.Controls.Add(Me.FeatureDiversionPanel)
+        Me.FeaturePanel1.Controls.Add(Me.FeatureInfoPanel)
+        Me.FeaturePanel1.Controls.Add(Me.FeatureProfilePanel)
+        Me.FeaturePanel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FeaturePanel1.Name = "FeaturePanel1"
+        Me.FeaturePanel1.Visible = False
+        Me.FeatureProfilePanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FeatureProfilePanel.Name = "FeatureProfilePanel"
+        Me.FeatureProfilePanel.Visible = False
+        '
+        'FeatureDiversionPanel (also shown in DiversionForm): header, FeatureDiversionLayout with
+        'the diversion kinds (FeatureDiversionPanel2) and the target (Diversion_UserData), Apply/Close
+        '
+        Me.FeatureDiversionPanel.Controls.Add(Me.FeatureDiversionLayout)
+        Me.FeatureDiversionPanel.Controls.Add(Me.FeatureDiversionEditToolStrip)
+        Me.FeatureDiversionPanel.Controls.Add(Me.HeaderDiversion)
+        Me.FeatureDiversionPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FeatureDiversionPanel.Name = "FeatureDiversionPanel"
+        Me.FeatureDiversionPanel.Visible = False
+        Me.HeaderDiversion.Name = "HeaderDiversion"
+        Me.FeatureDiversionLayout.AutoSize = True
+        Me.FeatureDiversionLayout.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+        Me.FeatureDiversionLayout.ColumnCount = 1
+        Me.FeatureDiversionLayout.Controls.Add(Me.FeatureDiversionPanel2, 0, 0)
+        Me.FeatureDiversionLayout.Controls.Add(Me.Diversion_UserData, 0, 1)
+        Me.FeatureDiversionLayout.Dock = System.Windows.Forms.DockStyle.Top
+        Me.FeatureDiversionLayout.Name = "FeatureDiversionLayout"
+        Me.FeatureDiversionPanel2.Controls.Add(Me.Diversion_grpDiversion)
+        Me.FeatureDiversionPanel2.Name = "FeatureDiversionPanel2"
+        Me.FeatureDiversionPanel2.Size = New System.Drawing.Size(300, 170)
+        Me.Diversion_UserData.Name = "Diversion_UserData"
+        Me.Diversion_grpDiversion.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbl_DiversionDirect, Me.Diversion_chkDirect, Me.lbl_DiversionOnBusy, Me.Diversion_chkBusyIntern, Me.Diversion_chkBusyExtern, Me.lbl_DiversionNoAnwser, Me.Diversion_chkNoAnswerIntern, Me.Diversion_chkNoAnswerExtern})
+        Me.Diversion_grpDiversion.Location = New System.Drawing.Point(10, 5)
+        Me.Diversion_grpDiversion.Name = "Diversion_grpDiversion"
+        Me.Diversion_grpDiversion.Size = New System.Drawing.Size(285, 160)
+        Me.lbl_DiversionDirect.Location = New System.Drawing.Point(10, 22)
+        Me.lbl_DiversionDirect.Name = "lbl_DiversionDirect"
+        Me.lbl_DiversionDirect.Size = New System.Drawing.Size(110, 20)
+        Me.Diversion_chkDirect.Location = New System.Drawing.Point(125, 20)
+        Me.Diversion_chkDirect.Name = "Diversion_chkDirect"
+        Me.Diversion_chkDirect.Size = New System.Drawing.Size(150, 20)
+        Me.lbl_DiversionOnBusy.Location = New System.Drawing.Point(10, 67)
+        Me.lbl_DiversionOnBusy.Name = "lbl_DiversionOnBusy"
+        Me.lbl_DiversionOnBusy.Size = New System.Drawing.Size(110, 20)
+        Me.Diversion_chkBusyIntern.Location = New System.Drawing.Point(125, 56)
+        Me.Diversion_chkBusyIntern.Name = "Diversion_chkBusyIntern"
+        Me.Diversion_chkBusyIntern.Size = New System.Drawing.Size(150, 20)
+        Me.Diversion_chkBusyExtern.Location = New System.Drawing.Point(125, 78)
+        Me.Diversion_chkBusyExtern.Name = "Diversion_chkBusyExtern"
+        Me.Diversion_chkBusyExtern.Size = New System.Drawing.Size(150, 20)
+        Me.lbl_DiversionNoAnwser.Location = New System.Drawing.Point(10, 117)
+        Me.lbl_DiversionNoAnwser.Name = "lbl_DiversionNoAnwser"
+        Me.lbl_DiversionNoAnwser.Size = New System.Drawing.Size(110, 20)
+        Me.Diversion_chkNoAnswerIntern.Location = New System.Drawing.Point(125, 106)
+        Me.Diversion_chkNoAnswerIntern.Name = "Diversion_chkNoAnswerIntern"
+        Me.Diversion_chkNoAnswerIntern.Size = New System.Drawing.Size(150, 20)
+        Me.Diversion_chkNoAnswerExtern.Location = New System.Drawing.Point(125, 128)
+        Me.Diversion_chkNoAnswerExtern.Name = "Diversion_chkNoAnswerExtern"
+        Me.Diversion_chkNoAnswerExtern.Size = New System.Drawing.Size(150, 20)
+        Me.FeatureDiversionEditToolStrip.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.FeatureDiversionEditToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.FeatureDiversionEditToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FeatureDiversionEditButtonApply, Me.FeatureDiversionEditButtonClose})
+        Me.FeatureDiversionEditToolStrip.Name = "FeatureDiversionEditToolStrip"
+        Me.FeatureDiversionEditButtonApply.Name = "FeatureDiversionEditButtonApply"
+        Me.FeatureDiversionEditButtonClose.Name = "FeatureDiversionEditButtonClose"
+        '
+        'FeatureInfoPanel (also shown in InfoForm): header, InfoBS_TabControl (its tabs are put in
+        'on opening), Edit/OK/Cancel
+        '
+        Me.FeatureInfoPanel.Controls.Add(Me.InfoBS_TabControl)
+        Me.FeatureInfoPanel.Controls.Add(Me.FeatureEditToolStrip)
+        Me.FeatureInfoPanel.Controls.Add(Me.HeaderInfo)
+        Me.FeatureInfoPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FeatureInfoPanel.Name = "FeatureInfoPanel"
+        Me.FeatureInfoPanel.Visible = False
+        Me.HeaderInfo.Name = "HeaderInfo"
+        Me.InfoBS_TabControl.Controls.Add(Me.BSInfoTab)
+        Me.InfoBS_TabControl.Controls.Add(Me.PresenceInfoTab)
+        Me.InfoBS_TabControl.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.InfoBS_TabControl.Name = "InfoBS_TabControl"
+        Me.BSInfoTab.Controls.AddRange(New System.Windows.Forms.Control() {Me.InfoBS_chkShowInfo, Me.InfoBS_txtInfoBS, Me.InfoBS_grpPreferredCommunication, Me.InfoBS_chkPopUp})
+        Me.BSInfoTab.Name = "BSInfoTab"
+        Me.InfoBS_chkShowInfo.Location = New System.Drawing.Point(10, 10)
+        Me.InfoBS_chkShowInfo.Name = "InfoBS_chkShowInfo"
+        Me.InfoBS_chkShowInfo.Size = New System.Drawing.Size(280, 20)
+        Me.InfoBS_txtInfoBS.Location = New System.Drawing.Point(10, 32)
+        Me.InfoBS_txtInfoBS.Multiline = True
+        Me.InfoBS_txtInfoBS.Name = "InfoBS_txtInfoBS"
+        Me.InfoBS_txtInfoBS.Size = New System.Drawing.Size(300, 40)
+        Me.InfoBS_grpPreferredCommunication.Controls.AddRange(New System.Windows.Forms.Control() {Me.InfoBS_chkCallMeOn, Me.InfoBS_txtCallMeOn, Me.InfoBS_llblCallMeOn, Me.InfoBS_chkSMSTo, Me.InfoBS_txtSMSTo, Me.InfoBS_llblSMSTo, Me.InfoBS_chkEmailTo, Me.InfoBS_txtEmailTo, Me.InfoBS_llblEmailTo})
+        Me.InfoBS_grpPreferredCommunication.Location = New System.Drawing.Point(10, 80)
+        Me.InfoBS_grpPreferredCommunication.Name = "InfoBS_grpPreferredCommunication"
+        Me.InfoBS_grpPreferredCommunication.Size = New System.Drawing.Size(300, 106)
+        Me.InfoBS_chkCallMeOn.Location = New System.Drawing.Point(10, 20)
+        Me.InfoBS_chkCallMeOn.Name = "InfoBS_chkCallMeOn"
+        Me.InfoBS_chkCallMeOn.Size = New System.Drawing.Size(110, 20)
+        Me.InfoBS_txtCallMeOn.Location = New System.Drawing.Point(125, 19)
+        Me.InfoBS_txtCallMeOn.Name = "InfoBS_txtCallMeOn"
+        Me.InfoBS_txtCallMeOn.Size = New System.Drawing.Size(165, 20)
+        Me.InfoBS_llblCallMeOn.Location = New System.Drawing.Point(125, 22)
+        Me.InfoBS_llblCallMeOn.Name = "InfoBS_llblCallMeOn"
+        Me.InfoBS_llblCallMeOn.Size = New System.Drawing.Size(165, 18)
+        Me.InfoBS_chkSMSTo.Location = New System.Drawing.Point(10, 48)
+        Me.InfoBS_chkSMSTo.Name = "InfoBS_chkSMSTo"
+        Me.InfoBS_chkSMSTo.Size = New System.Drawing.Size(110, 20)
+        Me.InfoBS_txtSMSTo.Location = New System.Drawing.Point(125, 47)
+        Me.InfoBS_txtSMSTo.Name = "InfoBS_txtSMSTo"
+        Me.InfoBS_txtSMSTo.Size = New System.Drawing.Size(165, 20)
+        Me.InfoBS_llblSMSTo.Location = New System.Drawing.Point(125, 50)
+        Me.InfoBS_llblSMSTo.Name = "InfoBS_llblSMSTo"
+        Me.InfoBS_llblSMSTo.Size = New System.Drawing.Size(165, 18)
+        Me.InfoBS_chkEmailTo.Location = New System.Drawing.Point(10, 76)
+        Me.InfoBS_chkEmailTo.Name = "InfoBS_chkEmailTo"
+        Me.InfoBS_chkEmailTo.Size = New System.Drawing.Size(110, 20)
+        Me.InfoBS_txtEmailTo.Location = New System.Drawing.Point(125, 75)
+        Me.InfoBS_txtEmailTo.Name = "InfoBS_txtEmailTo"
+        Me.InfoBS_txtEmailTo.Size = New System.Drawing.Size(165, 20)
+        Me.InfoBS_llblEmailTo.Location = New System.Drawing.Point(125, 78)
+        Me.InfoBS_llblEmailTo.Name = "InfoBS_llblEmailTo"
+        Me.InfoBS_llblEmailTo.Size = New System.Drawing.Size(165, 18)
+        Me.InfoBS_chkPopUp.Location = New System.Drawing.Point(10, 192)
+        Me.InfoBS_chkPopUp.Name = "InfoBS_chkPopUp"
+        Me.InfoBS_chkPopUp.Size = New System.Drawing.Size(280, 20)
+        Me.PresenceInfoTab.Controls.Add(Me.Info_grpPredefinedInfo)
+        Me.PresenceInfoTab.Name = "PresenceInfoTab"
+        Me.Info_grpPredefinedInfo.Controls.AddRange(New System.Windows.Forms.Control() {Me.Info_chkPredef, Me.Info_radPredef1, Me.Info_radPredef2, Me.Info_radPredef3, Me.Info_radPredef4, Me.Info_radPredef5, Me.Info_radPredef6, Me.Info_radPredef7, Me.Info_radPredef8, Me.Info_lblDateTime, Me.Info_DateTimePicker1, Me.Info_FreeMessage})
+        Me.Info_grpPredefinedInfo.Location = New System.Drawing.Point(10, 10)
+        Me.Info_grpPredefinedInfo.Name = "Info_grpPredefinedInfo"
+        Me.Info_grpPredefinedInfo.Size = New System.Drawing.Size(320, 250)
+        Me.Info_chkPredef.Location = New System.Drawing.Point(10, 18)
+        Me.Info_chkPredef.Name = "Info_chkPredef"
+        Me.Info_chkPredef.Size = New System.Drawing.Size(200, 20)
+        Dim PredefinedInfoNumber As Integer = 0
+        For Each PredefinedInfo As RadioButton In New RadioButton() {Me.Info_radPredef1, Me.Info_radPredef2, Me.Info_radPredef3, Me.Info_radPredef4, Me.Info_radPredef5, Me.Info_radPredef6, Me.Info_radPredef7, Me.Info_radPredef8}
+            PredefinedInfoNumber += 1
+            PredefinedInfo.Location = New System.Drawing.Point(10, 20 + 22 * PredefinedInfoNumber)
+            PredefinedInfo.Name = "Info_radPredef" & PredefinedInfoNumber
+            PredefinedInfo.Size = New System.Drawing.Size(200, 20)
+        Next
+        Me.Info_lblDateTime.Location = New System.Drawing.Point(215, 44)
+        Me.Info_lblDateTime.Name = "Info_lblDateTime"
+        Me.Info_lblDateTime.Size = New System.Drawing.Size(100, 18)
+        Me.Info_DateTimePicker1.Location = New System.Drawing.Point(215, 64)
+        Me.Info_DateTimePicker1.Name = "Info_DateTimePicker1"
+        Me.Info_DateTimePicker1.Size = New System.Drawing.Size(100, 20)
+        Me.Info_FreeMessage.Location = New System.Drawing.Point(10, 222)
+        Me.Info_FreeMessage.Name = "Info_FreeMessage"
+        Me.Info_FreeMessage.Size = New System.Drawing.Size(300, 20)
+        Me.FeatureEditToolStrip.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.FeatureEditToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.FeatureEditToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FeatureEditButtonEdit, Me.FeatureEditButtonSaveClose, Me.FeatureEditButtonClose})
+        Me.FeatureEditToolStrip.Name = "FeatureEditToolStrip"
+        Me.FeatureEditButtonEdit.Name = "FeatureEditButtonEdit"
+        Me.FeatureEditButtonSaveClose.Name = "FeatureEditButtonSaveClose"
+        Me.FeatureEditButtonClose.Name = "FeatureEditButtonClose"
         '
         'NotifyIconMain: tray menu
         '

@@ -23,7 +23,7 @@ Partial Public Class MainForm
             Buddies.LastMouseClickPosition = objCell.PointToScreen(e.Location)
             Select Case e.Button
                 Case Windows.Forms.MouseButtons.Left
-                    Buddylist_Info.PerformClick()
+                    PerformItemClick(Buddylist_Info)
                 Case Windows.Forms.MouseButtons.Right
                     ' A right click is forwarded to the panel handler with the same cell index.
                     CellPanelList_MouseDown(CellPanelList, e, Index)

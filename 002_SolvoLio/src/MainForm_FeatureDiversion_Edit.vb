@@ -6,7 +6,7 @@ Partial Public Class MainForm
 
 #Region "Diversion_Edit"
 
-    Public Sub Info_radPredef1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Info_radPredef1.Click
+    Public Sub Info_radPredef1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Info_radPredef1.Click, Info_radPredef2.Click, Info_radPredef3.Click, Info_radPredef4.Click, Info_radPredef5.Click, Info_radPredef6.Click, Info_radPredef7.Click, Info_radPredef8.Click
         Dim index As Integer = 0
         Dim rb As System.Windows.Forms.RadioButton
 

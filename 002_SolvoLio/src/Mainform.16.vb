@@ -407,6 +407,7 @@ Partial Public Class MainForm
 	''' </summary>
 	Public Sub Initiate_MainForm()
 		BuddyWindow.DoNotResizeCells = False
+		Journal_GridCreate()
 		log_add("INTERN", "Start-up: load_MainWindow")
 		load_MainWindow()
 		log_add("INTERN", "Start-up: clsGeneral.OS_Version")

@@ -24,7 +24,7 @@ Partial Public Class PropertiesForm
         Try
             Mailbox_cboUMServer.Items.Clear()
             Mailbox_cboFax.Items.Clear()
-            UDP1.UDP_Send("255.255.255.255", 7300, outbuffer)
+            UDP1.UDP_Send(SettingsBS.DetectBroadcastAddress, 7300, outbuffer)
         Catch
         End Try
     End Sub

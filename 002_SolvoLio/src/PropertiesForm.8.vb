@@ -29,9 +29,9 @@ Partial Public Class PropertiesForm
     Dim TT_SIP_chkQualityCNG As New System.Windows.Forms.ToolTip
     Dim TT_SIP_chkQualityVAD As New System.Windows.Forms.ToolTip
 
-    Dim objBSServerDetection_Delegate As New BSServerDetection_Delegate(AddressOf BSServerDetection)
+    Public objBSServerDetection_Delegate As New BSServerDetection_Delegate(AddressOf BSServerDetection)
     Dim objUMServerDetection_Delegate As New UMServerDetection_Delegate(AddressOf UMServerDetection)
-    Dim objFillTSAPI_Delegate As New FillTSAPI_Delegate(AddressOf FillTSAPI)
+    Public objFillTSAPI_Delegate As New FillTSAPI_Delegate(AddressOf FillTSAPI)
     Dim objFillDevice_Delegate As New FillDevice_Delegate(AddressOf FillDevice)
     Dim SettingsBS_Saved As New clsStructINISettings
 

@@ -520,7 +520,7 @@ Partial Public Class PropertiesForm
             Protocol_cboBackStageServer.Items.Clear()
             BSServerList.Clear()
             ' Broadcast on UDP port 2621 to every host on the local subnet.
-            UDP1.UDP_Send("255.255.255.255", 2621, "LOOKUPRASERVER")
+            UDP1.UDP_Send(SettingsBS.DetectBroadcastAddress, 2621, "LOOKUPRASERVER")
         Catch
         End Try
     End Sub

@@ -108,7 +108,7 @@ Partial Public Class UserDataDisplay
 
         Try
 
-            If UseWebLocator Then
+            If UseWebLocator And SettingsBS.IntWebLookup Then
 
                 ' The web lookup runs only for an unnamed, address-less entry with a number that
                 ' is neither a queue nor internal. This test uses the attribute before Undefined

@@ -65,7 +65,7 @@ Imports System.Threading
     Public Buddy As AllBuddies.strucBuddy
 
 
-    Private ToolTip1 As System.Windows.Forms.ToolTip
+    Private ToolTip1 As New System.Windows.Forms.ToolTip
 
 #Region "Structure etc."
     Public ComeFrom As enumComeFrom

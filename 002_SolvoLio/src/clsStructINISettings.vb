@@ -163,6 +163,11 @@ Public Class clsStructINISettings
     Public SUMServerDiscovervar As Boolean = True
     Public BSServerNamevar As String = ""
     Public BSServerPortvar As Integer = 2620
+    ''' <summary>
+    ''' Where the Detect buttons send LOOKUPRASERVER and the UM-server query: the broadcast
+    ''' address of the network, or one host (127.0.0.1 for local runs and tests).
+    ''' </summary>
+    Public DetectBroadcastAddress As String = "255.255.255.255"
     Public GatekeeperUsedvar As Boolean = False
     Public GatekeeperAddressvar As String = ""
     Public GatekeeperLogonvar As String = ""

@@ -43,7 +43,7 @@ Public Class clsUDP
                 ' Send below ends in Sock_Error.
                 For il As Integer = 0 To UBound(device.AddressList)
                     If device.AddressList(il).AddressFamily = AddressFamily.InterNetwork Then
-                        ip = New IPEndPoint(device.AddressList(il), 2621)
+                        ip = New IPEndPoint(device.AddressList(il), Port)
                         Exit For
                     End If
                 Next
@@ -78,7 +78,7 @@ Public Class clsUDP
         Try
             For il As Integer = 0 To UBound(device.AddressList)
                 If device.AddressList(il).AddressFamily = AddressFamily.InterNetwork Then
-                    ip = New IPEndPoint(device.AddressList(il), 2621)
+                    ip = New IPEndPoint(device.AddressList(il), Port)
                     Exit For
                 End If
             Next

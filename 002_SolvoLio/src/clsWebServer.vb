@@ -78,7 +78,8 @@ Public Class HTTPSession
                 wbClient.StartProcess()
 
             Catch ex As Exception
-                If clientSocket.Connected Then clientSocket.Close()
+                ' Kill aborts this thread while AcceptSocket waits, before any connection came.
+                If Not clientSocket Is Nothing AndAlso clientSocket.Connected Then clientSocket.Close()
             End Try
 
         End While

@@ -1085,6 +1085,21 @@ Module modApplication
                 .PhoneControlToolStrip_Campon.Enabled = b.Campon : .Comm_Strip1Campon.Enabled = b.Campon
                 .PhoneControlToolStrip_Intrusion.Enabled = b.Intrusion : .Comm_Strip1Intrusion.Enabled = b.Intrusion
                 .PhoneControlToolStrip_Recording.Enabled = b.Recording : .Comm_Strip1Recording.Enabled = b.Recording
+                ' The function buttons show as checked in View > Functions (toolbarviewvar); a message shows its send buttons instead of Dial.
+                .PhoneControlToolStrip_MSUDial.Visible = .Toolbar_Strip1MSUDial.Checked : .PhoneControlToolStrip_MSUAnswer.Visible = .Toolbar_Strip1MSUAnswer.Checked
+                .PhoneControlToolStrip_MSUTransfer.Visible = .Toolbar_Strip1MSUTransfer.Checked : .PhoneControlToolStrip_Hold.Visible = .Toolbar_Strip1Hold.Checked
+                .PhoneControlToolStrip_Deflect.Visible = .Toolbar_Strip1Deflect.Checked : .PhoneControlToolStrip_DTMF.Visible = .Toolbar_Strip1DTMF.Checked
+                .PhoneControlToolStrip_Conference.Visible = .Toolbar_Strip1Conference.Checked : .PhoneControlToolStrip_Pickup.Visible = .Toolbar_Strip1Pickup.Checked
+                .PhoneControlToolStrip_Callback.Visible = .Toolbar_Strip1Callback.Checked : .PhoneControlToolStrip_Campon.Visible = .Toolbar_Strip1Campon.Checked
+                .PhoneControlToolStrip_Intrusion.Visible = .Toolbar_Strip1Intrusion.Checked : .PhoneControlToolStrip_Recording.Visible = .Toolbar_Strip1Recording.Checked
+                .PhoneControlToolStrip_Mailbox.Visible = .Toolbar_Strip1Mailbox.Checked
+                Dim t As AllCommunications.enumCommTyp = AllCommunications.enumCommTyp.Phone_CTI
+                If Not Comm Is Nothing Then t = Comm.CommTyp
+                .PhoneControlToolStrip_SendSMS.Visible = t = AllCommunications.enumCommTyp.SMS
+                .PhoneControlToolStrip_SendUM.Visible = t = AllCommunications.enumCommTyp.UMMessage
+                .PhoneControlToolStrip_SendIM.Visible = t = AllCommunications.enumCommTyp.InstantMessage
+                .PhoneControlToolStrip_DeleteIM.Visible = t = AllCommunications.enumCommTyp.InstantMessage
+                .PhoneControlToolStrip_Up.Visible = t <> AllCommunications.enumCommTyp.SMS And t <> AllCommunications.enumCommTyp.UMMessage And t <> AllCommunications.enumCommTyp.InstantMessage
             End With
         Catch
         End Try

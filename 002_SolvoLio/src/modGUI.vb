@@ -188,6 +188,20 @@ Public Module modGUI
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Clicks a tool-strip item as .NET's PerformClick does: an enabled, available item raises its
+    ''' owner's ItemClicked, then its Click. Mono's PerformClick raises only Click, and the menus and
+    ''' tool strips of the main window tell their items apart in ItemClicked.
+    ''' </summary>
+    Public Sub PerformItemClick(ByVal Item As ToolStripItem)
+        If Type.GetType("Mono.Runtime") Is Nothing Then
+            Item.PerformClick()
+        ElseIf Item.Enabled AndAlso Item.Available Then
+            If Not Item.Owner Is Nothing Then GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Item.Owner, New Object() {New ToolStripItemClickedEventArgs(Item)})
+            Item.PerformClick()
+        End If
+    End Sub
+
     ''' <summary>Rounds the corners of a control (the volume window, the tool strip).</summary>
     Public Sub roundOffLabel(ByVal ctrl As Control, Optional ByVal Radius As Integer = -1)
         If Radius < 0 Then Radius = gGUIRadius

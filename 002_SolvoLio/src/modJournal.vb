@@ -759,6 +759,7 @@ Module modJournal
                 .AllowUserToAddRows = False
                 .AllowUserToOrderColumns = True
                 .EditMode = DataGridViewEditMode.EditProgrammatically
+                .ReadOnly = True
                 .Dock = DockStyle.Fill
                 .ColumnHeadersHeight = 23
                 .ColumnHeadersDefaultCellStyle.Font = MyFonts.FontSmall

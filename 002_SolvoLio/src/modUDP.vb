@@ -155,7 +155,12 @@ Module modUDP
                 strNodename = IPHostEntry.HostName
                 tmpArgs = {strNodename}
                 BSServerList.Add(tmpArgs(0))
-                Call LoginWindow.Invoke(LoginWindow.objBSServerDetection_Delegate, tmpArgs(0))
+                ' The Detect button of the logon window or, without it, of the Properties dialog.
+                If isLoginWindow() Then
+                    Call LoginWindow.Invoke(LoginWindow.objBSServerDetection_Delegate, tmpArgs(0))
+                ElseIf Not PropertiesWindow Is Nothing Then
+                    Call PropertiesWindow.Invoke(PropertiesWindow.objBSServerDetection_Delegate, tmpArgs(0))
+                End If
             End If
 
             If tmpUDPReply(0) = "DEVICELIST" Then
@@ -189,8 +194,8 @@ Module modUDP
                 End Try
 
 
-                If LoginWindow Is Nothing Then
-
+                If Not isLoginWindow() Then
+                    If Not PropertiesWindow Is Nothing Then Call PropertiesWindow.Invoke(PropertiesWindow.objFillTSAPI_Delegate)
                 Else
                     Call LoginWindow.Invoke(LoginWindow.objFillTSAPI_Delegate)
                 End If
