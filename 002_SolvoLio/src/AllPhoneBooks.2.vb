@@ -538,9 +538,9 @@ Partial Public Class AllPhoneBooks
 
 					Case enumDataSource.GlobalPhonebooks
 						tmpPhoneBookDataGridRow.Selected = True
-						MainWindow.Phonebook_EditEntry.PerformClick()
+						PerformItemClick(MainWindow.Phonebook_EditEntry)
 					Case Else
-						MainWindow.Phonebook_ShowEntry.PerformClick()
+						PerformItemClick(MainWindow.Phonebook_ShowEntry)
 				End Select
 			Catch
 

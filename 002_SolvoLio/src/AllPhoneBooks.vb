@@ -174,7 +174,7 @@ Partial Public Class AllPhoneBooks
                     ' The Opening handler runs first, as it would for the context menu, and then
                     ' the delete item is clicked.
                     MainWindow.ContextMenuStripPhonebook_Opening(Nothing, Nothing)
-                    MainWindow.Phonebook_DeleteEntry.PerformClick()
+                    PerformItemClick(MainWindow.Phonebook_DeleteEntry)
 
                 Case Windows.Forms.Keys.Escape
                     For Each Row In datagrid.Rows

@@ -171,7 +171,7 @@ ende2:
                     ' Runs the menu's opening handler first, so the delete item's state fits the
                     ' current selection before it is clicked.
                     Call MainWindow.ContextMenuStripJournal_Opening(Nothing, Nothing)
-                    CMS_Journal_Delete.PerformClick()
+                    PerformItemClick(CMS_Journal_Delete)
 
                 Case Keys.Escape
                     For Each row As DataGridViewRow In JournalGridView.Rows
@@ -200,9 +200,9 @@ ende2:
                                     ' The fax item is enabled first because PerformClick does
                                     ' nothing on a disabled item.
                                     CMS_Journal_FaxShow.Enabled = True
-                                    CMS_Journal_FaxShow.PerformClick()
+                                    PerformItemClick(CMS_Journal_FaxShow)
                                 Case Else
-                                    CMS_Journal_Dial.PerformClick()
+                                    PerformItemClick(CMS_Journal_Dial)
                             End Select
                         Catch
                         End Try

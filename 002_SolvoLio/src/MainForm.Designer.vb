@@ -872,6 +872,7 @@ Partial Class MainForm
         Me.FeatureDiversionLayout.Controls.Add(Me.Diversion_UserData, 0, 1)
         Me.FeatureDiversionLayout.Dock = System.Windows.Forms.DockStyle.Top
         Me.FeatureDiversionLayout.Name = "FeatureDiversionLayout"
+        Me.FeatureDiversionLayout.Size = New System.Drawing.Size(310, 240)
         Me.FeatureDiversionPanel2.Controls.Add(Me.Diversion_grpDiversion)
         Me.FeatureDiversionPanel2.Name = "FeatureDiversionPanel2"
         Me.FeatureDiversionPanel2.Size = New System.Drawing.Size(300, 170)

@@ -24,7 +24,7 @@ Partial Public Class VideoForm
                 ' leave it checked and apply the self-view visibility and size through the same
                 ' path as a user click.
                 CMShowMirror.Checked = False
-                CMShowMirror.PerformClick()
+                PerformItemClick(CMShowMirror)
             End If
         Catch ex As Exception
         End Try
@@ -35,7 +35,7 @@ Partial Public Class VideoForm
                 ' on session 1; with no call, it throws inside the handler and the check mark and
                 ' setting stay on.
                 CMSendVideo.Checked = False
-                CMSendVideo.PerformClick()
+                PerformItemClick(CMSendVideo)
             End If
         Catch ex As Exception
         End Try
