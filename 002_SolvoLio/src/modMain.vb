@@ -58,7 +58,8 @@ Module modMain
 
         ' Windows. BuddyForm reads MainWindow when it loads, so the main window comes first.
         Try
-            MainWindow = New MainForm
+            ' The default instance, so that MainForm.X elsewhere (e.g. MainForm.ImageListGeneral15) is this window.
+            MainWindow = My.Forms.MainForm
             objDataReceivedFromWAP_Delegate = New MainForm.DataReceivedFromWAP_Delegate(AddressOf MainWindow.DataReceivedFromWAP)
             TraceWindow = New TraceForm
             BuddyWindow = New BuddyForm
