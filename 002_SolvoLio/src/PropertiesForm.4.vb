@@ -1079,14 +1079,14 @@ Partial Public Class PropertiesForm
 
             Try
                 PowerDialer_cboInterval.Items.Clear()
-                ' Values 1 to 120 sit at indexes 0 to 119, and the stored value is the index. For
-                ' example, 5 shows 6.
+                ' Values 1 to 120 sit at indexes 0 to 119; the stored value is the seconds shown
+                ' (OK stores index plus one), so 5 selects index 4.
                 For i = 1 To 120
                     PowerDialer_cboInterval.Items.Add(i)
 
                 Next
 
-                PowerDialer_cboInterval.SelectedIndex = SettingsBS.PowerDialerInterval
+                PowerDialer_cboInterval.SelectedIndex = SettingsBS.PowerDialerInterval - 1
 
 
                 PowerDialer_cboAttempts.Items.Clear()

@@ -151,6 +151,12 @@ Public Class TraceForm
 			Me.ContextMenuStrip.Renderer = New MainForm.myRenderer2
 		Catch
 		End Try
+		Try
+			chkTraceFile.Checked = SettingsBS.TraceOn
+			chkTimes.Checked = SettingsBS.TraceTimes
+			txtTraceScroll.Text = CStr(SettingsBS.TraceScrollLines)
+		Catch
+		End Try
 
 	End Sub
 

@@ -6,13 +6,20 @@ Public Class clsStructINISettings
     Implements ICloneable
 
     ''' <summary>
-    ''' Each array declared with (7) holds eight elements, indices 0 to 7, and each element stays
-    ''' Nothing, not "", until it is loaded.
+    ''' Each array declared with (7) holds eight elements, indices 0 to 7; they start as "" (a key
+    ''' missing from the settings file reads as empty text), see New.
     ''' </summary>
     Public strFixedInfo(7) As String
     Public strFixedInfoFormat(7) As String
     Public strFixedInfoComplete(7) As String
     'additional information words: values are loaded from IniFile
+
+    Public Sub New()
+        For i As Integer = 0 To 7
+            strFixedInfo(i) = "" : strFixedInfoFormat(i) = "" : strFixedInfoComplete(i) = ""
+        Next
+    End Sub
+
     Public strMailbox As String = "" ' "SLOT/PORT"
     Public strMailboxPassword As String = "0000"
     Public intMailboxType As Integer = 0
