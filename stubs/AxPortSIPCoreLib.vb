@@ -82,8 +82,8 @@ Namespace AxPortSIPCoreLibLib
             Return engine.Initialize(userName, displayName, authName, password, agent, localIP, localSIPPort, userDomain, SIPServer, SIPServerPort)
         End Function
 
+        ''' <summary>The SDK's licence key: accepted and ignored (the stand-in checks no licence).</summary>
         Public Sub setLicenseKey(ByVal key As String)
-            engine.LicenseKey = key
         End Sub
 
         Public Sub clearModifyHeaders()

@@ -18,7 +18,6 @@ Namespace AxPortSIPCoreLibLib
     Friend Class SipEngine
         Implements IConnectionPointContainer
 
-        Public LicenseKey As String = ""
         Public ReadOnly ModifiedHeaders As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly ExtensionHeaders As New List(Of String)
         Public ReadOnly AudioCodecs As New List(Of Integer)

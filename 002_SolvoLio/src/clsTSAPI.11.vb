@@ -232,8 +232,8 @@ Partial Public Class clsTSAPI
                 Next
             End If
         Catch ex As Exception
-            ' Catches anything outside the per-entry handling, such as colMonRetrialTable being
-            ' Nothing, so nothing propagates out of the timer handler.
+            ' Catches anything outside the per-entry handling, such as an entry that is not a
+            ' clsMonRetrialTable, so nothing propagates out of the timer handler.
             Try
                 modApplication.log_add("TSAPI", "MonitorRetrial Exception: " & ex.Message & " " & ex.StackTrace)
             Catch
