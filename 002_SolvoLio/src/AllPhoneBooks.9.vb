@@ -129,4 +129,17 @@ Partial Public Class AllPhoneBooks
         ContextMenuAddToPhonebook = MainWindow.ContextMenuAddToPhonebook
     End Sub
 
+    ''' <summary>
+    ''' An item of the "add to phone book" menu carries the entry and the chosen book
+    ''' (clsPhonebookAndData): the entry is added to that book, which is then saved.
+    ''' </summary>
+    Public Sub ContextMenuAddToPhonebook_ItemClicked(ByVal sender As Object, ByVal e As ToolStripItemClickedEventArgs) Handles ContextMenuAddToPhonebook.ItemClicked
+        Try
+            Dim mED As clsPhonebookAndData = CType(e.ClickedItem.Tag, clsPhonebookAndData)
+            mED.Book.AddPhoneData(mED.Data)
+            WriteBook(mED.Book.GUID)
+        Catch
+        End Try
+    End Sub
+
 End Class

@@ -139,7 +139,8 @@ Partial Public Class MainForm
             ' number. If reading them fails, PhoneNumber stays "".
             If e.Call.CallOrigin = JulMar.Atapi.CallOrigins.Outbound Then
                 isLocal = True
-                PhoneNumber = e.Call.CalledId
+                ' The dialled number holds the line access code; it is cut as the TSAPI path cuts it.
+                PhoneNumber = prepare_number_incoming(e.Call.CalledId, True, False)
             Else
                 isLocal = False
                 PhoneNumber = e.Call.CallerId
@@ -204,6 +205,8 @@ Partial Public Class MainForm
 
             clsCommunication.CallData.CTI_Caller = PhoneNumber
             clsCommunication.CallData.TAPI_CallControl = e
+            ' The state before this event, kept as the TSAPI path keeps it (read on Idle by the journal and the power dialer).
+            clsCommunication.CallData.CTI_LastCallState = clsCommunication.CallData.CTI_CallState
 
         Catch
         End Try

@@ -1002,6 +1002,54 @@ Partial Class MainForm
         Me.FeatureEditButtonSaveClose.Name = "FeatureEditButtonSaveClose"
         Me.FeatureEditButtonClose.Name = "FeatureEditButtonClose"
         '
+        'PowerDialerPanel (in PanelM2, shown with View_IntegratePowerDialer): header with the trunk
+        'access code, Start/Stop/Properties and the count-down, the list grid (columns in the order
+        'of enumPDColumn) with the note editor over it and the state count menu
+        '
+        Me.PanelM2.Controls.Add(Me.PowerDialerPanel)
+        Me.PowerDialerPanel.Controls.Add(Me.PowerDialerGridView)
+        Me.PowerDialerPanel.Controls.Add(Me.PowerDialerToolStrip1)
+        Me.PowerDialerPanel.Controls.Add(Me.HeaderPowerDialer)
+        Me.PowerDialerPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PowerDialerPanel.Name = "PowerDialerPanel"
+        Me.HeaderPowerDialer.Controls.Add(Me.PowerDialerHeaderTrunkAccessCode)
+        Me.HeaderPowerDialer.Name = "HeaderPowerDialer"
+        Me.PowerDialerHeaderTrunkAccessCode.AutoSize = True
+        Me.PowerDialerHeaderTrunkAccessCode.BackColor = System.Drawing.Color.Transparent
+        Me.PowerDialerHeaderTrunkAccessCode.Dock = System.Windows.Forms.DockStyle.Right
+        Me.PowerDialerHeaderTrunkAccessCode.Name = "PowerDialerHeaderTrunkAccessCode"
+        Me.PowerDialerToolStrip1.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PowerDialerToolStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.PowerDialerToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PowerDialerToolStrip_Start, Me.PowerDialerToolStrip_Stop, Me.PowerDialerToolStrip_Properties, Me.PowerDialerProgressBar})
+        Me.PowerDialerToolStrip1.Name = "PowerDialerToolStrip1"
+        Me.PowerDialerToolStrip_Start.Name = "PowerDialerToolStrip_Start"
+        Me.PowerDialerToolStrip_Start.Tag = New strucButtonTag
+        Me.PowerDialerToolStrip_Stop.Name = "PowerDialerToolStrip_Stop"
+        Me.PowerDialerToolStrip_Stop.Tag = New strucButtonTag
+        Me.PowerDialerToolStrip_Properties.Name = "PowerDialerToolStrip_Properties"
+        Me.PowerDialerProgressBar.Name = "PowerDialerProgressBar"
+        Me.PowerDialerProgressBar.Visible = False
+        Me.PowerDialerGridView.AllowUserToAddRows = False
+        Me.PowerDialerGridView.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
+        Me.PowerDialerGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {New System.Windows.Forms.DataGridViewTextBoxColumn, New System.Windows.Forms.DataGridViewImageColumn, New System.Windows.Forms.DataGridViewTextBoxColumn, New System.Windows.Forms.DataGridViewTextBoxColumn, New System.Windows.Forms.DataGridViewComboBoxColumn, New System.Windows.Forms.DataGridViewComboBoxColumn, New System.Windows.Forms.DataGridViewImageColumn, New System.Windows.Forms.DataGridViewTextBoxColumn})
+        Me.PowerDialerGridView.Columns(1).DefaultCellStyle.NullValue = Nothing
+        Me.PowerDialerGridView.Columns(6).DefaultCellStyle.NullValue = Nothing
+        Me.PowerDialerGridView.ContextMenuStrip = Me.ContextMenuPowerDialer
+        Me.PowerDialerGridView.DefaultCellStyle.SelectionForeColor = System.Drawing.SystemColors.ControlText
+        Me.PowerDialerGridView.Controls.Add(Me.PowerDialerNoteTextBox)
+        Me.PowerDialerGridView.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PowerDialerGridView.Name = "PowerDialerGridView"
+        Me.PowerDialerGridView.RowHeadersVisible = False
+        Me.PowerDialerNoteTextBox.Controls.Add(Me.PowerDialerNoteClose)
+        Me.PowerDialerNoteTextBox.Multiline = True
+        Me.PowerDialerNoteTextBox.Name = "PowerDialerNoteTextBox"
+        Me.PowerDialerNoteTextBox.Visible = False
+        Me.PowerDialerNoteClose.Dock = System.Windows.Forms.DockStyle.Right
+        Me.PowerDialerNoteClose.Name = "PowerDialerNoteClose"
+        Me.PowerDialerNoteClose.Width = 16
+        Me.ContextMenuPowerDialer.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PowerDialer_All, Me.PowerDialer_New, Me.PowerDialer_InProgress, Me.PowerDialer_Failed, Me.PowerDialer_Blocked, Me.PowerDialer_Done})
+        Me.ContextMenuPowerDialer.Name = "ContextMenuPowerDialer"
+        '
         'NotifyIconMain: tray menu
         '
         Me.ContextMenuSystemTray.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.Tray_NewCommunication, Me.Tray_Dial, Me.Tray_ViewBackStage, Me.Tray_ViewBuddies, Me.Tray_Exit})

@@ -357,6 +357,7 @@ Partial Public Class UserDataDisplay
 
             GetViewedPhoneData(mED.Data, enumExitBehaviour.Save)
             e.ClickedItem.Tag = mED
+            Books.ContextMenuAddToPhonebook_ItemClicked(sender, e)
 
         Catch
         End Try

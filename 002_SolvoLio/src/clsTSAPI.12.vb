@@ -27,6 +27,8 @@ Partial Public Class clsTSAPI
 
             blnOwnDevice = (oDevice Is gDevice) OrElse (oDevice.Device = gDevice.Device)
             If Not blnOwnDevice Or CurComm.UserData Is Nothing Then Exit Sub
+            ' The power dialer list follows each call event of the own line.
+            If SettingsBS.Feature And EnumFeature.POWERDIALER Then PowerDialer_UpdateGridState(CurComm)
 
             ' The party: looked up once per call; without a phone-book entry the number alone.
             If oCallData.CTI_Caller_PhonebookItem Is Nothing And oCallData.CTI_Caller.Length > 0 Then

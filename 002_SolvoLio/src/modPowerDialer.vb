@@ -533,6 +533,9 @@ Module modPowerDialer
                                                 ' Past the last row, the +1 wraps to row 0, so the
                                                 ' search starts again from the top.
                                                 Try : setPDCurrentPosition(getPDCurrentPosition() + 1) : gotoNextDialingPosition() : Catch : End Try
+                                                ' In automatic mode the count-down to the next dial starts, unless Stop was
+                                                ' pressed or no row is left (both set PowerDialerIsStopped).
+                                                If SettingsBS.PowerDialerAutomatic And Not PowerDialerIsStopped Then PowerDialerTimerStart()
                                                 PowerDialerTagData.Comm = Nothing
                                             Case Else
                                                 datComboBoxState.Value = datComboBoxState.Items(enumPDState.FAILED)
@@ -545,6 +548,7 @@ Module modPowerDialer
                                                 'Try to go to next, and dial (even if the current gets failed, it may be possible that there are
                                                 'entries left that still have time).
                                                 Try : setPDCurrentPosition(getPDCurrentPosition() + 1) : gotoNextDialingPosition() : Catch : End Try
+                                                If SettingsBS.PowerDialerAutomatic And Not PowerDialerIsStopped Then PowerDialerTimerStart()
                                         End Select
                                     Case Else
                                         ' Every state other than Idle counts as a call in
