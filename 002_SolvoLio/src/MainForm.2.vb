@@ -590,8 +590,8 @@ Partial Public Class MainForm
     ''' above, not in a ContextMenuStrip.
     ''' </summary>
     Public WithEvents Tray_Exit As New MenuItem
-    Public WithEvents Tray_Dial As New MenuItem
-    Public WithEvents Tray_NewCommunication As New MenuItem
+    Public WithEvents Tray_Dial As New MenuItem With {.Name = "Tray_Dial"}
+    Public WithEvents Tray_NewCommunication As New MenuItem With {.Name = "Tray_NewCommunication"}
     Public WithEvents Tray_ViewBackStage As New MenuItem
     Public WithEvents Tray_ViewBuddies As New MenuItem
 

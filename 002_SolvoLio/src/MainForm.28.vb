@@ -454,9 +454,9 @@ NextFaxKind:
             SetForegroundWindow(globhwndForeground2)
             BringWindowToTop(globhwndForeground2)
             clsGeneral.WaitEvents(100)
-            Hotkey1_HotkeyPressed(sender, Nothing)
         Catch
         End Try
+        Hotkey1_HotkeyPressed(sender, Nothing)
     End Sub
 
     Private Sub FeatureDiversionLayout_Resize(sender As Object, e As EventArgs) Handles FeatureDiversionLayout.Resize

@@ -546,9 +546,9 @@ Partial Public Class MainForm
             SetForegroundWindow(globhwndForeground2)
             BringWindowToTop(globhwndForeground2)
             clsGeneral.WaitEvents(100)
-            Hotkey1_HotkeyPressed(sender, Nothing)
         Catch
         End Try
+        Hotkey1_HotkeyPressed(sender, Nothing)
     End Sub
 
     Private Sub ContextMenuSystemTray_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenuSystemTray.Popup
