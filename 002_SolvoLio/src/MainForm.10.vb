@@ -821,7 +821,7 @@ Partial Public Class MainForm
                         z4 = Split(z3(1), "$$")  'Buddy.device des Queriers in z4(0)
                         'Grab the server info again from the received data
                         Try
-                            MyDevice2.Device = z3(1)
+                            MyDevice2.Device = z4(0)
                             MyDevice2.TSAPIComputer = z3(2)
                         Catch
                             MyDevice2.TSAPIComputer = SettingsBS.servernamevar
