@@ -27,6 +27,7 @@ Public Class ServerJobsTests
     Private answer As Func(Of String, String) = Function(l) Nothing
 
     Public Sub New()
+        AutoStart_Timer.Stop() ' an earlier test's disconnect starts it; its ticks reconnect through MainWindow
         appPath = BuildDir.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
         appPathData = dataDir
         SettingsBS = New clsStructINISettings With {.DetectBroadcastAddress = "127.0.0.1", .IntWebLookup = False,
@@ -52,6 +53,7 @@ Public Class ServerJobsTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             oTCPConnection.isFinalizing = True
+            oTCPConnection.SocketClient = Nothing ' unhooks Disconnected: it would clear goTSAPI and start AutoStart_Timer in the next test
             oTCPConnection.Dispose()
         Catch
         End Try
@@ -131,8 +133,8 @@ Public Class ServerJobsTests
             Next
             Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,0,255,201$", steps(4))
 
-            Assert.True(PumpUntil(Function() .Diversion_chkDirect.Checked))
-            Assert.True(gBuddy.DiversionSet)
+            Assert.True(PumpUntil(Function() gBuddy.DiversionSet)) ' the box is already checked by hand: wait for the answer
+            Assert.True(.Diversion_chkDirect.Checked)
             Assert.Equal("201", gBuddy.DiversionTarget)
             Assert.True(CType(.StatusForward.Tag, strucButtonTag).Checked2)
         End With
