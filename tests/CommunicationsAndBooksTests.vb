@@ -20,14 +20,7 @@ Public Class CommunicationsAndBooksTests
         colPhonebooksToBeInitialize = New Collection
         gcolBuddyGroups = New Collection
         firsttimerun = False
-        Books = New AllPhoneBooks
-        Buddies = New AllBuddies
-        Communications = New AllCommunications
-        gDevice = New clsStrucDevice
-        gBuddy = New AllBuddies.strucBuddy
-        If SettingsBS.resvar = 99 Then SettingsBS.resvar = clsGeneral.LanguageDefault()
-        read_resource()
-        MainWindow = New MainForm
+        CreateProgramObjects()
         BuddyWindow = New BuddyForm
     End Sub
 

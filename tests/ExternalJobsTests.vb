@@ -26,15 +26,8 @@ Public Class ExternalJobsTests
         SettingsBS = New clsStructINISettings With {.IntWebLookup = False, .UpdateOn = False, .popupimmediatevar = False, .maximizevar = False}
         colPhonebooksToBeInitialize = New Collection
         firsttimerun = False
-        Books = New AllPhoneBooks
-        Buddies = New AllBuddies
-        gBuddy = New AllBuddies.strucBuddy
-        Communications = New AllCommunications
-        gDevice = New clsStrucDevice
         goTSAPI = New clsTSAPI
-        If SettingsBS.resvar = 99 Then SettingsBS.resvar = clsGeneral.LanguageDefault()
-        read_resource()
-        MainWindow = New MainForm
+        CreateProgramObjects()
         ' The TAPI modem (protocol 4) on the stand-in's line.
         File.WriteAllText(dataDir & "SolvoLio.ini", String.Join(vbCrLf, "protocolvar=4", "devicevar=201",
             "servernamevar=TAPI Line 1", "Feature=2"))

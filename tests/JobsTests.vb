@@ -28,15 +28,8 @@ Public Class JobsTests
         colPhonebooksToBeInitialize = New Collection
         gcolBuddyGroups = New Collection
         firsttimerun = False
-        Books = New AllPhoneBooks
-        Buddies = New AllBuddies
-        Communications = New AllCommunications
-        gDevice = New clsStrucDevice
-        gBuddy = New AllBuddies.strucBuddy
         goTSAPI = New clsTSAPI
-        If SettingsBS.resvar = 99 Then SettingsBS.resvar = clsGeneral.LanguageDefault()
-        read_resource()
-        MainWindow = New MainForm
+        CreateProgramObjects()
         BuddyWindow = New BuddyForm
         File.WriteAllText(dataDir & "Team.csv", "Anna Miller,0891234567,id1,anna@example.org,2" & vbCrLf &
                           "Carl Berg,0897654321,id2,,1" & vbCrLf, Encoding.Unicode)

@@ -22,15 +22,8 @@ Public Class PowerDialerTests
         SettingsBS = New clsStructINISettings With {.IntWebLookup = False, .UpdateOn = False, .popupimmediatevar = False, .maximizevar = False}
         colPhonebooksToBeInitialize = New Collection
         firsttimerun = False
-        Books = New AllPhoneBooks
-        Buddies = New AllBuddies
-        gBuddy = New AllBuddies.strucBuddy
-        Communications = New AllCommunications
-        gDevice = New clsStrucDevice
         goTSAPI = New clsTSAPI
-        If SettingsBS.resvar = 99 Then SettingsBS.resvar = clsGeneral.LanguageDefault()
-        read_resource()
-        MainWindow = New MainForm
+        CreateProgramObjects()
         File.WriteAllText(dataDir & "Team.csv", "Anna Miller,0891234567,id1,anna@example.org,2" & vbCrLf, Encoding.Unicode)
         ' The own CSV book Team.csv; the TAPI modem (protocol 4) on the stand-in's line; the power
         ' dialer on, automatic, 1 s between calls.

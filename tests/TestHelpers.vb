@@ -1,4 +1,5 @@
 Imports System.IO
+Imports SolvoLio
 
 ' The tests share the program's globals (modApplication), so they run one at a time.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
@@ -32,6 +33,19 @@ Public Module TestHelpers
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Return Process.Start(psi)
     End Function
+
+    ' The global objects, language texts and main window, as the start routine (modMain.MainApplication)
+    ' creates them once the settings are set. The window is never shown nor disposed (its Disposed ends the process).
+    Public Sub CreateProgramObjects()
+        Books = New AllPhoneBooks
+        Buddies = New AllBuddies
+        Communications = New AllCommunications
+        gDevice = New clsStrucDevice
+        gBuddy = New AllBuddies.strucBuddy
+        If SettingsBS.resvar = 99 Then SettingsBS.resvar = clsGeneral.LanguageDefault()
+        read_resource()
+        MainWindow = New MainForm
+    End Sub
 
     Public Sub EndProcess(p As Process)
         Try
