@@ -9,7 +9,7 @@ Public Module TestHelpers
 
     Public ReadOnly Property BuildDir As String
         Get
-            Return AppDomain.CurrentDomain.BaseDirectory
+            Return Path.GetDirectoryName(GetType(TestHelpers).Assembly.Location)
         End Get
     End Property
 
