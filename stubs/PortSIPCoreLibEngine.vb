@@ -1,6 +1,6 @@
 ' Stand-in for the SIP engine inside the SIP SDK's control (the COM object whose events the interop event
 ' provider of 001 connects to). It speaks SIP signalling over UDP itself with the server that initialize
-' names: REGISTER (digest authentication, refreshed), INVITE with 100/180/200 and ACK, CANCEL, BYE,
+' names: REGISTER (digest authentication, refreshed), INVITE (resent over UDP until a response) with 100/180/200 and ACK, CANCEL, BYE,
 ' re-INVITE for hold, INFO (DTMF), OPTIONS, REFER, NOTIFY message-summary. No media: the SDP names the
 ' codecs, no RTP is sent. Its events go to the sinks advised on its connection point, on the UI thread.
 Imports System.Net
@@ -285,6 +285,7 @@ Namespace AxPortSIPCoreLibLib
         Private Sub OnInviteResponse(ByVal s As SipSession, ByVal m As SipMessage)
             Dim code = m.StatusCode, reason = m.Reason, sid = s.Id
             If m.CSeqNumber <> s.InviteCSeq Then Return
+            s.Responded = True
             Dim codec = CodecOf(m.Body)
             If code < 200 Then
                 If s.Established Then Return
@@ -374,6 +375,18 @@ Namespace AxPortSIPCoreLibLib
             s.CSeq += 1 : s.InviteCSeq = s.CSeq : s.InviteVia = NewVia()
             s.InviteText = Request("INVITE", s.RemoteTarget, s.LocalHdr, s.RemoteHdr, s.CallId, s.CSeq, s.InviteVia, If(auth Is Nothing, Nothing, {auth}), "application/sdp", Sdp(s, ""))
             Send(s.InviteText, s.Hop)
+            ' Over UDP the INVITE goes again after 0.5 s, 1 s, 2 s and 4 s while no response to it came.
+            Dim text = s.InviteText, wait = 500
+            s.Responded = False
+            Dim t As System.Threading.Timer = Nothing
+            t = New System.Threading.Timer(Sub()
+                                               SyncLock Me
+                                                   If s.InviteText IsNot text OrElse s.Responded OrElse Not sessions.ContainsKey(s.Id) OrElse sock Is Nothing OrElse wait > 4000 Then t.Dispose() : Return
+                                                   Send(text, s.Hop)
+                                                   wait *= 2
+                                                   t.Change(wait, Timeout.Infinite)
+                                               End SyncLock
+                                           End Sub, Nothing, wait, Timeout.Infinite)
         End Sub
 
         Private Sub SendInDialog(ByVal s As SipSession, ByVal method As String, ByVal extra As IEnumerable(Of String), ByVal contentType As String, ByVal body As String)
@@ -558,7 +571,7 @@ Namespace AxPortSIPCoreLibLib
         Public InviteVia As String
         Public InviteCSeq As Integer
         Public Direction As String = "sendrecv"
-        Public Answered, Established, Cancelled, AuthTried As Boolean
+        Public Answered, Established, Cancelled, AuthTried, Responded As Boolean
     End Class
 
     ' A parsed SIP message: first line, headers (compact names expanded), body.
