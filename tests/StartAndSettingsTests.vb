@@ -122,8 +122,8 @@ Public Class StartAndSettingsTests
         Dim data As String = TestHelpers.NewTempDir()
         Try
             appPathData = data
-            ' The program folder (language table SolvoLio.rc) ends with a separator, as in the program's own domain.
-            If Not appPath.EndsWith(Path.DirectorySeparatorChar) Then appPath &= Path.DirectorySeparatorChar
+            ' The program folder (language table SolvoLio.rc), as in the program's own domain.
+            appPath = TestHelpers.BuildDir & Path.DirectorySeparatorChar
             SettingsBS = New clsStructINISettings
             SettingsBS.resvar = 0
             read_resource()

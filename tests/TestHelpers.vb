@@ -37,6 +37,8 @@ Public Module TestHelpers
     ' The global objects, language texts and main window, as the start routine (modMain.MainApplication)
     ' creates them once the settings are set. The window is never shown nor disposed (its Disposed ends the process).
     Public Sub CreateProgramObjects()
+        ' The program folder (language table SolvoLio.rc), as in the program's own domain.
+        appPath = BuildDir & Path.DirectorySeparatorChar
         Books = New AllPhoneBooks
         Buddies = New AllBuddies
         Communications = New AllCommunications
