@@ -85,14 +85,4 @@ Public Class ExternalJobsTests
         Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
     End Sub
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Now < deadline
-        Return False
-    End Function
-
 End Class

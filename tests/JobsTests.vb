@@ -277,16 +277,6 @@ Public Class JobsTests
         Return result
     End Function
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Now < deadline
-        Return False
-    End Function
-
     ' Server side of the BS line protocol: lines end with CR; the client's first request is UTF-16.
     Private Shared Sub Send(ByVal client As TcpClient, ByVal line As String)
         Dim bytes As Byte() = Encoding.UTF8.GetBytes(line & vbCr)

@@ -102,14 +102,4 @@ Public Class PowerDialerTests
         Assert.StartsWith("Zoe Quinn,0301112233,", saved(1))
     End Sub
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Now < deadline
-        Return False
-    End Function
-
 End Class

@@ -228,12 +228,6 @@ Public Class RulesTests
         Return list.ConvertAll(Function(o) o.Id)
     End Function
 
-    Private Shared Function FreeUdpPort() As Integer
-        Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
-            Return CType(u.Client.LocalEndPoint, IPEndPoint).Port
-        End Using
-    End Function
-
     Private Shared Function WaitFor(Of T)(q As Concurrent.ConcurrentQueue(Of T), match As Func(Of T, Boolean)) As T
         Dim deadline As DateTime = Now.AddSeconds(5)
         Dim item As T = Nothing

@@ -242,14 +242,4 @@ Public Class ServerJobsTests
         End SyncLock
     End Sub
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Now < deadline
-        Return False
-    End Function
-
 End Class

@@ -130,40 +130,9 @@ Public Class SipCallTests
         Return found
     End Function
 
-    ' Pumps the events of this thread (the SIP control's) until done() holds, at most seconds long.
-    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim deadline As DateTime = Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Now < deadline
-        Return False
-    End Function
-
     ' The state the call's tab shows.
     Private Shared Function TabState(ByVal c As AllCommunications.clsCommunication) As AllCommunications.enumConnectionState
         Return CType(c.Tab.Tag, strucButtonTag).ConnectionState
-    End Function
-
-    ' A UDP port on 127.0.0.1 that is free together with the (count - 1) ports above it.
-    Private Shared Function FreeUdpPort(ByVal count As Integer) As Integer
-        Do
-            Dim first As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
-            Dim port As Integer = CType(first.Client.LocalEndPoint, IPEndPoint).Port
-            Dim held As New List(Of UdpClient) From {first}
-            Try
-                For i As Integer = 1 To count - 1
-                    held.Add(New UdpClient(New IPEndPoint(IPAddress.Any, port + i)))
-                Next
-                Return port
-            Catch
-            Finally
-                For Each u As UdpClient In held
-                    u.Close()
-                Next
-            End Try
-        Loop
     End Function
 
     ' sipp on 127.0.0.1, started by the test, ended by its pid.

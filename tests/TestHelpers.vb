@@ -1,4 +1,8 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports System.Windows.Forms
 Imports SolvoLio
 
 ' The tests share the program's globals (modApplication), so they run one at a time.
@@ -56,5 +60,36 @@ Public Module TestHelpers
         Catch
         End Try
     End Sub
+
+    ' Pumps the events of this thread (the program's windows and controls) until done() holds, at most seconds long.
+    Public Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
+        Dim deadline As DateTime = Now.AddSeconds(seconds)
+        Do
+            Application.DoEvents()
+            If done() Then Return True
+            Thread.Sleep(20)
+        Loop While Now < deadline
+        Return False
+    End Function
+
+    ' A UDP port on 127.0.0.1 that is free together with the (count - 1) ports above it.
+    Public Function FreeUdpPort(Optional ByVal count As Integer = 1) As Integer
+        Do
+            Dim first As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            Dim port As Integer = CType(first.Client.LocalEndPoint, IPEndPoint).Port
+            Dim held As New List(Of UdpClient) From {first}
+            Try
+                For i As Integer = 1 To count - 1
+                    held.Add(New UdpClient(New IPEndPoint(IPAddress.Any, port + i)))
+                Next
+                Return port
+            Catch
+            Finally
+                For Each u As UdpClient In held
+                    u.Close()
+                Next
+            End Try
+        Loop
+    End Function
 
 End Module
