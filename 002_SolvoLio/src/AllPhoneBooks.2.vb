@@ -1,8 +1,7 @@
 Partial Public Class AllPhoneBooks
 
-	Public Function DataGrid_Create() As DataGridView
-
-		Dim tmpDataGridView As New DataGridView
+	''' <summary>The look and behaviour of the program's list grids (phone books, journal).</summary>
+	Public Shared Sub DataGrid_Style(ByVal tmpDataGridView As DataGridView)
 
 		With tmpDataGridView
 
@@ -28,6 +27,14 @@ Partial Public Class AllPhoneBooks
 			.ColumnHeadersDefaultCellStyle.Font = MyFonts.FontSmall
 
 		End With
+
+	End Sub
+
+	Public Function DataGrid_Create() As DataGridView
+
+		Dim tmpDataGridView As New DataGridView
+
+		DataGrid_Style(tmpDataGridView)
 
 		Dim ColType As New DataGridViewImageColumn
 		Dim ColName As New DataGridViewTextBoxColumn

@@ -746,23 +746,8 @@ Module modJournal
     Public Sub Journal_GridCreate()
         Dim col As DataGridViewColumn
         Try
+            AllPhoneBooks.DataGrid_Style(MainWindow.JournalGridView)
             With MainWindow.JournalGridView
-                .Font = MyFonts.FontNormal
-                .BackgroundColor = GUIColorList1
-                .BorderStyle = BorderStyle.None
-                .CellBorderStyle = DataGridViewCellBorderStyle.None
-                .RowHeadersVisible = False
-                .RowTemplate.Height = 20
-                .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-                .AllowUserToResizeRows = False
-                .AllowUserToDeleteRows = False
-                .AllowUserToAddRows = False
-                .AllowUserToOrderColumns = True
-                .EditMode = DataGridViewEditMode.EditProgrammatically
-                .ReadOnly = True
-                .Dock = DockStyle.Fill
-                .ColumnHeadersHeight = 23
-                .ColumnHeadersDefaultCellStyle.Font = MyFonts.FontSmall
                 .ContextMenuStrip = MainWindow.ContextMenuStripJournal
                 .Columns.Clear()
                 For i As Integer = 0 To 19
