@@ -248,7 +248,7 @@ Partial Public Class AllPhoneBooks
         book = GetBookByGUID(strGUID)
         If book Is Nothing Then Return False
         Select Case book.DataSource
-            Case enumDataSource.CSVFILE, enumDataSource.OUTLOOKFOLDERID, enumDataSource.OUTLOOKFOLDERNAME, enumDataSource.LDAPSERVER, enumDataSource.BBERRYENTERPRISE, enumDataSource.FRITZBOX, enumDataSource.SQLSERVER, enumDataSource.PHONEBOOKCSV, enumDataSource.DAVID, enumDataSource.EXCEL, enumDataSource.ACCESS, enumDataSource.ODBC, enumDataSource.GOOGLECONTACTS
+            Case enumDataSource.CSVFILE, enumDataSource.OUTLOOKFOLDERID, enumDataSource.OUTLOOKFOLDERNAME, enumDataSource.LDAPSERVER, enumDataSource.BBERRYENTERPRISE, enumDataSource.FRITZBOX, enumDataSource.SQLSERVER, enumDataSource.PHONEBOOKCSV, enumDataSource.DAVID, enumDataSource.LOTUSNOTES, enumDataSource.EXCEL, enumDataSource.ACCESS, enumDataSource.ODBC, enumDataSource.GOOGLECONTACTS
                 Dim readData As strucPhonebookData = New strucPhonebookData
                 Dim dateiName As String
                 dateiName = ""
@@ -266,6 +266,8 @@ Partial Public Class AllPhoneBooks
                         dateiName = appPathData & book.LDAPServerName & "_" & book.LDAPDN & "_.csv"
                     Case enumDataSource.DAVID
                         dateiName = appPathData & book.DavidFolderName & ".csv"
+                    Case enumDataSource.LOTUSNOTES
+                        dateiName = appPathData & "LotusNotes_" & clsGeneral.FilenameOnly(book.LotusNotesFolderName) & ".csv"
                     Case enumDataSource.BBERRYENTERPRISE
                         dateiName = appPathData & "Central.csv"
                     Case enumDataSource.FRITZBOX

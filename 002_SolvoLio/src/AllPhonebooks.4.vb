@@ -500,6 +500,8 @@ Partial Public Class AllPhoneBooks
                             strFile = appPathData & objPhonebook.LDAPServerName & "_" & objPhonebook.LDAPDN & "_.csv"
                         Case enumDataSource.TelekomCentral
                             strFile = appPathData & objPhonebook.DavidFolderName & ".csv"
+                        Case enumDataSource.LotusNotes
+                            strFile = appPathData & "LotusNotes_" & FilenameOnly(objPhonebook.LotusNotesFolderName) & ".csv"
                         Case enumDataSource.ElbetroCentral
                             strFile = appPathData & "Central.csv"
                         Case enumDataSource.BusinessPhone
