@@ -285,10 +285,6 @@ Partial Public Class MainForm
                                                     End Try
 
                                                     strTemp1 = "Part 9"
-                                                    If varode.Name.Length > 0 Then
-                                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
-                                                        gOLPhonebookWork.Data.Add(varode)
-                                                    End If
 
                                                 Catch ex As Exception
                                                 End Try
