@@ -793,13 +793,12 @@ Module modOutlook
 
         Try
 
-            'Exit CASE IF JOURNAL DISABLED OR NOT CONNECTED
-            If SettingsBS.outlookjournalactivevar = False Or gobjOutlookJournal Is Nothing Then Exit Sub
+            'Exit CASE IF JOURNAL DISABLED
+            If SettingsBS.outlookjournalactivevar = False Then Exit Sub
             '....then insert the new calllog entry
             Try
-                ' Reached only when the journal folder is already set, so this reconnect does not
-                ' bring back a missing journal for this entry.
-                If gobjNameSpace Is Nothing Then OutlookConnect()
+                ' The first entry after the start connects and opens the journal folder.
+                If gobjOutlookJournal Is Nothing Then OutlookConnect()
             Catch
             End Try
 
