@@ -374,9 +374,8 @@ Partial Public Class MainForm
         End Try
         ' Es gibt keine Status-Query für InfoOutOfOffice, der Status wird beim Start nur angelogt. Deshalb muss der eigene Status selbstständig eingelesen und eingeblndet werden
         Try
-            ' The third character of this setting switches reading on. A shorter string throws and
-            ' the read is skipped.
-            If SettingsBS.outlookoutofofficevar.Substring(2, 1) = "1" Then
+            ' The second character of this setting switches reading on (as in the Outlook timer).
+            If SettingsBS.outlookoutofofficevar.Substring(1, 1) = "1" Then
                 OutOfOfficeTextRead()
             End If
         Catch ex As Exception

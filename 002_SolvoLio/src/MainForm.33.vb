@@ -18,9 +18,8 @@ Partial Public Class MainForm
             InfoWindowOpen(MainWindow.Left + 30, MainWindow.Top + 70, True)
 
             Try
-                ' Only the third character is checked. A shorter value throws here and is
-                ' swallowed, so the out-of-office text is not read.
-                If SettingsBS.outlookoutofofficevar.Substring(2, 1) = "1" Then
+                ' The second character of this setting switches reading on (as in the Outlook timer).
+                If SettingsBS.outlookoutofofficevar.Substring(1, 1) = "1" Then
                     OutOfOfficeTextRead()
                 End If
             Catch
