@@ -44,10 +44,10 @@ Partial Public Class MainForm
       End Try
     End If
     Try
-      ' objBuddy is set only for LIST and NULL. tvGroupBuddy is assigned only in the NULL branch,
+      ' objBuddy is set for FIELD, LIST and NULL. tvGroupBuddy is assigned only in the NULL branch,
       ' and only for a top-level node.
       Select Case Me.BuddyContextcomefrom
-        Case BuddyRemoveForm.enmuComeFrom.LIST
+        Case BuddyRemoveForm.enmuComeFrom.LIST, BuddyRemoveForm.enmuComeFrom.FIELD
           objBuddy = Me.BuddyContextBuddy
         Case BuddyRemoveForm.enmuComeFrom.NULL
           If (Me.BuddyTreeNode Is Nothing) Then
