@@ -166,11 +166,13 @@ Public Class OfficeStandInTests
         Assert.Contains("Folder=Journal", text)
     End Sub
 
-    ' "Open in Outlook" on the contact card of an Outlook contact shows that contact in Outlook.
+    ' "Open in Outlook" on the contact card of an Outlook contact shows that contact in Outlook, and
+    ' so does "Outlook contact" in the menu of a buddy's cell.
     <Fact>
     Public Sub OpenInOutlookShowsTheContact()
         File.WriteAllText(officeDir & "Outlook.txt", "[Contact]" & vbLf & "EntryID=C1" & vbLf & "FileAs=Anna Miller" & vbLf &
-            "BusinessTelephoneNumber=+49 89 1234567" & vbLf)
+            "BusinessTelephoneNumber=+49 89 1234567" & vbLf & "[Contact]" & vbLf & "EntryID=C3" & vbLf & "FileAs=Carl Berg" & vbLf &
+            "MobileTelephoneNumber=0171 7654321" & vbLf)
         StartWithBooks("Phonebook=OL", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Contacts")
         Synchronise()
         Dim comm As New AllCommunications.clsCommunication
@@ -182,6 +184,11 @@ Public Class OfficeStandInTests
         comm.UserData.OLContacts.PerformClick()
         Assert.Equal("Anna Miller", gobjOutlook.ActiveInspector.CurrentItem.FileAs)
         Assert.Equal("C1", gobjOutlook.ActiveInspector.CurrentItem.EntryID)
+
+        Dim carl As New AllBuddies.strucBuddy With {.BuddyName = "Carl Berg", .PhonebookData = Books.colPhonebooks(2).DataGrid.Rows(1).Tag}
+        MainWindow.BuddyTreeviewFieldOpenContext(carl, False, Drawing.Point.Empty, Nothing)
+        PerformItemClick(MainWindow.Buddylist_OLContact)
+        Assert.Equal("C3", gobjOutlook.ActiveInspector.CurrentItem.EntryID)
     End Sub
 
     ' Out-of-office as caller info: set to Outlook ("10"), saving the own caller info writes state and
