@@ -377,7 +377,7 @@ Namespace Outlook
             If Window Is Nothing OrElse Window.IsDisposed Then
                 Dim text As New TextBox With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill,
                     .Text = String.Join(vbCrLf, OfficeDataFile.FromObject(CurrentItem).Select(Function(f) f.Key & ": " & f.Value))}
-                Window = New Form With {.Text = "Outlook (stand-in): " & Caption, .Width = 400, .Height = 300}
+                Window = New Form With {.Text = "Outlook (stand-in): " & Caption, .Width = 400, .Height = 300, .TopMost = True}
                 Window.Controls.Add(text)
             End If
             Window.Show()
