@@ -15,7 +15,7 @@ Public Class OfficeStandInTests
     Private ReadOnly officeDir As String = dataDir & "office" & Path.DirectorySeparatorChar
     Private ReadOnly saved As Object() = {MainWindow, BuddyWindow, Books, Buddies, Communications, gDevice, gBuddy,
         SettingsBS, appPathData, colPhonebooksToBeInitialize, gcolBuddyGroups, firsttimerun, goTSAPI, colProfiles,
-        Environment.GetEnvironmentVariable("SOLVOLIO_OFFICE_DATA")}
+        Environment.GetEnvironmentVariable("SOLVOLIO_OFFICE_DATA"), OutlookCalendarCheck_Timer.Interval}
 
     Public Sub New()
         appPathData = dataDir
@@ -35,6 +35,7 @@ Public Class OfficeStandInTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         OutlookCalendarCheck_Timer.Stop()
+        OutlookCalendarCheck_Timer.Interval = CInt(saved(15))
         For Each t As Threading.Thread In {OutlookCalendarProfileThread, OutlookCalendarCheckBuddyThread}
             If t IsNot Nothing Then t.Join(5000)
         Next
