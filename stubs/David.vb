@@ -29,7 +29,7 @@ Namespace DVOBJAPILib
         End Function
 
         Public Function GetArchive(ByVal name As String) As Archive
-            Dim archive As New Archive With {.Name = name}
+            Dim archive As New Archive
             For Each entry In Api.Data.Read()
                 Dim a As String = If(entry.Value.ContainsKey("Archive"), entry.Value("Archive"), "")
                 If entry.Key.Equals("Address", StringComparison.OrdinalIgnoreCase) AndAlso a.Equals(name, StringComparison.OrdinalIgnoreCase) Then
@@ -46,7 +46,6 @@ Namespace DVOBJAPILib
     End Class
 
     Public Class Archive
-        Public Name As String
         Public ReadOnly Addressbook As New List(Of Address)
     End Class
 
