@@ -46,6 +46,7 @@ Partial Public Class clsTSAPI
     Private WithEvents mytimer_SQLread As System.Windows.Forms.Timer
 
     '   Specify how other programs should use your procedure:
+    ' A request's private data goes in only (LPStr): Mono throws copying a ByVal String that is Nothing back.
     Public Declare Function acsOpenStream Lib "csta32.dll" (ByRef ACShandle_t As Integer, ByVal InvokeIDType_t As Integer, ByVal InvokeID_t As Integer, ByVal StreamType_t As Integer, ByVal ServerID_t As String, ByVal LoginID_t As String, ByVal Passwd_t As String, ByVal Appname_t As String, ByVal Level_t As Integer, ByVal Version_t As String, ByVal sendQSize_t As Short, ByVal sendExtraBufs_t As Short, ByVal recvQSize_t As Short, ByVal recvExtraBufs_t As Short, ByVal privatedata_t As Integer) As Integer
     ''' <summary>
     ''' These Declare statements name no character set, so VB marshals every String argument as
@@ -55,18 +56,18 @@ Partial Public Class clsTSAPI
     Public Declare Function acsAbortStream Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal privatedatavar As Integer) As Integer
     Public Declare Function acsCloseStream Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal privatedatavar As Integer) As Integer
     '   Specify how other programs should use your procedure:
-    Public Declare Function cstaMakeCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal calling_t As String, ByVal called_t As String, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaConsultationCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal called_t As String, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaTransferCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID1_t As Byte(), ByVal p3 As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaConferenceCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID2_t As Byte(), ByVal p3 As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaClearCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaClearConnection Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaHoldCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal reservation_t As Short, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaRetrieveCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaAlternateCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal p3 As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaReconnectCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal p3 As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaAnswerCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaCallCompletion Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal featutetyp_t As Short, ByVal callID_t As Byte(), ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaMakeCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal calling_t As String, ByVal called_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaConsultationCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal called_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaTransferCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID1_t As Byte(), ByVal p3 As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaConferenceCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID2_t As Byte(), ByVal p3 As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaClearCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaClearConnection Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaHoldCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal reservation_t As Short, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaRetrieveCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaAlternateCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal p3 As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaReconnectCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal p3 As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaAnswerCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaCallCompletion Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal featutetyp_t As Short, ByVal callID_t As Byte(), <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     ''' <summary>
     ''' Declare passes a ByVal String as a buffer the DLL can write into, so eventbuf_t must already
     ''' hold enough characters for the largest event before the call. The buffer size and the event
@@ -75,25 +76,25 @@ Partial Public Class clsTSAPI
     Public Declare Function acsGetEventPoll Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal eventbuf_t As String, ByRef eventbufsize_t As Short, ByVal privatedatavar As String, ByRef numevents_t As Short) As Integer
 
     '   Specify how other programs should use your procedure:
-    Public Declare Function cstaMonitorDevice Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal filter_t As String, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaMonitorDevice Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal filter_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     ''' <summary>
     ''' This binds to the same cstaMonitorDevice export under a second name, with an identical
     ''' signature.
     ''' </summary>
-    Public Declare Function cstaMonitorDevicePrivate Lib "csta32.dll" Alias "cstaMonitorDevice" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal filter_t As String, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaMonitorDevicePrivate Lib "csta32.dll" Alias "cstaMonitorDevice" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal filter_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     Public Declare Function cstaMonitorStop Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal moncrossref_t As Integer, ByVal privatedatavar As Long) As Integer
-    Public Declare Function cstaPickupCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal device_t As String, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaPickupCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal device_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     Public Declare Function cstaSetMsgWaitingInd Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal messages_t As Short, ByVal privatedatavar As Long) As Integer
-    Public Declare Function cstaSnapshotDeviceReq Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaDeflectCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal defltarget_t As String, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaSnapshotDeviceReq Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaDeflectCall Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal callID_t As Byte(), ByVal defltarget_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     Public Declare Function cstaQueryForwarding Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal privatedatavar As Long) As Integer
-    Public Declare Function cstaSetForwarding Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal forwardingtype_t As Integer, ByVal forwardingON_t As Byte, ByVal destination_t As String, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaQueryAgentState Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal privatedatavar As String) As Integer
-    Public Declare Function cstaSetAgentState Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal agentmode_t As Short, ByVal agentID_t As String, ByVal agentgroup_t As String, ByVal password_t As String, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaSetForwarding Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal forwardingtype_t As Integer, ByVal forwardingON_t As Byte, ByVal destination_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaQueryAgentState Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaSetAgentState Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal agentmode_t As Short, ByVal agentID_t As String, ByVal agentgroup_t As String, ByVal password_t As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     Public Declare Function cstaQueryDoNotDisturb Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal privatedatavar As Long) As Integer
     Public Declare Function cstaSetDoNotDisturb Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal messages_t As Short, ByVal privatedatavar As Long) As Integer
     Public Declare Function cstaRouteRegisterReq Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal device_t As String, ByVal privatedatavar As Long) As Integer
-    Public Declare Function cstaEscapeService Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, ByVal privatedatavar As String) As Integer
+    Public Declare Function cstaEscapeService Lib "csta32.dll" (ByVal ACShandle_t As Integer, ByVal InvokeID_t As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal privatedatavar As String) As Integer
     Public Declare Sub enumserver Lib "enumse32.dll" (ByVal enumserv_t As String)
     Public Declare Function getlpstr Lib "enumse32.dll" (ByVal lpString1 As String) As Integer
 
