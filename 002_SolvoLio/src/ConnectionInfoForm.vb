@@ -157,7 +157,7 @@ Public Class ConnectionInfoForm
             ' When control runs via the BS server, the TSAPI row is always hidden.
             If SettingsBS.ControlViaBSServer = False Then
                 Select Case protocolvar
-                    Case enumProtocol.WAVESENDPUB, enumProtocol.WAVESENDPRIV, enumProtocol.SENDKEYSHOOK
+                    Case enumProtocol.WAVESENDPUB, enumProtocol.WAVESENDPRIV, enumProtocol.SENDKEYSHOOK, enumProtocol.TSAPI, enumProtocol.NFON_TAPI, enumProtocol.NETCONNEXT, enumProtocol.NFON_JTAPI, enumProtocol.JTAPI
                         row.Visible = True
                     Case Else
                         row.Visible = False
