@@ -21,7 +21,7 @@ Partial Public Class MainForm
             '######  CHECK CONNECTION #####
             '##############################
             Select Case protocolvar
-                Case enumProtocol.TSAPI
+                Case enumProtocol.TSAPI, enumProtocol.NFON_TAPI, enumProtocol.NETCONNEXT, enumProtocol.NFON_JTAPI, enumProtocol.JTAPI
                     ' A blank BSServerNamevar (after Trim) waives the BSServerconnected
                     ' requirement. A non-blank name makes that connection mandatory.
                     If ConnectInfo.TSAPIconnected = True And (ConnectInfo.BSServerconnected = True Or SettingsBS.BSServerNamevar.Trim.Length = 0) Then
