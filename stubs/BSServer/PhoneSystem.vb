@@ -69,7 +69,13 @@ Public Class PhoneSystem
             If a.StartsWith("/tsapiport=", StringComparison.OrdinalIgnoreCase) Then port = CInt(a.Substring(11))
         Next
         Dim listener As New TcpListener(IPAddress.Any, port)
-        listener.Start()
+        Try
+            listener.Start()
+        Catch ex As SocketException
+            ' Another run holds the port: the BS server goes on without a telephone system.
+            Console.WriteLine("Telephone system stand-in (TSAPI) not started, port " & port & ": " & ex.Message)
+            Return
+        End Try
         Console.WriteLine("Telephone system stand-in (TSAPI) on port " & port)
         Dim t As New Thread(Sub()
                                 Do
