@@ -163,7 +163,8 @@ Partial Public Class MainForm
                                     ConnectionInitializeInProgress = True
                                     Try
                                         Select Case protocolvar
-                                            Case enumProtocol.TAPI, enumProtocol.NFON_TAPI
+                                            Case enumProtocol.TAPI, enumProtocol.NFON_TAPI, enumProtocol.CTI_TAPI, enumProtocol.H323, enumProtocol.H323V6
+                                                If goTSAPI Is Nothing Then goTSAPI = New clsTSAPI
                                                 goTAPI = New clsTAPI
                                                 goTAPI.objDataReceivedFromTAPI_Delegate = New DataReceivedFromTAPI_Delegate(AddressOf DataReceivedFromTAPI)
 

@@ -61,6 +61,8 @@ Partial Public Class MainForm
                     If ConnectInfo.TAPIconnected = True And (ConnectInfo.BSServerconnected = True Or SettingsBS.BSServerNamevar.Trim.Length = 0) Then
                         ConnectInfo.AllConnected = True
                     End If
+                Case enumProtocol.CTI_TAPI, enumProtocol.H323, enumProtocol.H323V6
+                    If ConnectInfo.H323connected = True Then ConnectInfo.AllConnected = True
 
             End Select
         End If

@@ -358,10 +358,10 @@ Partial Public Class MainForm
                 Catch
                 End Try
 
-                ' Call states are only handled when the protocol is CTI_TAPI. Otherwise nothing
-                ' beyond storing the globals happens.
+                ' Call states are only handled for the protocols that use TAPI 3 (CTI_TAPI, H323,
+                ' H323V6). Otherwise nothing beyond storing the globals happens.
                 Select Case protocolvar
-                    Case modApplication.enumProtocol.CTI_TAPI
+                    Case modApplication.enumProtocol.CTI_TAPI, modApplication.enumProtocol.H323, modApplication.enumProtocol.H323V6
                         If goTAPI.gobjITCallStateEvent.State = TAPI3Lib.CALL_STATE.CS_OFFERING Then
                             ' CallStateReason is Offering, thus show Incoming call
                             isTAPICallInProgress = True
