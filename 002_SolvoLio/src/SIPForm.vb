@@ -342,6 +342,7 @@ Public Class SIPForm
                     End Try
 
                     .ConnectionState = AllCommunications.enumConnectionState.Connected
+                    .CTI_LastCallState = .CTI_CallState
                     .CTI_CallState = AllCommunications.enumCallStates.Connected
                     .CTI_LastRedirection = ""
                     .CTI_Called = ""
@@ -414,6 +415,7 @@ Public Class SIPForm
                     With osess.CallData
                         .CTI_Caller = ""
                         .ConnectionState = AllCommunications.enumConnectionState.Idle
+                        .CTI_LastCallState = .CTI_CallState
                         .CTI_CallState = AllCommunications.enumCallStates.Idle
                         .CTI_LastRedirection = ""
                         .CTI_Called = ""
@@ -623,6 +625,7 @@ Public Class SIPForm
                     End Try
 
                     .ConnectionState = AllCommunications.enumConnectionState.Alerting
+                    .CTI_LastCallState = .CTI_CallState
                     .CTI_CallState = AllCommunications.enumCallStates.Alerting
                     .CTI_LastRedirection = ""
                     .CTI_Called = ""
