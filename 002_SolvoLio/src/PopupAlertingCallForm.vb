@@ -193,6 +193,10 @@ Public Class PopupAlertingCallForm
             Me.Controls.Add(lblLogoTop)
             Me.Controls.Add(LogoWelralin)
             LogoParameterSet(Logo1, LogoLabel, lblLogoTop, WindowBuddyCaptionHeight, LeftBuddyLogoOffset, LogoWelralin)
+            ' The logo picture and label have nothing to show here and would lie over the caller's
+            ' name and number (as VideoForm, they are hidden).
+            LogoWelralin.Visible = False
+            LogoLabel.Visible = False
             ' The minimize button is hidden, but its Left still marks where the top label ends, 5
             ' px before it.
             lblLogoTop.Size = New Drawing.Size((WindowsMinimize.Left - lblLogoTop.Left - 5), 15)
