@@ -460,13 +460,14 @@ Module modApplication
 
     ''' <summary>
     ''' Reverse look-up of a number in the web directories: SolvoLioLocatorService.GetContact with
-    ''' comma-separated result (name, phone, address, domain, country code), one clsContact per line.
+    ''' quoted comma-separated result ("name","phone","address","domain","country code", the fields
+    ''' unchanged), one clsContact per line.
     ''' </summary>
     Public Function GetContactMain(ByVal strNumber As String, ByVal strCountryCode As String) As ArrayList
         Dim arrContacts As New ArrayList
         Try
-            For Each strLine As String In Locator().GetContact(strNumber, 1, strCountryCode, Nothing).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                Dim arrFields() As String = strLine.Split(","c)
+            For Each strLine As String In Locator().GetContact(strNumber, 2, strCountryCode, Nothing).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                Dim arrFields() As String = strLine.Trim(""""c).Split(New String() {""","""}, StringSplitOptions.None)
                 If arrFields.Length >= 5 Then
                     Dim Contact As New clsNavigate.clsContact
                     Contact.NameTotal = arrFields(0)
