@@ -51,11 +51,10 @@ Partial Public Class MainForm
                         StatusProgressLabel.Visible = False
                     Catch
                     End Try
-                    ' Both -2 and -3 mark the book finished and start the next asynchronous
-                    ' Outlook load, so the chain of books goes on even when one returns nothing.
+                    ' Both -2 and -3 mark the book finished; the next book starts when the
+                    ' worker has completed (RunWorkerCompleted), also when one returns nothing.
                     gStopSynchronization = False
                     args.OutlookAsychLoadFinshed = True
-                    Books.AddAllOutlookBooksAsynchStart(gStartUp)
                 Case Else 'NEXT OUTLOOK CONTACT
                     Try
                         StatusProgressBar.Value = e.ProgressPercentage
@@ -69,8 +68,8 @@ Partial Public Class MainForm
                 Try
                     gStopSynchronization = False
                     ' The stored book is found again by GUID. It gets the loaded data and fills
-                    ' the grid, and it is written before being marked finished. Only then does the
-                    ' next Outlook book start loading.
+                    ' the grid, and it is written before being marked finished. The next book
+                    ' starts once the worker has completed.
                     NewOutlookBook = Books.GetBookByGUID(args.GUID)
                     NewOutlookBook.Data = args.Data
 
@@ -79,8 +78,6 @@ Partial Public Class MainForm
 
                     Books.WriteBook(NewOutlookBook.GUID, Nothing)
                     NewOutlookBook.OutlookAsychLoadFinshed = True
-
-                    Books.AddAllOutlookBooksAsynchStart(gStartUp)
                 Catch ex As Exception
                     log_add("INTERN", "Error while creating new book in ProgressChanged: " & ex.Message)
                 End Try
@@ -92,7 +89,10 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OutlookAddressListBackGroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles OutlookAddressListBackGroundWorker.RunWorkerCompleted
-
+        ' The next book starts only now: a loader reports its end more than once, and the worker
+        ' is busy until it returns. A book whose loader failed without a report counts as done.
+        gOLPhonebookWork.OutlookAsychLoadFinshed = True
+        Books.AddAllOutlookBooksAsynchStart(gStartUp)
     End Sub
 
 
