@@ -195,7 +195,7 @@ Partial Public Class PropertiesForm
                     End If
                     Panel_PresenceInfo.Visible = True
                     ' Make information box visible
-                    HeaderProperties.Parent = Panel_PresenceInfo
+                    HeaderLabel.Parent = Panel_PresenceInfo
 
                 Case "APPLICATION"
 
