@@ -467,7 +467,7 @@ Module modApplication
         Dim arrContacts As New ArrayList
         Try
             For Each strLine As String In Locator().GetContact(strNumber, 2, strCountryCode, Nothing).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                Dim arrFields() As String = strLine.Trim(""""c).Split(New String() {""","""}, StringSplitOptions.None)
+                Dim arrFields() As String = strLine.Substring(1, strLine.Length - 2).Split(New String() {""","""}, StringSplitOptions.None)
                 If arrFields.Length >= 5 Then
                     Dim Contact As New clsNavigate.clsContact
                     Contact.NameTotal = arrFields(0)
