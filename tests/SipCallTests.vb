@@ -61,7 +61,7 @@ Public Class SipCallTests
 
     ' Starts the SIP stack as the Connect button does (protocol SIP, registrar 127.0.0.1:registrarPort), runs
     ' body with the program's local SIP port, then disconnects and puts the globals back.
-    Private Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer))
+    Friend Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer))
         Dim oldContext As SynchronizationContext = SynchronizationContext.Current
         Dim oldSettings As clsStructINISettings = modApplication.SettingsBS
         Dim oldProtocol As Integer = modApplication.protocolvar
@@ -121,7 +121,7 @@ Public Class SipCallTests
     End Sub
 
     ' Pumps the SIP events until a call of the program is in the given state (at most 10 s).
-    Private Shared Function WaitForCall(ByVal state As AllCommunications.enumConnectionState) As AllCommunications.clsCommunication
+    Friend Shared Function WaitForCall(ByVal state As AllCommunications.enumConnectionState) As AllCommunications.clsCommunication
         Dim found As AllCommunications.clsCommunication = Nothing
         PumpUntil(Function()
                       found = modApplication.Communications.colCommunications.Cast(Of AllCommunications.clsCommunication)().FirstOrDefault(Function(c) c.CallData.ConnectionState = state)
@@ -136,7 +136,7 @@ Public Class SipCallTests
     End Function
 
     ' sipp on 127.0.0.1, started by the test, ended by its pid.
-    Private NotInheritable Class Sipp
+    Friend NotInheritable Class Sipp
         Implements IDisposable
 
         Private ReadOnly proc As Process

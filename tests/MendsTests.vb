@@ -1,0 +1,240 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports System.Windows.Forms
+Imports SolvoLio
+Imports Xunit
+
+' Mends seen by use (issue 19): TAPI 3 connect, a missed SIP call, the incoming-call popup, the web locator,
+' several synced books (ODBC through unixODBC's SQLite driver, LDAP through slapd, both on this machine),
+' the Info page title and the language table.
+Public Class MendsTests
+
+    ' TAPI 3 (CTI_TAPI): Connect creates and initializes goTAPI on the TAPI 3 address, the status counts as
+    ' connected, and a dial creates the call on that address.
+    <Fact>
+    Public Sub Tapi3_Connect_InitializesTapi_AndDialCreatesTheCall()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, protocolvar, ConnectInfo, goTAPI, goTSAPI, appPath}
+        Try
+            SettingsBS = New clsStructINISettings With {.devicevar = "201", .Jabra = False}
+            protocolvar = enumProtocol.CTI_TAPI
+            CreateProgramObjects()
+            ConnectInfo = New strucConnectInfo With {.BSServerconnected = True}
+            goTAPI = Nothing
+
+            MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+            Assert.NotNull(goTAPI)
+            Assert.True(ConnectInfo.H323connected)
+            Assert.True(ConnectInfo.AllConnected)
+
+            Phone_Command("DIAL", Nothing, "0456")
+            Assert.Equal("0456", CType(goTAPI.gobjcall, TAPI3Lib.ITCallInfo).CallInfoString(TAPI3Lib.CALLINFO_STRING.CIS_CALLEDIDNAME))
+        Finally
+            Try
+                MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
+            Catch
+            End Try
+            AutoStart_Timer.Stop()
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : SettingsBS = saved(6) : protocolvar = saved(7) : ConnectInfo = saved(8) : goTAPI = saved(9)
+            goTSAPI = saved(10) : appPath = saved(11)
+        End Try
+    End Sub
+
+    ' SIP: a caller that hangs up (CANCEL) while the call rings leaves a missed call in the journal.
+    <Fact>
+    Public Sub Sip_CallerHangsUpWhileRinging_IsJournaledAsMissed()
+        Dim dir As String = NewTempDir()
+        File.WriteAllText(dir & "cancel.xml", SippCancelScenario)
+        SipCallTests.RunWithSipStack(FreeUdpPort(1),
+            Sub(localPort)
+                Journal_GridCreate()
+                Using sipp As New SipCallTests.Sipp("-sf " & dir & "cancel.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
+                    Assert.NotNull(SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
+                    Assert.Equal(0, sipp.WaitExit())
+                    Dim row As DataGridViewRow = Nothing
+                    Assert.True(PumpUntil(Function()
+                                              row = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells(7).Value) = "0301234567")
+                                              Return row IsNot Nothing AndAlso CStr(row.Cells(17).Value) = "4"
+                                          End Function))
+                End Using
+            End Sub)
+        Directory.Delete(dir, True)
+    End Sub
+
+    ' sipp calls, waits for the ringing and hangs up with CANCEL.
+    Private Const SippCancelScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""cancel"">" &
+        "<send retrans=""500""><![CDATA[" & vbLf &
+        "INVITE sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:0301234567@[local_ip]:[local_port]" & vbLf &
+        "Max-Forwards: 70" & vbLf & "Content-Type: application/sdp" & vbLf & "Content-Length: [len]" & vbLf & vbLf &
+        "v=0" & vbLf & "o=user1 53655765 2353687637 IN IP4 [local_ip]" & vbLf & "s=-" & vbLf & "c=IN IP4 [media_ip]" & vbLf & "t=0 0" & vbLf &
+        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>" &
+        "<recv response=""100"" optional=""true""/><recv response=""180""/><pause milliseconds=""1000""/>" &
+        "<send><![CDATA[" & vbLf &
+        "CANCEL sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch-2]" & vbLf &
+        "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 CANCEL" & vbLf & "Max-Forwards: 70" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send>" &
+        "<recv response=""200""/><recv response=""487""/>" &
+        "<send><![CDATA[" & vbLf &
+        "ACK sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch-4]" & vbLf &
+        "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send></scenario>"
+
+    ' The incoming-call popup: no empty logo picture lies over the caller's name and number.
+    <Fact>
+    Public Sub Popup_NoEmptyPictureLiesOverTheCallerData()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath}
+        Dim popup As PopupAlertingCallForm = Nothing
+        Try
+            CreateProgramObjects()
+            ' A ringing call, for which the popup stays open.
+            Dim ringing As New AllCommunications.clsCommunication With {.CommTyp = AllCommunications.enumCommTyp.PhoneCall}
+            ringing.CallData.ConnectionState = AllCommunications.enumConnectionState.Alerting
+            Communications.colCommunications.Add(ringing)
+            popup = New PopupAlertingCallForm With {.AlertingCommunication = ringing}
+            popup.UserDataDisplay1.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "0301234567"}, False)
+            ' Shown as the program shows it (clsTSAPI.12.vb).
+            popup.SmoothVisibility.ChangeVisibilty(popup, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.DoNothing)
+            PumpUntil(Function() False, 1)
+            Dim data As Drawing.Rectangle = popup.RectangleToClient(popup.UserDataDisplay1.RectangleToScreen(popup.UserDataDisplay1.ClientRectangle))
+            For Each c As Control In popup.Controls
+                If c.Visible AndAlso TypeOf c Is PictureBox AndAlso CType(c, PictureBox).Image Is Nothing Then Assert.False(c.Bounds.IntersectsWith(data), c.Bounds.ToString)
+            Next
+        Finally
+            If popup IsNot Nothing Then popup.Dispose()
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : appPath = saved(6)
+        End Try
+    End Sub
+
+    ' Web locator: a name with a comma, as a directory lists it, comes back as it is.
+    <Fact>
+    Public Sub WebLocator_KeepsCommasInsideFields()
+        Dim page As String = "<html><body><!-- Treffer Eintraege --><table><tr><td class=""col1""><a title=""Mustermann, Erika"">E</a></td>" &
+            "<td class=""col2"">Hauptstr. 1</td><td class=""col3"">10115 Berlin</td><td class=""col4"">030 1234567</td></tr></table></body></html>"
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        Dim requests As Integer = 0
+        listener.Start()
+        ' The directory behind a proxy on this machine: every request gets the page.
+        Dim server As New Thread(Sub()
+                                     Try
+                                         Do
+                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                                                 Dim reader As New StreamReader(stream)
+                                                 Do While reader.ReadLine() <> ""
+                                                 Loop
+                                                 requests += 1
+                                                 Dim body() As Byte = Text.Encoding.UTF8.GetBytes(page)
+                                                 Dim head() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/html" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                                                 stream.Write(head, 0, head.Length)
+                                                 stream.Write(body, 0, body.Length)
+                                             End Using
+                                         Loop
+                                     Catch
+                                         ' The listener was stopped.
+                                     End Try
+                                 End Sub) With {.IsBackground = True}
+        server.Start()
+        Dim savedProxy As IWebProxy = WebRequest.DefaultWebProxy
+        Try
+            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(listener.LocalEndpoint, IPEndPoint).Port)
+            Dim contacts As ArrayList = GetContactMain("0301234567", "")
+            Assert.True(contacts.Count = 1, requests & " request(s), " & contacts.Count & " contact(s)")
+            Assert.Equal("Mustermann, Erika", CType(contacts(0), clsNavigate.clsContact).NameTotal)
+        Finally
+            WebRequest.DefaultWebProxy = savedProxy
+            listener.Stop()
+        End Try
+    End Sub
+
+    ' An LDAP and an ODBC book that sync at start both load: the next book starts only when the worker is
+    ' done, also when a load outlasts the three seconds that the start of the next one waits.
+    <Fact>
+    Public Sub SyncedBooks_LdapAndOdbc_BothLoad()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath, appPathData, SettingsBS, colPhonebooksToBeInitialize, gStartUp, Environment.GetEnvironmentVariable("ODBCINI")}
+        Dim dir As String = NewTempDir()
+        Dim slapd As Process = Nothing
+        Try
+            ' slapd on a free port with two people.
+            Dim probe As New TcpListener(IPAddress.Loopback, 0)
+            probe.Start()
+            Dim ldapPort As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+            probe.Stop()
+            Directory.CreateDirectory(dir & "db")
+            File.WriteAllText(dir & "slapd.conf", String.Join(vbLf, "include /etc/ldap/schema/core.schema", "include /etc/ldap/schema/cosine.schema",
+                "include /etc/ldap/schema/inetorgperson.schema", "modulepath /usr/lib/ldap", "moduleload back_mdb", "database mdb",
+                "suffix ""dc=example,dc=org""", "directory " & dir & "db", "access to * by * read") & vbLf)
+            File.WriteAllText(dir & "data.ldif", String.Join(vbLf, "dn: dc=example,dc=org", "objectClass: dcObject", "objectClass: organization", "o: Example", "dc: example", "",
+                "dn: cn=Erika Mustermann,dc=example,dc=org", "objectClass: inetOrgPerson", "cn: Erika Mustermann", "sn: Mustermann", "telephoneNumber: 0301234567", "",
+                "dn: cn=Max Muster,dc=example,dc=org", "objectClass: inetOrgPerson", "cn: Max Muster", "sn: Muster", "telephoneNumber: 0897654321") & vbLf)
+            Process.Start(New ProcessStartInfo("slapadd", "-f " & dir & "slapd.conf -l " & dir & "data.ldif") With {.UseShellExecute = False}).WaitForExit()
+            slapd = Process.Start(New ProcessStartInfo("slapd", "-d 0 -f " & dir & "slapd.conf -h ldap://127.0.0.1:" & ldapPort & "/") With {.UseShellExecute = False, .RedirectStandardError = True})
+            slapd.BeginErrorReadLine()
+            ' An SQLite database through unixODBC's SQLite3 driver, with 2000 rows: its load takes longer than 3 s.
+            File.WriteAllText(dir & "odbc.ini", "[MendsContacts]" & vbLf & "Driver=SQLite3" & vbLf & "Database=" & dir & "contacts.db" & vbLf)
+            Environment.SetEnvironmentVariable("ODBCINI", dir & "odbc.ini")
+            Using conn As New Data.Odbc.OdbcConnection("DSN=MendsContacts")
+                conn.Open()
+                For Each sql As String In {"CREATE TABLE staff(name TEXT, phone TEXT)",
+                                           "INSERT INTO staff WITH RECURSIVE c(x) AS (SELECT 1 UNION ALL SELECT x + 1 FROM c WHERE x < 2000) SELECT 'Staff ' || x, '0711' || x FROM c"}
+                    Using cmd As New Data.Odbc.OdbcCommand(sql, conn)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                Next
+            End Using
+
+            appPathData = dir
+            SettingsBS = New clsStructINISettings
+            CreateProgramObjects()
+            File.WriteAllText(dir & "SolvoLio.ini", String.Join(vbCrLf,
+                "Phonebook=Directory", "_Active=yes", "_SourceType=7", "_LDAPServerName=127.0.0.1", "_LDAPPort=" & ldapPort, "_LDAPDN=dc=example,dc=org",
+                "_LDAPUser=(EMPTY)", "_FieldName1=cn", "_FieldPhone=telephoneNumber",
+                "Phonebook=Staff", "_Active=yes", "_SourceType=14", "_ODBCName=MendsContacts", "_ODBCTable=staff", "_FieldName1=name", "_FieldPhone=phone"))
+            read_ini_BS("SolvoLio.ini", False, False)
+            Start_LoadAllPhonebooks()
+            Start_LoadAsychPhonebooks()
+
+            Dim ldapBook As AllPhoneBooks.strucPhonebook = Books.colPhonebooks.Cast(Of AllPhoneBooks.strucPhonebook).First(Function(b) b.Name = "Directory")
+            Dim odbcBook As AllPhoneBooks.strucPhonebook = Books.colPhonebooks.Cast(Of AllPhoneBooks.strucPhonebook).First(Function(b) b.Name = "Staff")
+            Assert.True(PumpUntil(Function() ldapBook.DataGrid.Rows.Count = 2 AndAlso odbcBook.DataGrid.Rows.Count = 2000 AndAlso Not MainWindow.OutlookAddressListBackGroundWorker.IsBusy, 60),
+                        ldapBook.DataGrid.Rows.Count & " / " & odbcBook.DataGrid.Rows.Count)
+        Finally
+            If slapd IsNot Nothing Then EndProcess(slapd)
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : appPath = saved(6) : appPathData = saved(7) : SettingsBS = saved(8) : colPhonebooksToBeInitialize = saved(9)
+            gStartUp = saved(10)
+            Environment.SetEnvironmentVariable("ODBCINI", saved(11))
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ' The Preferences dialog's Info page shows its title as every other page does.
+    <Fact>
+    Public Sub Preferences_InfoPage_HasItsTitle()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath, SettingsBS}
+        Try
+            SettingsBS = New clsStructINISettings With {.resvar = 0}
+            CreateProgramObjects()
+            OpenPropertiesWindow()
+            PropertiesWindow.SelectNodeWithTag("PRESENCEINFO")
+            Assert.Contains(PropertiesWindow.Panel_PresenceInfo.Controls.OfType(Of Label), Function(l) l.Visible AndAlso l.Text = PropertiesWindow.TreeView1.SelectedNode.Text)
+        Finally
+            If PropertiesWindow IsNot Nothing Then PropertiesWindow.Dispose()
+            PropertiesWindow = Nothing
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : appPath = saved(6) : SettingsBS = saved(7)
+        End Try
+    End Sub
+
+    ' The language table shows the user no placeholder: no "Message NNN", no control or function name.
+    <Fact>
+    Public Sub LanguageTable_HasNoPlaceholders()
+        Dim text As String = File.ReadAllText(Path.Combine(BuildDir, "SolvoLio.rc"))
+        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export)( xx\d)*""", text)
+    End Sub
+
+End Class
