@@ -1,8 +1,9 @@
 ' Stand-in for Windows TAPI 3 (the TAPI3Lib COM interop), used by clsTAPI, MainForm (TAPI events),
 ' PropertiesForm (H323 page). Plain stand-in for the telephony service: one address with one audio render
-' and one audio capture terminal. Calls created on it change state (Connect: in progress, then connected;
-' Answer: connected; Disconnect: disconnected) and the TAPI object raises the matching TE_CALLSTATE and
-' TE_CALLMEDIA events on a worker thread, as TAPI 3 does. No media is carried; nothing calls in.
+' and one audio capture terminal. Calls created on it change state (Connect: in progress, then connected a
+' second later; Answer: connected; Disconnect: disconnected) and the TAPI object raises the matching
+' TE_CALLSTATE and TE_CALLMEDIA events on a worker thread, as TAPI 3 does. No media is carried. A far end's
+' call comes in (offering) through TAPIClass.CallIn; no network reaches it here, so only a test calls in.
 Imports System.Threading.Tasks
 
 Namespace TAPI3Lib
@@ -165,12 +166,22 @@ Namespace TAPI3Lib
         Private ReadOnly mAddresses As New TapiList
         Private Pending As Task = Task.FromResult(0)
         Private LastToken As Integer
+        Private Shared Initialized As TAPIClass
 
         Public Property EventFilter As Integer Implements ITTAPI.EventFilter
 
         Public Sub Initialize() Implements ITTAPI.Initialize
             mAddresses.Items.Clear()
             mAddresses.Items.Add(New TapiAddress(Me))
+            Initialized = Me
+        End Sub
+
+        ''' <summary>A call from caller comes in on the address of the TAPI object initialized last: it is offered.</summary>
+        Public Shared Sub CallIn(ByVal caller As String)
+            Dim c As New TapiCall(Initialized.mAddresses.Items(0), "")
+            c.CallInfoString(CALLINFO_STRING.CIS_CALLERIDNAME) = caller
+            c.CallInfoString(CALLINFO_STRING.CIS_CALLERIDNUMBER) = caller
+            c.SetState(CALL_STATE.CS_OFFERING)
         End Sub
 
         Public Sub Shutdown() Implements ITTAPI.Shutdown
@@ -324,6 +335,7 @@ Namespace TAPI3Lib
         Private ReadOnly mStrings As New Dictionary(Of CALLINFO_STRING, String)
         Private ReadOnly mStreams As New TapiList
         Private ReadOnly CallId As Integer
+        Private State As CALL_STATE
 
         Friend Sub New(ByVal address As TapiAddress, ByVal destination As String)
             mAddress = address
@@ -340,14 +352,17 @@ Namespace TAPI3Lib
             End Get
         End Property
 
-        Private Sub SetState(ByVal newState As CALL_STATE)
+        Friend Sub SetState(ByVal newState As CALL_STATE)
+            State = newState
             Tapi.Fire(TAPI_EVENT.TE_CALLSTATE, New CallStateEvent(Me, newState))
         End Sub
 
-        ''' <summary>The far end answers at once.</summary>
+        ''' <summary>The caller is this address under the calling party id that was set; the far end rings
+        ''' for about a second, then answers unless the call was disconnected.</summary>
         Public Sub Connect(ByVal fSync As Boolean) Implements ITBasicCallControl.Connect
+            mStrings(CALLINFO_STRING.CIS_CALLERIDNAME) = CallInfoString(CALLINFO_STRING.CIS_CALLINGPARTYID)
             SetState(CALL_STATE.CS_INPROGRESS)
-            SetState(CALL_STATE.CS_CONNECTED)
+            Task.Delay(1000).ContinueWith(Sub(t) If State = CALL_STATE.CS_INPROGRESS Then SetState(CALL_STATE.CS_CONNECTED))
         End Sub
 
         Public Sub Answer() Implements ITBasicCallControl.Answer

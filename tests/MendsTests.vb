@@ -12,10 +12,11 @@ Imports Xunit
 ' the Info page title and the language table.
 Public Class MendsTests
 
-    ' TAPI 3 (CTI_TAPI): Connect creates and initializes goTAPI on the TAPI 3 address, the status counts as
-    ' connected, and a dial creates the call on that address.
+    ' TAPI 3 (CTI_TAPI): Connect creates and initializes goTAPI on the TAPI 3 address and the status counts as
+    ' connected. A dial from the To field gets a call tab that shows the call in progress, then connected when
+    ' the far end answers; Down clears it and the tab goes. An incoming call's tab alerts, Answer connects it.
     <Fact>
-    Public Sub Tapi3_Connect_InitializesTapi_AndDialCreatesTheCall()
+    Public Sub Tapi3_ConnectDialAnswerClear_ThroughTheCallTab()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, protocolvar, ConnectInfo, goTAPI, goTSAPI, appPath}
         Try
             SettingsBS = New clsStructINISettings With {.devicevar = "201", .Jabra = False}
@@ -23,14 +24,27 @@ Public Class MendsTests
             CreateProgramObjects()
             ConnectInfo = New strucConnectInfo With {.BSServerconnected = True}
             goTAPI = Nothing
+            Dim handle As IntPtr = MainWindow.Handle ' the TAPI events reach the form through Invoke
 
             MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
             Assert.NotNull(goTAPI)
-            Assert.True(ConnectInfo.H323connected)
             Assert.True(ConnectInfo.AllConnected)
 
-            Phone_Command("DIAL", Nothing, "0456")
-            Assert.Equal("0456", CType(goTAPI.gobjcall, TAPI3Lib.ITCallInfo).CallInfoString(TAPI3Lib.CALLINFO_STRING.CIS_CALLEDIDNAME))
+            MainWindow.PhoneRichtTextTo.Text = "0456"
+            MainWindow.PhoneControlToolStrip_Up.PerformClick()
+            Dim call1 As AllCommunications.clsCommunication = Tapi3Call(AllCommunications.enumConnectionState.Initiate)
+            Assert.Equal("0456", call1.Tab.Text)
+            Assert.Same(call1, Tapi3Call(AllCommunications.enumConnectionState.Connected))
+            MainWindow.PhoneControlToolStrip_Down.PerformClick()
+            Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
+
+            TAPI3Lib.TAPIClass.CallIn("0301234567")
+            Dim call2 As AllCommunications.clsCommunication = Tapi3Call(AllCommunications.enumConnectionState.Alerting)
+            Assert.Equal("0301234567", call2.Tab.Text)
+            MainWindow.PhoneControlToolStrip_Up.PerformClick()
+            Assert.Same(call2, Tapi3Call(AllCommunications.enumConnectionState.Connected))
+            MainWindow.PhoneControlToolStrip_Down.PerformClick()
+            Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
         Finally
             Try
                 MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
@@ -42,6 +56,12 @@ Public Class MendsTests
             goTSAPI = saved(10) : appPath = saved(11)
         End Try
     End Sub
+
+    ' The only call, once its tab shows the state.
+    Private Shared Function Tapi3Call(ByVal state As AllCommunications.enumConnectionState) As AllCommunications.clsCommunication
+        Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 1 AndAlso CType(CType(Communications.colCommunications(1), AllCommunications.clsCommunication).Tab.Tag, strucButtonTag).ConnectionState = state))
+        Return Communications.colCommunications(1)
+    End Function
 
     ' SIP: a caller that hangs up (CANCEL) while the call rings leaves a missed call in the journal.
     <Fact>

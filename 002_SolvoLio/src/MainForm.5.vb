@@ -221,13 +221,15 @@ Partial Public Class MainForm
     End Function
 
     ''' <summary>
-    ''' Stamps the caller's communication with the time and queues it for line matching. tmpcomm
-    ''' holds the same object as CurComm, so the stamp is visible to the caller.
+    ''' With TSAPI_H323, where a TSAPI view of the same call runs beside it, stamps the caller's
+    ''' communication with the time and queues it for line matching (CorrelationTimer). tmpcomm
+    ''' holds the same object as CurComm, so the stamp is visible to the caller. With the TAPI 3
+    ''' protocols alone (CTI_TAPI, H323, H323V6) it goes on to CallDataAnalyse2, as a TSAPI record does.
     ''' </summary>
     Public Sub CallDataAnalyseTAPI(ByVal dwHandle As Long, ByRef CurComm As AllCommunications.clsCommunication, ByRef oDevice As clsStrucDevice)
         Dim tmpcomm As New AllCommunications.clsCommunication
         Try
-            If True = True Then
+            If protocolvar = enumProtocol.TSAPI_H323 Then
                 tmpcomm = CurComm
                 ' Timer counts seconds since midnight and restarts at zero. For example,
                 ' 23:59:59.5 gives 86399.5 and a call one second later gives about 0.5, so time

@@ -270,8 +270,8 @@ Partial Public Class MainForm
 
     Public Sub DataReceivedFromTAPI(ByVal TapiEvent As TAPI3Lib.TAPI_EVENT, ByVal pEvent As Object)
 
-        ' Every TAPI event builds a fresh record rather than looking one up. The record is tied to
-        ' its call only through TAPI_CallID.
+        ' A call state event takes the record of its call (CTI_CallID, the TAPI 3 call id) from the
+        ' communications; the first state of a call adds a fresh one, which gets its tab there.
         Dim clsCommunication As New AllCommunications.clsCommunication
         Dim pCallMediaEvent As TAPI3Lib.ITCallMediaEvent
         Dim pStream As TAPI3Lib.ITStream
@@ -362,6 +362,10 @@ Partial Public Class MainForm
                 ' H323V6). Otherwise nothing beyond storing the globals happens.
                 Select Case protocolvar
                     Case modApplication.enumProtocol.CTI_TAPI, modApplication.enumProtocol.H323, modApplication.enumProtocol.H323V6
+                        clsCommunication = If(Communications.Find(goTAPI.gobjITCallInfo.CallInfoLong(TAPI3Lib.CALLINFO_LONG.CIL_CALLID), AllCommunications.enumLookUpBase.CTI_CallID), clsCommunication)
+                        clsCommunication.CallData.CTI_CallID = goTAPI.gobjITCallInfo.CallInfoLong(TAPI3Lib.CALLINFO_LONG.CIL_CALLID)
+                        clsCommunication.CallData.CTI_Caller = strCalledID_Address
+                        If clsCommunication.Owner Is Nothing And goTAPI.gobjITCallStateEvent.State <> TAPI3Lib.CALL_STATE.CS_DISCONNECTED Then Communications.AddCommunication(clsCommunication)
                         If goTAPI.gobjITCallStateEvent.State = TAPI3Lib.CALL_STATE.CS_OFFERING Then
                             ' CallStateReason is Offering, thus show Incoming call
                             isTAPICallInProgress = True
