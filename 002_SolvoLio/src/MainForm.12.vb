@@ -525,7 +525,8 @@ Partial Public Class MainForm
                         ' its top, in screen coordinates. For example, a button with Left 200,
                         ' Width 24 and Top 2 maps strip point (224, 7) to the screen.
                         ConnectionInfoWindow.Location = StatusStrip1.PointToScreen(New Point(StatusConnectWarning.Bounds.Left + StatusConnectWarning.Bounds.Width, StatusConnectWarning.Bounds.Top + 5))
-                        ConnectionInfoWindow.SmoothVisibility.ChangeVisibilty(ConnectionInfoWindow, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.Hide)
+                        ' A notice: the keyboard focus stays where the user has it.
+                        ConnectionInfoWindow.SmoothVisibility.ChangeVisibilty(ConnectionInfoWindow, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.Hide, True)
                     End If
             End Select
 

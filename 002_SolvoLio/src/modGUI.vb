@@ -260,6 +260,7 @@ Public Module modGUI
     ''' shown at opacity 0 (the callers treat opacity 0 as hidden). isVisible tells the last state
     ''' asked for. A FormClosing handler may cancel and call ChangeVisibilty again: Dispose and
     ''' DoNothing raise no further FormClosing, and a call made during our own Close is ignored.
+    ''' A Notice is shown without taking the keyboard focus: the focused control keeps it.
     ''' </summary>
     Public Class clsSmoothVisibility
         Public Enum enumVisibility
@@ -283,7 +284,7 @@ Public Module modGUI
         Private FadeMode As enumHiddenMode
         Private InClose As Boolean
 
-        Public Sub ChangeVisibilty(ByVal frm As Form, ByVal Visibility As enumVisibility, ByVal HiddenMode As enumHiddenMode)
+        Public Sub ChangeVisibilty(ByVal frm As Form, ByVal Visibility As enumVisibility, ByVal HiddenMode As enumHiddenMode, Optional ByVal Notice As Boolean = False)
             ' A FormClosing handler that cancels our own Close and asks again would loop.
             If InClose Then Exit Sub
             FadeTimer.Stop()
@@ -299,7 +300,10 @@ Public Module modGUI
                     isVisible = True
                     If Not frm.Visible Then
                         frm.Opacity = 0
+                        Dim focused As Control = If(Notice, FocusedControl(), Nothing)
                         frm.Show()
+                        ' Show focuses the form it shows (Mono does so even for ShowWithoutActivation).
+                        If focused IsNot Nothing AndAlso Not focused.Focus() Then focused.TopLevelControl.Focus()
                     End If
                     FadeTimer.Start()
                 Case Else
@@ -324,6 +328,18 @@ Public Module modGUI
                 FadeTimer.Stop()
             End Try
         End Sub
+
+        ''' <summary>The control of the program's windows that holds the keyboard focus, or Nothing.</summary>
+        Private Shared Function FocusedControl() As Control
+            For Each f As Form In Application.OpenForms
+                Dim c As Control = f
+                Do While c IsNot Nothing AndAlso Not c.Focused AndAlso c.ContainsFocus
+                    c = c.Controls.Cast(Of Control).FirstOrDefault(Function(child) child.ContainsFocus)
+                Loop
+                If c IsNot Nothing AndAlso c.Focused Then Return c
+            Next
+            Return Nothing
+        End Function
 
         Private Sub FadeDone()
             Try
