@@ -498,6 +498,8 @@ Partial Class MainForm
         Me.ToolStripSplitTextSearch.AutoSize = False
         Me.ToolStripSplitTextSearch.Name = "ToolStripSplitTextSearch"
         Me.ToolStripSplitTextSearch.Size = New System.Drawing.Size(140, 23)
+        ' The box keeps that width also where the strip's layout asks the text box for its size (Mono).
+        Me.ToolStripSplitTextSearch.TextBox.MinimumSize = New System.Drawing.Size(140, 0)
         Me.ToolStripSplitPictureSearch.Name = "ToolStripSplitPictureSearch"
         Me.ToolStripSplitPictureSearch.Size = New System.Drawing.Size(16, 16)
         Me.ToolStripSplitPictureSearch.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
