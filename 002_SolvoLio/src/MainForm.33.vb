@@ -239,7 +239,8 @@ Partial Public Class MainForm
 
     Private Sub CommTabPages_PageMouseUp(ByVal page As TabPages.TabPage, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CommTabPages.PageMouseUp
         Try
-            CommTabPages.DoDragDrop(Nothing, DragDropEffects.None)
+            ' No drag is started: without data Windows starts none (DoDragDrop throws), while Mono's
+            ' X11 code starts an empty one that throws outside any handler. A drag ends with the button.
         Catch ex As Exception
 
         End Try
