@@ -368,14 +368,18 @@ Partial Public Class MainForm
 
             If isextern = True Then
                 BuddyWindow.Padding = New Padding(4, 4, 4, 4)
+                ' Undocked first, so the window keeps its width when PanelR collapses.
+                BuddyWindow.Dock = DockStyle.None
                 If SettingsBS.VideoShowAlwaysvar = False Then
                     ' PanelR also hosts VideoWindow (see VideoField_ExternIntern), so it is
                     ' collapsed only when video is not docked there.
                     PanelR.Width = 0
                 End If
-                BuddyWindow.Dock = DockStyle.None
                 BuddyWindow.Parent = Me.Parent
                 BuddyWindow.TopLevel = True
+                ' Mono keeps the window of a form taken out of its parent inside a hidden window: a new
+                ' handle makes it a window of its own, as Windows does at once.
+                GetType(Control).GetMethod("RecreateHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(BuddyWindow, Nothing)
                 BuddyWindow.SetControlsVisibility(True)
                 MainWindow.View_IntegrateBuddy.Checked = False
                 If SettingsBS.BLFvisiblevar = False Then
@@ -497,10 +501,14 @@ Partial Public Class MainForm
             Else
                 VideoWindow.Visible = False
                 VideoWindow.Padding = New Padding(0, 0, 0, 0)
-                VideoWindow.Width = 10000
-                VideoWindow.Height = 10000
+                ' Windows limits a window to the screen (MaxWindowTrackSize); Mono does not, and paints all of it.
+                VideoWindow.Width = Math.Min(10000, SystemInformation.MaxWindowTrackSize.Width)
+                VideoWindow.Height = Math.Min(10000, SystemInformation.MaxWindowTrackSize.Height)
                 VideoWindow.SetControlsVisibility(False)
                 VideoWindow.TopLevel = False
+                ' A collapsed PanelR (buddy field floating) opens to the video's width before the video
+                ' is docked (Mono loops when a docked form grows from 0 px).
+                PanelR.Width = Math.Max(PanelR.Width, 2 * VideoWindow.Video_SIPPanel.Left + VideoWindow.Video_SIPPanel.Width)
                 VideoWindow.Parent = PanelR
                 VideoWindow.Dock = DockStyle.Fill
                 MainWindow.View_IntegrateVideo.Checked = True
