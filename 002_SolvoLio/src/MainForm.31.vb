@@ -141,7 +141,9 @@ Partial Public Class MainForm
                 Case Else
                     Exit Sub
             End Select
-            p = e.Location
+            ' The mouse point relative to the item: e.Location is that on Windows, but relative to the
+            ' whole status strip under Mono, so it is taken from the cursor.
+            p = StatusStrip1.PointToClient(Cursor.Position) - New Size(Me.StatusVolumeSelect.Bounds.Location)
             ' The rightmost 15 pixels belong to the stop button, so the ruler timer is not started
             ' there.
             If p.X > Me.StatusVolumeSelect.Width - 15 Then ' do not block stopbutton .... 
