@@ -288,6 +288,11 @@ Partial Public Class MainForm
             ' End stops the process at once. FormClosing and FormClosed handlers do not run after
             ' it.
             WaitEvents(300)
+            ' The window and the controls hosted in its tool strips (which a strip leaves) are disposed
+            ' while the display is there (Main_Disposed then ends): Mono finalizes undisposed controls at
+            ' the end otherwise, and that fails then.
+            ToolStripSplitTextSearch.Dispose() : StatusProgressBar.Dispose() : PowerDialerProgressBar.Dispose()
+            Dispose()
             End
             Try
                 Close()
