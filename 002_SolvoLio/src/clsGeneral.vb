@@ -593,9 +593,10 @@ Public Class clsGeneral
 #Region "Processes"
     ' Under Mono every copy of a managed program is a process of the runtime (mono-sgen; only the
     ' current process reports the program's own name), so on a system with /proc a copy is a
-    ' process started like this one (same Name: in /proc/<pid>/status, which leaves out starters
-    ' such as xvfb-run or timeout) whose /proc/<pid>/cmdline names the program file; its user is
-    ' the Uid: line. Without /proc (Windows) the process name and the session are compared.
+    ' process that runs the same file as this one (its main module, whatever name it was started
+    ' under, e.g. mono or mono-sgen; this leaves out starters such as xvfb-run or timeout) whose
+    ' /proc/<pid>/cmdline names the program file; its user is the Uid: line of /proc/<pid>/status.
+    ' Without /proc (Windows) the process name and the session are compared.
     ' Processes are only ever ended by their id.
 
     ''' <summary>Other running processes of the program ExeName (e.g. "SolvoLio.exe"), optionally only those of this user.</summary>
@@ -607,9 +608,9 @@ Public Class clsGeneral
             Try
                 If p.Id = myself.Id Then Continue For
                 If useProc Then
-                    If ProcStatus(p.Id.ToString, "Name:") <> ProcStatus("self", "Name:") Then Continue For
                     Dim args() As String = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(vbNullChar.Chars(0))
                     If Not Array.Exists(args, Function(a) String.Equals(FilenameOnly(a), ExeName, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                    If p.MainModule.FileName <> myself.MainModule.FileName Then Continue For
                     If SameUser AndAlso ProcStatus(p.Id.ToString, "Uid:") <> ProcStatus("self", "Uid:") Then Continue For
                 Else
                     If SameUser AndAlso p.SessionId <> myself.SessionId Then Continue For
