@@ -11,7 +11,7 @@ Public Class StartAndSettingsTests
         "servernamevar=127.0.0.1" & vbCrLf & "BSServerNamevar=127.0.0.1" & vbCrLf
 
     ' A new folder with the built program (as exeName), its libraries, language table and a SolvoLio.ini.
-    Private Shared Function CopyProgram(exeName As String) As String
+    Friend Shared Function CopyProgram(exeName As String) As String
         Dim dir As String = TestHelpers.NewTempDir()
         For Each f As String In Directory.GetFiles(TestHelpers.BuildDir)
             Dim name As String = Path.GetFileName(f)

@@ -1,0 +1,121 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports SolvoLio
+Imports Xunit
+
+' Main window jobs that Mono broke (issue 18): the buddy field and the video window moved between the right
+' panel and a window of their own, the volume ruler opened from the status strip, and the other copies of
+' the program that a start finds. The globals are set up as MainApplication (modMain.vb) sets them, per test;
+' Dispose puts the previous ones back. Needs xvfb-run under Mono.
+Public Class MainWindowTests
+    Implements IDisposable
+
+    Private ReadOnly saved As Object() = {MainWindow, BuddyWindow, VideoWindow, Books, Buddies, Communications, gDevice,
+        gBuddy, SettingsBS, protocolvar, appPath, gStartupInProgress}
+
+    Public Sub New()
+        SettingsBS = New clsStructINISettings
+        CreateProgramObjects()
+        BuddyWindow = New BuddyForm
+        VideoWindow = New VideoForm
+        gStartupInProgress = False
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' The windows are left undisposed: disposing MainForm ends the process (Main_Disposed).
+        MainWindow = saved(0) : BuddyWindow = saved(1) : VideoWindow = saved(2) : Books = saved(3) : Buddies = saved(4)
+        Communications = saved(5) : gDevice = saved(6) : gBuddy = saved(7) : SettingsBS = saved(8) : protocolvar = saved(9)
+        appPath = saved(10) : gStartupInProgress = saved(11)
+    End Sub
+
+    ' Undocking the buddy field collapses the right panel and leaves the buddy window its width, a window of
+    ' its own; docking it again gives the panel that width back. The main window is shown (its layout skips
+    ' hidden controls); the rest of the start-up, which its Load starts, is not run.
+    <Fact>
+    Public Sub BuddyField_Undocked_KeepsItsWidth_AndDocksBackAtIt()
+        Dim startUp As Timers.Timer = CType(GetType(MainForm).GetProperty("StartupForm_timer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainWindow), Timers.Timer)
+        startUp.Interval = Integer.MaxValue
+        MainWindow.Show()
+        startUp.Stop()
+        Try
+            BuddyWindow.Opacity = 0
+            BuddyWindow.Visible = True
+            MainWindow.BuddyField_ExternIntern(False)
+            Application.DoEvents()
+            Dim docked As Integer = MainWindow.PanelR.Width
+            Assert.True(docked > 100, "docked panel " & docked)
+
+            MainWindow.BuddyField_ExternIntern(True)
+            Application.DoEvents()
+            Assert.Equal(0, MainWindow.PanelR.Width)
+            Assert.True(BuddyWindow.TopLevel)
+            Assert.True(BuddyWindow.Width > 100, "floating buddy window " & BuddyWindow.Width)
+
+            MainWindow.BuddyField_ExternIntern(False)
+            Assert.True(MainWindow.PanelR.Width > 100, "docked again " & MainWindow.PanelR.Width)
+        Finally
+            ' As the program's exit does (WindowsClose_Click): Mono's finalizers of shown controls fail at the end.
+            MainWindow.Hide()
+            BuddyWindow.Dispose()
+            MainWindow.ToolStripSplitTextSearch.Dispose() : MainWindow.StatusProgressBar.Dispose() : MainWindow.PowerDialerProgressBar.Dispose()
+        End Try
+    End Sub
+
+    ' View > Integrated windows > Video: the buddy field leaves the right panel and the video window fills it,
+    ' the panel wide enough for the video.
+    <Fact>
+    Public Sub IntegrateVideo_ShowsTheVideoInTheRightPanel()
+        MainWindow.BuddyField_ExternIntern(False)
+        MainWindow.VideoField_ExternIntern(True)
+        MainWindow.View_IntegrateVideo.PerformClick()
+
+        Assert.True(MainWindow.View_IntegrateVideo.Checked, "checked")
+        Assert.Same(MainWindow.PanelR, VideoWindow.Parent)
+        Assert.True(BuddyWindow.TopLevel, "buddy")
+        Assert.Equal(DockStyle.Fill, VideoWindow.Dock)
+        Assert.True(VideoWindow.Width >= VideoWindow.Video_SIPPanel.Right, "video window " & VideoWindow.Width)
+    End Sub
+
+    ' SIP: the mouse resting on the left part of the volume item starts the ruler timer (the ruler window
+    ' opens on its tick). The item gets the move as Mono's strip hands it on, relative to the strip.
+    <Fact>
+    Public Sub VolumeItem_MouseMove_StartsTheVolumeRuler()
+        protocolvar = enumProtocol.SIP
+        Dim item As ToolStripItem = MainWindow.StatusVolumeSelect
+        item.AutoSize = False
+        item.Width = 80
+        MainWindow.StatusStrip1.Width = 600
+        MainWindow.StatusStrip1.PerformLayout()
+        Assert.True(item.Bounds.X > item.Width, "volume item at " & item.Bounds.ToString)
+        Dim onItem As New Drawing.Point(item.Bounds.X + 5, item.Bounds.Y + 5)
+        Cursor.Position = MainWindow.StatusStrip1.PointToScreen(onItem)
+
+        GetType(ToolStripItem).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item,
+            {New MouseEventArgs(MouseButtons.None, 0, onItem.X, onItem.Y, 0)})
+        Try
+            Assert.True(MainWindow.timerVolumeRuler.Enabled)
+        Finally
+            MainWindow.timerVolumeRuler.Stop()
+        End Try
+    End Sub
+
+    ' A copy of the program that was started as the launcher starts it (Process.Start of the .exe, which Mono
+    ' runs under another name than "mono ...") is found as another copy, so /FORCED can end it. The copy has a
+    ' name of its own, so that only this test's process is found.
+    <Fact>
+    Public Sub CopyStartedByTheLauncher_IsFoundAsAnotherCopy()
+        Dim exeName As String = "SolvoLio_" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".exe"
+        Dim dir As String = StartAndSettingsTests.CopyProgram(exeName)
+        Dim psi As New ProcessStartInfo(dir & exeName, "/LOCAL") With {.WorkingDirectory = dir, .UseShellExecute = False}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p As Process = Process.Start(psi)
+        Try
+            Threading.Thread.Sleep(1000)
+            Assert.Contains(p.Id, clsGeneral.ProcessFindOthers(exeName, True).Select(Function(o) o.Id))
+        Finally
+            TestHelpers.EndProcess(p)
+        End Try
+    End Sub
+
+End Class
