@@ -227,7 +227,7 @@ Partial Public Class MainForm
                                     End If
 
                                     Select Case protocolvar
-                                        Case enumProtocol.NFON_TAPI, enumProtocol.TAPI, enumProtocol.NETCONNEXT, enumProtocol.NFON_JTAPI, enumProtocol.JTAPI
+                                        Case enumProtocol.NFON_TAPI, enumProtocol.TAPI, enumProtocol.NETCONNEXT, enumProtocol.NFON_JTAPI, enumProtocol.JTAPI, enumProtocol.TSAPI
                                             ' Only the TAPI, TSAPI and JTAPI family gets the 500
                                             ' ms correlation timer. SIP connections run without
                                             ' it.

@@ -420,6 +420,8 @@ Partial Public Class MainForm
 		Journal_Filter_SetSelection()
 		log_add("INTERN", "Start-up: read_journal")
 		read_journal()
+		' The server requests below (journal, server books) go through the BS server connection.
+		If SettingsBS.BSServerNamevar.Trim.Length > 0 And SettingsBS.devicevar.Length > 0 Then oTCPConnection.StartUpServer()
 		log_add("INTERN", "Start-up: Start_JournalServerRequest")
 		Start_JournalServerRequest()
 

@@ -924,6 +924,8 @@ Module modApplication
     Public Sub Buddy_StartMonitorAndSnapshot_All()
         Dim objTSAPI As clsTSAPI
         Try
+            ' The buddies' start-up items through the BS server (monitor, snapshot, diversion, info).
+            If ConnectInfo.BSServerconnected Then oTCPConnection.Start_Monitor_Buddies()
             For Each GroupNode As TreeNode In MainWindow.BuddyTreeView.Nodes
                 For Each BuddyNode As TreeNode In GroupNode.Nodes
                     Try

@@ -536,6 +536,7 @@ Public Module modProfile
 
         Try
             itmDevice = gDevice
+            If MainWindow.StatusProfile.Tag Is Nothing Then MainWindow.StatusProfile.Tag = New strucButtonTag
 
             zn = colProfiles.Count
             For i = 1 To zn
