@@ -4,7 +4,7 @@ Module Program
     Sub Main(ByVal args() As String)
         Dim dataDir As String = If(args.Length > 0, args(0), ".")
         Console.WriteLine("BS server stand-in, data in " & IO.Path.GetFullPath(dataDir))
-        BSServer.Start(dataDir, If(args.Length > 1, CInt(args(1)), 2620)) ' optional: the TCP port
+        BSServer.Start(dataDir, If(args.Length > 1, CInt(args(1)), 2620), If(args.Length > 2, args(2), "0.0.0.0")) ' optional: TCP port, discovery address
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
 End Module
