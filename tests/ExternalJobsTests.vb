@@ -42,7 +42,7 @@ Public Class ExternalJobsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' The window is left undisposed (disposing MainForm ends the process); its timers are stopped.
-        MainWindow.AddInFileRead_timer.Stop() : timer_ProfileCheck.Stop() : Update_Timer.Stop()
+        MainWindow.AddInFileRead_timer.Stop() : timer_ProfileCheck.Stop() : Update_Timer.Stop() : AutoStart_Timer.Stop()
         MainWindow = saved(0) : Books = saved(1) : Communications = saved(2) : gDevice = saved(3) : SettingsBS = saved(4)
         appPathData = saved(5) : colPhonebooksToBeInitialize = saved(6) : firsttimerun = saved(7) : goTSAPI = saved(8)
         goTAPIModem = saved(9) : ConnectInfo = saved(10) : protocolvar = saved(11) : appPath = saved(12)

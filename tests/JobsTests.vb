@@ -33,7 +33,7 @@ Public Class JobsTests
         BuddyWindow = New BuddyForm
         File.WriteAllText(dataDir & "Team.csv", "Anna Miller,0891234567,id1,anna@example.org,2" & vbCrLf &
                           "Carl Berg,0897654321,id2,,1" & vbCrLf, Encoding.Unicode)
-        File.WriteAllText(dataDir & "BusinessPhone.csv", "Eve Stone;201;id3;;2;;PBX1" & vbCrLf)
+        File.WriteAllText(dataDir & "BusinessPhone.csv", "Eve Stone;201;id3;;5;;PBX1" & vbCrLf)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -139,37 +139,21 @@ Public Class JobsTests
         Assert.Throws(Of SocketException)(Sub() Call New TcpClient("127.0.0.1", port).Close())
     End Sub
 
-    ' Buddy presence: the BS server (a TCP server here) answers the handshake of StartUpServer and sends
-    ' the settings with a buddy group (read by read_ini_BS); the buddy field is built and the buddy
-    ' resolved from the server book as at start; EVSTATUPD lines for its device then change its cell:
-    ' a connected call is listed and clears the state icon, idle empties the list and shows the idle icon.
+    ' Buddy presence: the program logs on to the BS server stand-in, which sends the settings with a buddy
+    ' group (read by read_ini_BS); the buddy field is built and the buddy resolved from the server book as at
+    ' start, and its start-up item monitors the buddy's device; the EVSTATUPD lines that the buddy's program
+    ' sends through the stand-in then change its cell: a connected call is listed and clears the state icon,
+    ' idle empties the list and shows the idle icon.
     <Fact>
     Public Sub BuddyCellFollowsEvstatupdFromTheBSServer()
-        Dim ini As String = String.Join(vbCrLf, "Phonebook=Server", "_Active=yes", "_SourceType=9", "maxrow=2", "maxcol=2",
-                                        "BuddyGroup=Team", "_Buddy=1||1||0||Eve Stone||201||id3")
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
-        Dim client As TcpClient = Nothing
-        Dim server As New Thread(
-            Sub()
-                Try
-                    client = listener.AcceptTcpClient()
-                    Dim received As New StringBuilder
-                    WaitFor(client, received, "GETSERVERNAME")
-                    Send(client, "GENERALMESSAGEDATA,1,TestBS,12345,x,1")
-                    WaitFor(client, received, "GETSETTINGS")
-                    Send(client, "SETTINGSBEGIN,x,x,")
-                    Send(client, "SETTINGSDATA,x,x," & clsGeneral.prepareToSend(ini))
-                    Send(client, "SETTINGSEND,x,x,,")
-                Catch
-                End Try
-            End Sub)
-        server.IsBackground = True
+        Dim server As New StandInBSServer
+        File.WriteAllText(server.DataDir & "settings_100.ini", ProgramOnBSServer.Ini)
         server.Start()
         Dim handle As IntPtr = MainWindow.Handle ' the socket's lines reach the form through Invoke
+        SettingsBS.devicevar = "100"
+        SettingsBS.servernamevar = "PBX1"
         SettingsBS.BSServerNamevar = "127.0.0.1"
-        SettingsBS.BSServerPortvar = port
+        SettingsBS.BSServerPortvar = server.Port
         oTCPConnection = New clsTCPConnection
         Try
             oTCPConnection.StartUpServer()
@@ -186,22 +170,26 @@ Public Class JobsTests
             Dim eve As AllBuddies.strucBuddy = Buddies.GetBuddyByDevice("201", "PBX1")
             Assert.NotNull(eve)
             Assert.Equal(0, eve.CellListIndex)
+            oTCPConnection.Start_Monitor_Buddies()
+            Assert.True(PumpUntil(Function() server.Received("REQSNAPSHOT").Count > 0))
 
-            Send(client, "EVSTATUPD,201$$PBX1,0891234567,3,0,x,x,55")
-            Assert.True(PumpUntil(Function() eve.colCommunications.Count = 1))
-            Dim c As AllCommunications.clsCommunication = eve.colCommunications(1)
-            Assert.Equal(AllCommunications.enumConnectionState.Connected, c.CallData.ConnectionState)
-            Assert.Equal("0891234567", c.CallData.CTI_Caller)
-            Assert.Null(pic.Image)
+            Using eveProgram As New BSServerLineClient(server, "201", "PBX1")
+                eveProgram.Send("EVSTATUPD,201$$PBX1,0891234567,3,0,x,x,55")
+                Assert.True(PumpUntil(Function() eve.colCommunications.Count = 1))
+                Dim c As AllCommunications.clsCommunication = eve.colCommunications(1)
+                Assert.Equal(AllCommunications.enumConnectionState.Connected, c.CallData.ConnectionState)
+                Assert.Equal("0891234567", c.CallData.CTI_Caller)
+                Assert.Null(pic.Image)
 
-            Send(client, "EVSTATUPD,201$$PBX1,,0,0,x,x,55")
-            Assert.True(PumpUntil(Function() eve.colCommunications.Count = 0))
-            Assert.NotNull(pic.Image)
+                eveProgram.Send("EVSTATUPD,201$$PBX1,,0,0,x,x,55")
+                Assert.True(PumpUntil(Function() eve.colCommunications.Count = 0))
+                Assert.NotNull(pic.Image)
+            End Using
         Finally
             oTCPConnection.isFinalizing = True
+            oTCPConnection.SocketClient = Nothing
             oTCPConnection.Dispose()
-            listener.Stop()
-            If client IsNot Nothing Then client.Close()
+            server.Dispose()
         End Try
     End Sub
 
@@ -276,20 +264,5 @@ Public Class JobsTests
         PumpUntil(Function() Not t.IsAlive)
         Return result
     End Function
-
-    ' Server side of the BS line protocol: lines end with CR; the client's first request is UTF-16.
-    Private Shared Sub Send(ByVal client As TcpClient, ByVal line As String)
-        Dim bytes As Byte() = Encoding.UTF8.GetBytes(line & vbCr)
-        client.GetStream().Write(bytes, 0, bytes.Length)
-    End Sub
-
-    Private Shared Sub WaitFor(ByVal client As TcpClient, ByVal received As StringBuilder, ByVal text As String)
-        Dim buffer(4095) As Byte
-        Do Until received.ToString.Contains(text)
-            Dim n As Integer = client.GetStream().Read(buffer, 0, buffer.Length)
-            If n = 0 Then Throw New IOException("closed")
-            received.Append(Encoding.GetEncoding(28591).GetString(buffer, 0, n).Replace(ChrW(0), ""))
-        Loop
-    End Sub
 
 End Class
