@@ -39,6 +39,7 @@ Public Class BSServerTests
                 Assert.True(PumpUntil(Function() .Protocol_cboDevice.Items.Contains("100") And .Protocol_cboDevice.Items.Contains("201")))
             End With
         Finally
+            UDP1.CloseSock() ' ends the threads that read its replies
             LoginWindow.Dispose()
             UDP1 = saved(0) : DeviceList = saved(1) : BSServerList = saved(2) : LoginWindow = saved(3)
         End Try
