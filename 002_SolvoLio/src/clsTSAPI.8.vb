@@ -388,13 +388,13 @@ Partial Public Class clsTSAPI
                 'if NOT active conn then RECONNECT
                 'does not work for MDE H.323, but does not seems to violate the specifications
                 Select Case CurComm.CallData.ConnectionState
-                    Case AllCommunications.enumConnectionState.Held
+                    Case AllCommunications.enumConnectionState.Connected, AllCommunications.enumConnectionState.Initiated
                         ret = cstaHoldCall(CInt(ACShandle), InvokeID, getConnID(CurComm), 0, Nothing) ' boolFalse
                         add_ID(ret, devicevar, "cstaHoldCall", "")
                     ' cstaAlternateCall is used only on "MDE" with an ActiveComm; otherwise the
                     ' current call is retrieved. States other than those listed send nothing, and
                     ' a Nothing CurComm throws at the Select.
-                    Case AllCommunications.enumConnectionState.Connected, AllCommunications.enumConnectionState.Initiated
+                    Case AllCommunications.enumConnectionState.Held
                         If (ActiveComm Is Nothing) = False And SettingsBS.strPBX.ToUpper = "MDE" Then
                             bHolded = True
                         End If
