@@ -163,8 +163,8 @@ Partial Public Class clsTSAPI
         Dim pos As Long
         getnewconnectionstart = 0
         Try
-            ' Position 21 is chosen when the ten characters there count as all null.
-            If Not clsGeneral.StringContainsDifferent(vbNullChar, Mid(primeventbuf, 21, CLEARCONNECTIONCONFEVENT)) Then getnewconnectionstart = 21
+            ' Position 21 is chosen when the ten characters there hold data (a snapshot's list).
+            If clsGeneral.StringContainsDifferent(vbNullChar, Mid(primeventbuf, 21, CLEARCONNECTIONCONFEVENT)) Then getnewconnectionstart = 21
         Catch
         End Try
         Try
