@@ -15,6 +15,8 @@ Partial Public Class clsTSAPI
         Dim blnOwnDevice As Boolean
         Try
             oCallData = CurComm.CallData
+            ' The ACD buttons follow the agent events of the own device.
+            If oCallData.MessageType = "EVACDUPD" AndAlso oDevice Is gDevice Then ButtonEnabledCheckACD(gDevice)
             Select Case oCallData.MessageType
                 Case "EVVMSYSUPD", "UMMESSJOURNALUPD", "EVACDUPD"
                     Exit Sub

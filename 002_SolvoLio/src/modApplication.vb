@@ -882,16 +882,21 @@ Module modApplication
         Return Nothing
     End Function
 
-    ''' <summary>The device object of device/server (the own device gDevice), else Nothing.</summary>
+    ''' <summary>The device object of device/server (the own device gDevice; a buddy device that the server's
+    ''' TSAPI stream monitors gets one of its own, isBLF, kept in BLFDevices), else Nothing.</summary>
     Public Function getDevice(ByVal strDevice As String, ByVal strServer As String) As clsStrucDevice
         Try
             If Not gDevice Is Nothing AndAlso gDevice.Device = strDevice Then
                 If strServer = "" OrElse gDevice.TSAPIComputer = "" OrElse UCase(gDevice.TSAPIComputer) = UCase(strServer) Then Return gDevice
             End If
+            If getTSAPIfromServer(strServer) Is Nothing OrElse Not getTSAPIfromServer(strServer).isMonitored(strDevice) Then Return Nothing
+            If Not BLFDevices.Contains(strDevice & "$$" & UCase(strServer)) Then BLFDevices.Add(New clsStrucDevice With {.Device = strDevice, .TSAPIComputer = strServer, .isBLF = True}, strDevice & "$$" & UCase(strServer))
+            Return BLFDevices(strDevice & "$$" & UCase(strServer))
         Catch
         End Try
         Return Nothing
     End Function
+    Private BLFDevices As New Collection
 
     ''' <summary>Entry of DeviceList (UDP answer of the servers) whose user name is strUser.</summary>
     Public Function GetDeviceFromUsername(ByVal strUser As String) As modUDP.clsstrucDeviceList
@@ -1105,7 +1110,9 @@ Module modApplication
         End Try
     End Sub
 
-    ''' <summary>ACD buttons (Ready, Clerical, Pause): shown with View_ACDVisible, usable while the device is logged on.</summary>
+    ''' <summary>ACD buttons (Ready, Clerical, Pause): shown with View_ACDVisible, Clerical and Pause usable while the device
+    ''' is logged on; checked (button and Tag, which their Click reads) as the agent state: Ready logged on, Pause not ready,
+    ''' Clerical work not ready.</summary>
     Public Sub ButtonEnabledCheckACD(ByVal Device As clsStrucDevice)
         Dim boolLoggedOn As Boolean
         Try
@@ -1114,9 +1121,14 @@ Module modApplication
                 .PhoneControlToolStrip_Ready.Visible = SettingsBS.ACDvisiblevar
                 .PhoneControlToolStrip_Clerical.Visible = SettingsBS.ACDvisiblevar
                 .PhoneControlToolStrip_Pause.Visible = SettingsBS.ACDvisiblevar
-                .PhoneControlToolStrip_Ready.Enabled = boolLoggedOn
                 .PhoneControlToolStrip_Clerical.Enabled = boolLoggedOn
                 .PhoneControlToolStrip_Pause.Enabled = boolLoggedOn
+                .PhoneControlToolStrip_Ready.Checked = boolLoggedOn
+                .PhoneControlToolStrip_Pause.Checked = Device.ACDData.State = AllCommunications.enumACDState.NotReady
+                .PhoneControlToolStrip_Clerical.Checked = Device.ACDData.State = AllCommunications.enumACDState.WorkNotReady
+                For Each b As ToolStripButton In New ToolStripButton() {.PhoneControlToolStrip_Ready, .PhoneControlToolStrip_Pause, .PhoneControlToolStrip_Clerical}
+                    b.Tag = New strucButtonTag With {.Checked = b.Checked}
+                Next
             End With
         Catch
         End Try
@@ -1136,6 +1148,7 @@ Module modApplication
                 .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(2), GUIEnumNewCommunicationSelection.newSMS))
                 .PhoneNewCombo.Items.Add(New ComboBoxIconItem(PhoneNewComboSelections(3), GUIEnumNewCommunicationSelection.newFax))
                 If strText.Length > 0 Then .PhoneNewCombo.Text = strText
+                ButtonEnabledCheckACD(gDevice)
                 .PhoneControlToolStrip_Ready.Visible = SettingsBS.ACDvisiblevar And UCase(strPBX) <> "BCM"
                 .PhoneControlToolStrip_Clerical.Visible = .PhoneControlToolStrip_Ready.Visible
                 .PhoneControlToolStrip_Pause.Visible = .PhoneControlToolStrip_Ready.Visible
