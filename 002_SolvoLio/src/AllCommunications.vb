@@ -348,7 +348,8 @@ Public Class AllCommunications
     Public Sub AddCommunication(ByVal Communication As clsCommunication)
         Communication.Owner = Me
         colCommunications.Add(Communication)
-        Communication.CreateGUI()
+        ' Calls of a monitored buddy device (its own list) get no call tab.
+        If Me Is modApplication.Communications Then Communication.CreateGUI()
     End Sub
 
     ''' <summary>Takes the communication out of the list, drops its GUI and raises Communication_Released.</summary>

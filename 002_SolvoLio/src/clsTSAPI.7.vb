@@ -1526,7 +1526,7 @@ Partial Public Class clsTSAPI
 
                                     If objActualCommunication.CallData.CTI_CallID < 1 Then
                                         objActualCommunication.CommTyp = enumCommTyp.Phone_CTI
-                                        Communications.AddCommunication(objActualCommunication)
+                                        objDevice.Communications.AddCommunication(objActualCommunication)
                                     End If
 
                                     objActualCommunication.Device = strReceivedDevice
@@ -1718,7 +1718,7 @@ Partial Public Class clsTSAPI
                                         objActualCommunication.CommTyp = enumCommTyp.Phone_CTI
                                         objActualCommunication.CallData.CTI_CallID = lngConnectionCallID
 
-                                        Communications.AddCommunication(objActualCommunication)
+                                        objDevice.Communications.AddCommunication(objActualCommunication)
                                     End If
 
 
@@ -2095,7 +2095,7 @@ Partial Public Class clsTSAPI
                                     ' A call not yet registered is added before its state is set.
                                     If objActualCommunication.CallData.CTI_CallID < 1 Then
                                         objActualCommunication.CommTyp = enumCommTyp.Phone_CTI
-                                        Communications.AddCommunication(objActualCommunication)
+                                        objDevice.Communications.AddCommunication(objActualCommunication)
                                         objActualCommunication.Device = strReceivedDevice
                                         objActualCommunication.Computer = ServerName
                                         objActualCommunication.CallData.MessageType = "EVSTATUPD"
@@ -2219,7 +2219,7 @@ Partial Public Class clsTSAPI
 
                                     If objActualCommunication.CallData.CTI_CallID < 1 Then
                                         objActualCommunication.CommTyp = enumCommTyp.Phone_CTI
-                                        Communications.AddCommunication(objActualCommunication)
+                                        objDevice.Communications.AddCommunication(objActualCommunication)
                                         objActualCommunication.Device = strReceivedDevice
                                         objActualCommunication.Computer = ServerName
                                         objActualCommunication.CallData.MessageType = "EVSTATUPD"
