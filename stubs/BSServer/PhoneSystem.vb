@@ -32,6 +32,18 @@ Public Class PhoneSystem
     Private Const EC_NEW_CALL As Integer = 22
     Private Const INVALID_FEATURE As Integer = 15, NO_CONNECTION_TO_CLEAR As Integer = 27, NO_CALL_TO_ANSWER As Integer = 28
     Private Const PLAIN_PHONE_ANSWER_MS As Integer = 1000
+    ' Call control beyond dial and answer, diversion, agent states.
+    Private Const CSTA_ALTERNATE_CALL_CONF As Integer = 2, CSTA_CALL_COMPLETION_CONF As Integer = 6, CSTA_CONFERENCE_CALL_CONF As Integer = 12
+    Private Const CSTA_CONSULTATION_CALL_CONF As Integer = 14, CSTA_DEFLECT_CALL_CONF As Integer = 16, CSTA_PICKUP_CALL_CONF As Integer = 18
+    Private Const CSTA_HOLD_CALL_CONF As Integer = 22, CSTA_RECONNECT_CALL_CONF As Integer = 40, CSTA_RETRIEVE_CALL_CONF As Integer = 42
+    Private Const CSTA_SET_FWD_CONF As Integer = 48, CSTA_SET_AGENT_STATE_CONF As Integer = 50, CSTA_TRANSFER_CALL_CONF As Integer = 52
+    Private Const CSTA_CONFERENCED As Integer = 55, CSTA_DIVERTED As Integer = 58, CSTA_HELD As Integer = 61, CSTA_RETRIEVED As Integer = 65
+    Private Const CSTA_TRANSFERRED As Integer = 67, CSTA_FORWARDING As Integer = 70, CSTA_LOGGED_ON As Integer = 72
+    Private Const CS_HOLD As Integer = 4, INVALID_CSTA_CONNECTION_IDENTIFIER As Integer = 13
+    Private Const FT_CAMP_ON As Integer = 0, FT_CALL_BACK As Integer = 1, FT_INTRUDE As Integer = 2, CALL_BACK_WAIT_S As Integer = 60
+    ' Diversion set per device (type -> target; FWD_IMMEDIATE diverts every call); agent states per device.
+    Private Shared ReadOnly forwarding As New Dictionary(Of String, Dictionary(Of Integer, String))
+    Private Shared ReadOnly agentStates As New Dictionary(Of String, Integer)
 
     ' One stream of a program (its library's TCP connection).
     Private Class Session
@@ -141,17 +153,84 @@ Public Class PhoneSystem
                     s.Send(CSTA_CONFIRMATION, CSTA_CLEAR_CONNECTION_CONF, invoke)
                     Cleared(c, Party(f(2)))
                 End If
+            Case "HoldCall", "RetrieveCall"
+                Dim c As PhoneCall = CallOf(f(2))
+                If c Is Nothing Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                ElseIf f(1) = "HoldCall" Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_HOLD_CALL_CONF, invoke)
+                    Held(c, Party(f(2)))
+                Else
+                    s.Send(CSTA_CONFIRMATION, CSTA_RETRIEVE_CALL_CONF, invoke)
+                    Retrieved(c, Party(f(2)))
+                End If
+            Case "AlternateCall", "ReconnectCall"
+                ' The active call is held (alternate) or left (reconnect); the other one is retrieved.
+                Dim a As PhoneCall = CallOf(f(2)), o As PhoneCall = CallOf(f(3))
+                If a Is Nothing OrElse o Is Nothing Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                Else
+                    s.Send(CSTA_CONFIRMATION, If(f(1) = "AlternateCall", CSTA_ALTERNATE_CALL_CONF, CSTA_RECONNECT_CALL_CONF), invoke)
+                    If f(1) = "AlternateCall" Then Held(a, Party(f(2))) Else Cleared(a, Party(f(2)))
+                    Retrieved(o, Party(f(3)))
+                End If
+            Case "ConsultationCall"
+                Dim c As PhoneCall = CallOf(f(2))
+                If c Is Nothing Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                Else
+                    Held(c, Party(f(2)))
+                    MakeCall(s, invoke, Party(f(2)), f(3), CSTA_CONSULTATION_CALL_CONF)
+                End If
+            Case "TransferCall", "ConferenceCall"
+                ' The held call and the active call of the same device become one call.
+                Dim h As PhoneCall = CallOf(f(2)), a As PhoneCall = CallOf(f(3))
+                If h Is Nothing OrElse a Is Nothing OrElse h Is a Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                Else
+                    s.Send(CSTA_CONFIRMATION, If(f(1) = "TransferCall", CSTA_TRANSFER_CALL_CONF, CSTA_CONFERENCE_CALL_CONF), invoke)
+                    Joined(h, a, Party(f(3)), f(1) = "TransferCall")
+                End If
+            Case "DeflectCall", "PickupCall"
+                ' The call that rings at the connection's device goes on to the target (deflect) or to the picking device.
+                Dim c As PhoneCall = CallOf(f(2))
+                If c Is Nothing OrElse c.State(Party(f(2))) <> CS_ALERTING OrElse f(3) = "" Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                Else
+                    s.Send(CSTA_CONFIRMATION, If(f(1) = "DeflectCall", CSTA_DEFLECT_CALL_CONF, CSTA_PICKUP_CALL_CONF), invoke)
+                    Diverted(c, Party(f(2)), f(3), f(1) = "PickupCall")
+                End If
+            Case "CallCompletion"
+                Dim c As PhoneCall = CallOf(f(3))
+                If c Is Nothing OrElse c.State.Count < 2 Then
+                    s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_CSTA_CONNECTION_IDENTIFIER))
+                Else
+                    s.Send(CSTA_CONFIRMATION, CSTA_CALL_COMPLETION_CONF, invoke)
+                    Completion(c, Party(f(3)), CInt(Val(f(2))))
+                End If
+            Case "SetForwarding"
+                If Not forwarding.ContainsKey(f(2)) Then forwarding(f(2)) = New Dictionary(Of Integer, String)
+                If f(4) <> "0" AndAlso f(5) <> "" Then forwarding(f(2))(CInt(Val(f(3)))) = f(5) Else forwarding(f(2)).Remove(CInt(Val(f(3))))
+                s.Send(CSTA_CONFIRMATION, CSTA_SET_FWD_CONF, invoke)
+                NotifyDevice(f(2), CSTA_FORWARDING, Dev(f(2)), Int(CInt(Val(f(3)))), Int(If(f(4) <> "0" AndAlso f(5) <> "", 1, 0)), Dev(f(5)))
+            Case "SetAgentState"
+                ' Agent modes 0-5 (log in, log out, not ready, ready, work not ready, work ready) give the events 72-77;
+                ' the logged-on event carries the agent ID (32 bytes) and the group.
+                agentStates(f(2)) = CInt(Val(f(3)))
+                s.Send(CSTA_CONFIRMATION, CSTA_SET_AGENT_STATE_CONF, invoke)
+                NotifyDevice(f(2), CSTA_LOGGED_ON + agentStates(f(2)), Dev(f(2)), Int(0), Int(0), Int(0), Int(0), Int(0), Int(0), Int(0), Int(0), Dev(f(5)))
             Case Else
                 ' Escape services (PBX-specific private data) and services this system doesn't offer.
                 s.Send(CSTA_CONFIRMATION, CSTA_UNIVERSAL_FAILURE_CONF, invoke, Int(INVALID_FEATURE))
         End Select
     End Sub
 
-    Private Shared Sub MakeCall(ByVal s As Session, ByVal invoke As Integer, ByVal calling As String, ByVal called As String)
+    Private Shared Sub MakeCall(ByVal s As Session, ByVal invoke As Integer, ByVal calling As String, ByVal called As String, Optional ByVal conf As Integer = CSTA_MAKE_CALL_CONF)
+        If forwarding.ContainsKey(called) AndAlso forwarding(called).ContainsKey(0) Then called = forwarding(called)(0) ' diverted at once
         Dim c As New PhoneCall With {.Id = NextId(), .Calling = calling, .Called = called}
         calls.Add(c)
         c.State(calling) = CS_INITIATE
-        s.Send(CSTA_CONFIRMATION, CSTA_MAKE_CALL_CONF, invoke, Conn(c, calling))
+        s.Send(CSTA_CONFIRMATION, conf, invoke, Conn(c, calling))
         Notify(c, CSTA_SERVICE_INITIATED, Function(d) {Conn(c, calling), Local(c, d), Int(EC_NEW_CALL)})
         c.State(calling) = CS_CONNECT
         Notify(c, CSTA_ORIGINATED, Function(d) {Conn(c, calling), Dev(calling), Dev(called), Local(c, d), Int(EC_NEW_CALL)})
@@ -185,6 +264,106 @@ Public Class PhoneSystem
             calls.Remove(c)
         End If
     End Sub
+
+    ' Held and retrieved go to the monitors of the device that holds or retrieves (the program takes them for its own line).
+    Private Shared Sub Held(ByVal c As PhoneCall, ByVal holding As String)
+        c.State(holding) = CS_HOLD
+        NotifyDevice(holding, CSTA_HELD, Conn(c, holding), Dev(holding), Local(c, holding), Int(0))
+    End Sub
+
+    Private Shared Sub Retrieved(ByVal c As PhoneCall, ByVal retrieving As String)
+        c.State(retrieving) = CS_CONNECT
+        NotifyDevice(retrieving, CSTA_RETRIEVED, Conn(c, retrieving), Dev(retrieving), Local(c, retrieving), Int(0))
+    End Sub
+
+    ' Transfer (the device leaves) or conference (it stays) of its held and active calls: one new call of the parties.
+    ' Each party's monitors get the event with its own old call first, then the other; after the transferring or
+    ' controlling and the added device, the new call's connections (callID, device, 72 bytes each, then the device).
+    Private Shared Sub Joined(ByVal h As PhoneCall, ByVal a As PhoneCall, ByVal device As String, ByVal transfer As Boolean)
+        Dim r As New PhoneCall With {.Id = NextId(), .Calling = h.Calling, .Called = a.Called}
+        For Each old As PhoneCall In {h, a}
+            For Each p As KeyValuePair(Of String, Integer) In old.State
+                If p.Key <> device OrElse Not transfer Then r.State(p.Key) = If(p.Key = device, CS_CONNECT, p.Value)
+            Next
+        Next
+        Dim added As String = a.Called
+        If added = device Then added = a.Calling
+        Dim parties As New List(Of String)(h.State.Keys)
+        parties.AddRange(a.State.Keys)
+        For Each d As String In parties.Distinct()
+            Dim own As PhoneCall = If(a.State.ContainsKey(d) AndAlso Not h.State.ContainsKey(d), a, h)
+            Dim items As New List(Of String) From {Conn(own, d), Conn(If(own Is h, a, h), device), Dev(device), Dev(added), Int(r.State.Count), Int(0), Local(r, d), Int(0)}
+            For Each p As String In r.State.Keys
+                items.Add(Conn(r, p)) : items.Add(Dev(p))
+            Next
+            NotifyDevice(d, If(transfer, CSTA_TRANSFERRED, CSTA_CONFERENCED), items.ToArray())
+        Next
+        calls.Remove(h) : calls.Remove(a) : calls.Add(r)
+    End Sub
+
+    ' The call that rings at a device goes on to another: deflected to a target, which then rings, or picked up by a
+    ' device, which is connected at once. The device that it rang at gets the diverted event.
+    Private Shared Sub Diverted(ByVal c As PhoneCall, ByVal from As String, ByVal target As String, ByVal pickup As Boolean)
+        NotifyDevice(from, CSTA_DIVERTED, Conn(c, from), Dev(from), Dev(target), Int(CS_NULL), Int(0))
+        c.State.Remove(from)
+        c.Called = target
+        If pickup Then
+            Established(c, target)
+        Else
+            c.State(target) = CS_ALERTING
+            Delivered(c, target)
+            AnswerIfPlainPhone(c, target)
+        End If
+    End Sub
+
+    ' Call completion on a call that the device places: intrusion connects the called party at once; camp-on leaves the
+    ' call waiting there; callback ends the call and, once the called device is free, rings the device with a call
+    ' from it (the called device is connected when the device answers).
+    Private Shared Sub Completion(ByVal c As PhoneCall, ByVal device As String, ByVal feature As Integer)
+        Dim target As String = If(c.Called = device, c.Calling, c.Called)
+        Select Case feature
+            Case FT_INTRUDE
+                Established(c, target)
+            Case FT_CALL_BACK
+                Cleared(c, device)
+                Dim since As DateTime = Now
+                Dim tryCallBack As Action = Nothing
+                tryCallBack = Sub()
+                                  If calls.Exists(Function(x) x.State.ContainsKey(target)) Then
+                                      If Now < since.AddSeconds(CALL_BACK_WAIT_S) Then Later(500, tryCallBack)
+                                      Return
+                                  End If
+                                  Dim b As New PhoneCall With {.Id = NextId(), .Calling = target, .Called = device}
+                                  calls.Add(b)
+                                  b.State(target) = CS_CONNECT
+                                  b.State(device) = CS_ALERTING
+                                  Delivered(b, device)
+                              End Sub
+                Later(500, tryCallBack)
+        End Select
+    End Sub
+
+    ' A number that no program monitors answers after about a second, if the call still rings there.
+    Private Shared Sub AnswerIfPlainPhone(ByVal c As PhoneCall, ByVal called As String)
+        If monitors.Exists(Function(m) m.Device = called) Then Return
+        Later(PLAIN_PHONE_ANSWER_MS, Sub()
+                                         If calls.Contains(c) AndAlso c.State.ContainsKey(called) AndAlso c.State(called) = CS_ALERTING Then Established(c, called)
+                                     End Sub)
+    End Sub
+
+    ' Sends an event to every monitor of one device.
+    Private Shared Sub NotifyDevice(ByVal device As String, ByVal eventType As Integer, ByVal ParamArray items() As String)
+        For Each m As Monitor In monitors.FindAll(Function(x) x.Device = device)
+            m.Session.Send(CSTA_UNSOLICITED, eventType, m.XRef, items)
+        Next
+    End Sub
+
+    ' The call of a connection argument, when its device is a party of it.
+    Private Shared Function CallOf(ByVal connection As String) As PhoneCall
+        Dim c As PhoneCall = FindCall(connection)
+        If c IsNot Nothing AndAlso c.State.ContainsKey(Party(connection)) Then Return c
+        Return Nothing
+    End Function
 
     ' Sends an event to every monitor of the call's parties; items(device) gives its fields for that monitor's device.
     Private Shared Sub Notify(ByVal c As PhoneCall, ByVal eventType As Integer, ByVal items As Func(Of String, String()))
