@@ -269,11 +269,13 @@ Public Class PhoneSystem
     Private Shared Sub Held(ByVal c As PhoneCall, ByVal holding As String)
         c.State(holding) = CS_HOLD
         NotifyDevice(holding, CSTA_HELD, Conn(c, holding), Dev(holding), Local(c, holding), Int(0))
+        BSServer.StateUpdate(holding, Partner(c, holding), CS_HOLD, c.Id)
     End Sub
 
     Private Shared Sub Retrieved(ByVal c As PhoneCall, ByVal retrieving As String)
         c.State(retrieving) = CS_CONNECT
         NotifyDevice(retrieving, CSTA_RETRIEVED, Conn(c, retrieving), Dev(retrieving), Local(c, retrieving), Int(0))
+        BSServer.StateUpdate(retrieving, Partner(c, retrieving), CS_CONNECT, c.Id)
     End Sub
 
     ' Transfer (the device leaves) or conference (it stays) of its held and active calls: one new call of the parties.
@@ -299,12 +301,17 @@ Public Class PhoneSystem
             NotifyDevice(d, If(transfer, CSTA_TRANSFERRED, CSTA_CONFERENCED), items.ToArray())
         Next
         calls.Remove(h) : calls.Remove(a) : calls.Add(r)
+        If transfer Then BSServer.StateUpdate(device, "", CS_NULL, a.Id)
+        For Each p As String In r.State.Keys
+            BSServer.StateUpdate(p, Partner(r, p), r.State(p), r.Id)
+        Next
     End Sub
 
     ' The call that rings at a device goes on to another: deflected to a target, which then rings, or picked up by a
     ' device, which is connected at once. The device that it rang at gets the diverted event.
     Private Shared Sub Diverted(ByVal c As PhoneCall, ByVal from As String, ByVal target As String, ByVal pickup As Boolean)
         NotifyDevice(from, CSTA_DIVERTED, Conn(c, from), Dev(from), Dev(target), Int(CS_NULL), Int(0))
+        BSServer.StateUpdate(from, "", CS_NULL, c.Id)
         c.State.Remove(from)
         c.Called = target
         If pickup Then
@@ -371,8 +378,24 @@ Public Class PhoneSystem
             For Each m As Monitor In monitors.FindAll(Function(x) x.Device = device)
                 m.Session.Send(CSTA_UNSOLICITED, eventType, m.XRef, items(device))
             Next
+            ' The BS server tells the programs that monitor the device through it (EVSTATUPD); a call that a clear
+            ' leaves with one party ends for both.
+            BSServer.StateUpdate(device, Partner(c, device), If(eventType = CSTA_CONNECTION_CLEARED AndAlso c.State.Count <= 2, CS_NULL, c.State(device)), c.Id)
         Next
     End Sub
+
+    ' A request that the BS server hands on (CALLMAKECALL, REQDEFLECT, REQFORWARD), done as a library's request on
+    ' the system's own thread; its confirmation goes nowhere.
+    Public Shared Sub Request(ByVal request As String)
+        Later(0, Sub() Handle(New Session, ("0|" & request).Split("|"c)))
+    End Sub
+
+    Private Shared Function Partner(ByVal c As PhoneCall, ByVal device As String) As String
+        For Each d As String In c.State.Keys
+            If d <> device Then Return d
+        Next
+        Return ""
+    End Function
 
     Private Shared Sub Later(ByVal ms As Integer, ByVal action As Action)
         Dim t As New Thread(Sub()
