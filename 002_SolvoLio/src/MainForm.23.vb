@@ -44,10 +44,10 @@ Partial Public Class MainForm
       End Try
     End If
     Try
-      ' objBuddy is set only for LIST and NULL. tvGroupBuddy is assigned only in the NULL branch,
-      ' and only for a top-level node.
+      ' objBuddy is set for the list and the field (a cell's buddy), and for NULL from the node.
+      ' tvGroupBuddy is assigned only in the NULL branch, and only for a top-level node.
       Select Case Me.BuddyContextcomefrom
-        Case BuddyRemoveForm.enmuComeFrom.LIST
+        Case BuddyRemoveForm.enmuComeFrom.LIST, BuddyRemoveForm.enmuComeFrom.FIELD
           objBuddy = Me.BuddyContextBuddy
         Case BuddyRemoveForm.enmuComeFrom.NULL
           If (Me.BuddyTreeNode Is Nothing) Then
