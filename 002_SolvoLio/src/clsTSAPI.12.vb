@@ -22,7 +22,9 @@ Partial Public Class clsTSAPI
                     Exit Sub
             End Select
             Try
-                MainWindow.Make_Buddy_States(CurComm, oDevice)
+                ' With ControlViaBSServer the own line's events come through Make_Buddy_States (the BS server's
+                ' EVSTATUPD), which hands them here: not back again.
+                If Not (SettingsBS.ControlViaBSServer AndAlso oDevice Is gDevice) Then MainWindow.Make_Buddy_States(CurComm, oDevice)
             Catch ex As Exception
                 log_add("TSAPI", "Exception in CallDataAnalyse2/Make_Buddy_States: " & ex.Message)
             End Try
