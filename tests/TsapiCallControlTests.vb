@@ -39,6 +39,7 @@ Partial Public Class TsapiCallTests
             Dim call1 As AllCommunications.clsCommunication = Answered(other, "202")
             Dim call2 As AllCommunications.clsCommunication = Dial("299")
             WaitState(call2, State.Connected)
+            call2.Tab.PerformButtonClick()
             MainWindow.PhoneControlToolStrip_Transfer.PerformClick()
             Dim transferred As String() = other.WaitFor(67)
             Assert.Equal("201", transferred(2))
@@ -143,6 +144,7 @@ Partial Public Class TsapiCallTests
     Public Sub AcdButtonsSetTheAgentStateAndFollowItsEvents()
         Connect("201")
         SettingsBS.ACDvisiblevar = True
+        SettingsBS.ACDPinUsed = False
         SetPBXspecificParameters(SettingsBS.strPBX)
         Using monitor As New Party(port, "201")
             MainWindow.PhoneControlToolStrip_Ready.PerformClick()
@@ -157,20 +159,75 @@ Partial Public Class TsapiCallTests
         End Using
     End Sub
 
-    ' Buddy presence from the buddy's monitor: 202 ringing, connected and idle as its call changes.
+    ' Buddy presence from the buddy's TSAPI monitor: 202 ringing, connected and idle as its call changes.
     <Fact>
     Public Sub BuddyFollowsItsDevicesCalls()
         Connect("201")
-        Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
-        Using other As New Party(port, "202"), caller As New Party(port, "203")
-            caller.Send("MakeCall|203|202")
-            Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
-            other.Send("AnswerCall|" & other.WaitFor(57)(0) & ":202")
-            Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Connected))
-            other.Send("ClearConnection|" & other.WaitFor(59)(0) & ":202")
-            Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
-        End Using
-        Assert.Equal(0, Communications.colCommunications.Count)
+        Dim saved As Object() = {BuddyWindow, gcolBuddyGroups}
+        Try
+            Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
+            Using other As New Party(port, "202"), caller As New Party(port, "203")
+                caller.Send("MakeCall|203|202")
+                Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
+                other.Send("AnswerCall|" & other.WaitFor(57)(0) & ":202")
+                Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Connected))
+                other.Send("ClearConnection|" & other.WaitFor(59)(0) & ":202")
+                Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
+            End Using
+            Assert.Equal(0, Communications.colCommunications.Count)
+        Finally
+            BuddyWindow = saved(0) : gcolBuddyGroups = saved(1)
+        End Try
+    End Sub
+
+    ' Through the BS server (its own stand-in program here, with a TCP port of its own): the buddy 202, monitored
+    ' there, follows its call from the EVSTATUPD lines; with ControlViaBSServer a dial goes out as CALLMAKECALL and
+    ' the telephone system places it; Deflect (from) in the buddy menu sends REQDEFLECT, and the call ringing at 202
+    ' rings here.
+    <Fact>
+    Public Sub ViaBSServer_PresenceDialAndDeflect()
+        Dim bsDir As String = NewTempDir()
+        Dim bsPort As Integer = FreeUdpPort(), tsPort As Integer = FreeUdpPort()
+        IO.File.WriteAllText(bsDir & "devices.txt", "201/127.0.0.1/1" & vbCrLf & "202/127.0.0.1/1" & vbCrLf)
+        IO.File.WriteAllText(bsDir & "settings_201.ini", String.Join(vbCrLf, "devicevar=201", "servernamevar=127.0.0.1", "protocolvar=0",
+            "BSServerNamevar=127.0.0.1", "BSServerPortvar=" & bsPort, "ControlViaBSServer=True", "UseRAServer=False", "UpdateOn=False"))
+        Dim exe As String = IO.Path.GetFullPath(IO.Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe"))
+        Dim bs As Process = StartProgram(exe, """" & bsDir & """ " & bsPort & " /tsapiport=" & tsPort, bsDir)
+        Dim saved As Object() = {BuddyWindow, gcolBuddyGroups, oTCPConnection}
+        Try
+            Assert.True(PumpUntil(Function() Listens(bsPort) AndAlso Listens(tsPort)))
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & tsPort)
+            Connect("201")
+            Dim handle As IntPtr = MainWindow.Handle ' the BS server's lines reach the form through Invoke
+            SettingsBS.BSServerNamevar = "127.0.0.1"
+            SettingsBS.BSServerPortvar = bsPort
+            oTCPConnection = New clsTCPConnection
+            oTCPConnection.StartUpServer()
+            Assert.True(ConnectInfo.BSServerconnected)
+            Assert.True(SettingsBS.ControlViaBSServer)
+            Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
+            Using other As New Party(tsPort, "202"), caller As New Party(tsPort, "203")
+                ' Presence and the own calls from EVSTATUPD alone: the program forgets its TSAPI monitors.
+                goTSAPI.colMonXTable.Clear()
+                caller.Send("MakeCall|203|202")
+                Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
+                PerformBuddyMenu(buddy, MainWindow.Buddylist_DeflectFrom)
+                Assert.Equal("201", other.WaitFor(58)(2))
+                Dim call1 As AllCommunications.clsCommunication = WaitForCall(State.Alerting)
+                Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
+                Phone_Command("CLEAR", call1)
+                Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
+                MainWindow.PhoneRichtTextTo.Text = "202"
+                MainWindow.PhoneControlToolStrip_Up.PerformClick()
+                Assert.Equal("201", other.WaitFor(57)(2))
+            End Using
+        Finally
+            ' The connection's handlers go first: its end must not reach the program from the socket's thread.
+            If oTCPConnection IsNot Nothing Then oTCPConnection.SocketClient = Nothing
+            BuddyWindow = saved(0) : gcolBuddyGroups = saved(1) : oTCPConnection = saved(2)
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & port)
+            EndProcess(bs)
+        End Try
     End Sub
 
     Private Function Answered(ByVal other As Party, ByVal device As String) As AllCommunications.clsCommunication
@@ -184,18 +241,38 @@ Partial Public Class TsapiCallTests
         Assert.True(PumpUntil(Function() c.CallData.ConnectionState = s), "state " & s.ToString & ", is " & c.CallData.ConnectionState.ToString)
     End Sub
 
-    ' A buddy of the device in the buddy field (the settings' buddy group, the field built as at start), monitored as
-    ' the start monitors the buddies.
+    ' A buddy of the device in the buddy field (a buddy group of the settings, the field built as at start, an
+    ' internal number of this server), monitored as the start monitors the buddies.
     Private Function AddBuddy(ByVal device As String) As AllBuddies.strucBuddy
+        BuddyWindow = New BuddyForm
+        gcolBuddyGroups = New Collection
         IO.File.WriteAllText(dataDir & "buddies.ini", String.Join(vbCrLf, "maxrow=2", "maxcol=2", "BuddyGroup=Team", "_Buddy=1||1||0||Buddy||" & device & "||b1"))
         read_ini_BS("buddies.ini", False, True)
         Start_BuddyLoadIconsAndColors()
         MainWindow.Initiate_BuddyField()
         Dim buddy As AllBuddies.strucBuddy = Buddies.GetBuddyByID("b1")
         buddy.PhonebookData.Server = "127.0.0.1"
+        buddy.PhonebookData.Attribute = AllPhoneBooks.enumAttribute.Intern
         Buddy_StartMonitorAndSnapshot_All()
         Assert.True(PumpUntil(Function() goTSAPI.isMonitored(device)))
         Return buddy
+    End Function
+
+    ' A buddy menu item of the buddy's cell: a right click opens the field's context menu, then the item.
+    Private Shared Sub PerformBuddyMenu(ByVal buddy As AllBuddies.strucBuddy, ByVal item As ToolStripItem)
+        Dim cell As Control = MainWindow.CellPanelList.Item(buddy.CellListIndex)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cell, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        PerformItemClick(item)
+    End Sub
+
+    Private Shared Function Listens(ByVal tcpPort As Integer) As Boolean
+        Try
+            Using New Net.Sockets.TcpClient("127.0.0.1", tcpPort)
+            End Using
+            Return True
+        Catch
+            Return False
+        End Try
     End Function
 
     Private Shared Function BuddyState(ByVal buddy As AllBuddies.strucBuddy) As State
