@@ -193,7 +193,7 @@ Partial Public Class TsapiCallTests
             "BSServerNamevar=127.0.0.1", "BSServerPortvar=" & bsPort, "ControlViaBSServer=True", "UseRAServer=False", "UpdateOn=False"))
         Dim exe As String = IO.Path.GetFullPath(IO.Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe"))
         Dim bs As Process = StartProgram(exe, """" & bsDir & """ " & bsPort & " /tsapiport=" & tsPort, bsDir)
-        Dim saved As Object() = {BuddyWindow, gcolBuddyGroups, oTCPConnection}
+        Dim saved As Object() = {BuddyWindow, gcolBuddyGroups, oTCPConnection, strResponseKey, settingsreadfinished, BSServerNotAllowed}
         Try
             Assert.True(PumpUntil(Function() Listens(bsPort) AndAlso Listens(tsPort)))
             Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & tsPort)
@@ -225,6 +225,7 @@ Partial Public Class TsapiCallTests
             ' The connection's handlers go first: its end must not reach the program from the socket's thread.
             If oTCPConnection IsNot Nothing Then oTCPConnection.SocketClient = Nothing
             BuddyWindow = saved(0) : gcolBuddyGroups = saved(1) : oTCPConnection = saved(2)
+            strResponseKey = saved(3) : settingsreadfinished = saved(4) : BSServerNotAllowed = saved(5)
             Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & port)
             EndProcess(bs)
         End Try
