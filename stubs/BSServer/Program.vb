@@ -5,7 +5,8 @@ Module Program
         Dim dataDir As String = If(args.Length > 0, args(0), ".")
         Console.WriteLine("BS server stand-in, data in " & IO.Path.GetFullPath(dataDir))
         PhoneSystem.Start(args)
-        BSServer.Start(dataDir, If(args.Length > 1 AndAlso IsNumeric(args(1)), CInt(args(1)), 2620)) ' optional: the TCP port
+        ' optional: TCP port, discovery address (/tsapiport=<port> for the telephone system may stand anywhere)
+        BSServer.Start(dataDir, If(args.Length > 1 AndAlso IsNumeric(args(1)), CInt(args(1)), 2620), If(args.Length > 2 AndAlso Not args(2).StartsWith("/"), args(2), "0.0.0.0"))
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
 End Module
