@@ -186,13 +186,58 @@ Partial Public Class TsapiCallTests
     ' rings here.
     <Fact>
     Public Sub ViaBSServer_PresenceDialAndDeflect()
+        WithBSServer(True, Sub(tsPort As Integer)
+                               Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
+                               Using other As New Party(tsPort, "202"), caller As New Party(tsPort, "203")
+                                   ' Presence and the own calls from EVSTATUPD alone: the program forgets its TSAPI monitors.
+                                   goTSAPI.colMonXTable.Clear()
+                                   caller.Send("MakeCall|203|202")
+                                   Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
+                                   PerformBuddyMenu(buddy, MainWindow.Buddylist_DeflectFrom)
+                                   Assert.Equal("201", other.WaitFor(58)(2))
+                                   Dim call1 As AllCommunications.clsCommunication = WaitForCall(State.Alerting)
+                                   Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
+                                   Phone_Command("CLEAR", call1)
+                                   Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
+                                   MainWindow.PhoneRichtTextTo.Text = "202"
+                                   MainWindow.PhoneControlToolStrip_Up.PerformClick()
+                                   Assert.Equal("201", other.WaitFor(57)(2))
+                               End Using
+                           End Sub)
+    End Sub
+
+    ' Call diversion set in the Diversion editor (its steps go through the BS server to the telephone system) shows
+    ' on the status bar's Forward button, and the telephone system sends the calls for 201 on to the target at once.
+    <Fact>
+    Public Sub DiversionFromTheEditor_ShownOnForward_CallsGoToTheTarget()
+        WithBSServer(False, Sub(tsPort As Integer)
+                                With MainWindow
+                                    .StatusForward.PerformClick()
+                                    Assert.True(PumpUntil(Function() gBuddy.DiversionTypeString = "0000000")) ' the editor shows the answer
+                                    .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "299", .Server = "127.0.0.1"}, True)
+                                    .Diversion_chkDirect.Checked = True
+                                    PerformItemClick(.FeatureDiversionEditButtonApply)
+                                    Assert.True(PumpUntil(Function() CType(.StatusForward.Tag, strucButtonTag).Checked2, 20))
+                                End With
+                                Using caller As New Party(tsPort, "203")
+                                    caller.Send("MakeCall|203|201")
+                                    Assert.Equal("299", caller.WaitFor(59)(1))
+                                End Using
+                                Assert.Equal(0, Communications.colCommunications.Count)
+                            End Sub)
+    End Sub
+
+    ' Runs body(TSAPI port) with 201 connected to a telephone system and BS server of its own (their program with a
+    ' TCP port of its own), the BS server's settings for 201 read at logon.
+    Private Sub WithBSServer(ByVal controlViaBSServer As Boolean, ByVal body As Action(Of Integer))
         Dim bsDir As String = NewTempDir()
         Dim bsPort As Integer = FreeUdpPort(), tsPort As Integer = FreeUdpPort()
         IO.File.WriteAllText(bsDir & "devices.txt", "201/127.0.0.1/1" & vbCrLf & "202/127.0.0.1/1" & vbCrLf)
+        IO.File.WriteAllText(bsDir & "features.txt", "201=1,1" & vbCrLf)
         IO.File.WriteAllText(bsDir & "settings_201.ini", String.Join(vbCrLf, "devicevar=201", "servernamevar=127.0.0.1", "protocolvar=0",
-            "BSServerNamevar=127.0.0.1", "BSServerPortvar=" & bsPort, "ControlViaBSServer=True", "UseRAServer=False", "UpdateOn=False"))
+            "BSServerNamevar=127.0.0.1", "BSServerPortvar=" & bsPort, "ControlViaBSServer=" & controlViaBSServer, "UseRAServer=False", "UpdateOn=False"))
         Dim exe As String = IO.Path.GetFullPath(IO.Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe"))
-        Dim bs As Process = StartProgram(exe, """" & bsDir & """ " & bsPort & " /tsapiport=" & tsPort, bsDir)
+        Dim bs As Process = StartProgram(exe, """" & bsDir & """ " & bsPort & " 127.0.0.1 /tsapiport=" & tsPort, bsDir)
         Dim saved As Object() = {BuddyWindow, gcolBuddyGroups, oTCPConnection, strResponseKey, settingsreadfinished, BSServerNotAllowed}
         Try
             Assert.True(PumpUntil(Function() Listens(bsPort) AndAlso Listens(tsPort)))
@@ -204,23 +249,8 @@ Partial Public Class TsapiCallTests
             oTCPConnection = New clsTCPConnection
             oTCPConnection.StartUpServer()
             Assert.True(ConnectInfo.BSServerconnected)
-            Assert.True(SettingsBS.ControlViaBSServer)
-            Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
-            Using other As New Party(tsPort, "202"), caller As New Party(tsPort, "203")
-                ' Presence and the own calls from EVSTATUPD alone: the program forgets its TSAPI monitors.
-                goTSAPI.colMonXTable.Clear()
-                caller.Send("MakeCall|203|202")
-                Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
-                PerformBuddyMenu(buddy, MainWindow.Buddylist_DeflectFrom)
-                Assert.Equal("201", other.WaitFor(58)(2))
-                Dim call1 As AllCommunications.clsCommunication = WaitForCall(State.Alerting)
-                Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
-                Phone_Command("CLEAR", call1)
-                Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
-                MainWindow.PhoneRichtTextTo.Text = "202"
-                MainWindow.PhoneControlToolStrip_Up.PerformClick()
-                Assert.Equal("201", other.WaitFor(57)(2))
-            End Using
+            Assert.Equal(controlViaBSServer, SettingsBS.ControlViaBSServer)
+            body(tsPort)
         Finally
             ' The connection's handlers go first: its end must not reach the program from the socket's thread.
             If oTCPConnection IsNot Nothing Then oTCPConnection.SocketClient = Nothing
