@@ -135,11 +135,15 @@ Public Class TsapiCallTests
     End Sub
 
     ' The journal: an outgoing answered call and an incoming one that only rang, with direction, number, time and
-    ' duration.
+    ' duration. The example server journal's past calls stay as they are: new calls get rows of their own.
     <Fact>
     Public Sub CallsLandInTheJournal()
         Connect("201")
         Journal_GridCreate()
+        For Each l As String In File.ReadAllLines(Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "data", "journal_201.txt")).Where(Function(x) Not x.StartsWith(";"))
+            MainWindow.DataReceivedFromServer(Nothing, "JOURNALDATA,201," & l)
+        Next
+        Dim past As List(Of DataGridViewRow) = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow)().ToList()
         Using other As New Party(port, "202")
             Dim call1 As AllCommunications.clsCommunication = Dial("202")
             Dim id As String = other.WaitFor(57)(0)
@@ -153,7 +157,7 @@ Public Class TsapiCallTests
             other.Send("ClearConnection|" & other.WaitFor(57)(0) & ":202")
             Assert.True(PumpUntil(Function() Communications.colCommunications.Count = 0))
         End Using
-        Dim rows As List(Of DataGridViewRow) = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow)().ToList()
+        Dim rows As List(Of DataGridViewRow) = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow)().Except(past).ToList()
         Assert.Equal(2, rows.Count)
         Dim calls = rows.Select(Function(r) CType(r.Tag, modJournal.clsJournalTag).JournalData).ToList()
         Dim out = calls.Single(Function(j) j.TypFine = modJournal.enumJournalTypFine.CallOut)
