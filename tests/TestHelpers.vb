@@ -43,6 +43,7 @@ Public Module TestHelpers
     Public Sub CreateProgramObjects()
         ' The program folder (language table SolvoLio.rc), as in the program's own domain.
         appPath = BuildDir & Path.DirectorySeparatorChar
+        AutoStart_Timer.Stop() ' an earlier test's disconnect starts the automatic connect; no test wants its ticks
         Books = New AllPhoneBooks
         Buddies = New AllBuddies
         Communications = New AllCommunications
@@ -65,6 +66,7 @@ Public Module TestHelpers
     Public Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
         Dim deadline As DateTime = Now.AddSeconds(seconds)
         Do
+            AutoStart_Timer.Stop() ' as in CreateProgramObjects: a tick would connect again and can stop the run on a message box
             Application.DoEvents()
             If done() Then Return True
             Thread.Sleep(20)
