@@ -890,9 +890,11 @@ Module modApplication
             If Not gDevice Is Nothing AndAlso gDevice.Device = strDevice Then
                 If strServer = "" OrElse gDevice.TSAPIComputer = "" OrElse UCase(gDevice.TSAPIComputer) = UCase(strServer) Then Return gDevice
             End If
-            If getTSAPIfromServer(strServer) Is Nothing OrElse Not getTSAPIfromServer(strServer).isMonitored(strDevice) Then Return Nothing
-            If Not BLFDevices.Contains(strDevice & "$$" & UCase(strServer)) Then BLFDevices.Add(New clsStrucDevice With {.Device = strDevice, .TSAPIComputer = strServer, .isBLF = True}, strDevice & "$$" & UCase(strServer))
-            Return BLFDevices(strDevice & "$$" & UCase(strServer))
+            Dim objTSAPI As clsTSAPI = getTSAPIfromServer(strServer)
+            If objTSAPI Is Nothing OrElse Not objTSAPI.isMonitored(strDevice) Then Return Nothing
+            Dim strKey As String = strDevice & "$$" & UCase(strServer)
+            If Not BLFDevices.Contains(strKey) Then BLFDevices.Add(New clsStrucDevice With {.Device = strDevice, .TSAPIComputer = strServer, .isBLF = True}, strKey)
+            Return BLFDevices(strKey)
         Catch
         End Try
         Return Nothing
