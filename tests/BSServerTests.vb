@@ -54,6 +54,7 @@ Public Class BSServerTests
         Assert.Contains("BuddyGroup=Team", File.ReadAllText(appPathData & "SolvoLio.ini"))
         Assert.True(PumpUntil(Function() MainWindow.StatusProfile.Enabled))
         Assert.True(MainWindow.StatusForward.Enabled)
+        Assert.All({MainWindow.StatusForward, MainWindow.StatusProfile, MainWindow.StatusInfo}, Sub(b) Assert.NotNull(b.Image)) ' seen and clicked by it
         Assert.Equal("NOT LICENSED!", MainWindow.LogoLabel.Text)
     End Sub
 
@@ -61,10 +62,10 @@ Public Class BSServerTests
     ' always-active profile marks the Profile button; an upload (send_profile_single) replaces the server's copy.
     <Fact>
     Public Sub ProfilesDownloadUploadAndTheActiveOneIsMarked()
-        File.WriteAllLines(program.Server.DataDir & "profile_100.txt", {"0,Office,1,100,1,0000,0000,1,20260101,20261231,0123456,0,0,,0,0,", "1,1000000$$201"})
+        File.WriteAllLines(program.Server.DataDir & "profile_100.txt", {"0,Office,1,100,1,0000,0000,1,20260101,20301231,0123456,0,0,,0,0,", "1,1000000$$201"})
         program.Connect()
         Assert.True(PumpUntil(Function() colProfiles.Count = 1 AndAlso CType(colProfiles(1), clsStrucProfile).Name = "Office"))
-        Assert.True(PumpUntil(Function() MainWindow.StatusProfile.Tag IsNot Nothing AndAlso CType(MainWindow.StatusProfile.Tag, strucButtonTag).Checked2))
+        Assert.True(PumpUntil(Function() MainWindow.StatusProfile.Checked))
 
         File.AppendAllText(appPathData & "CALLPROFILE.TXT", "0,Home,0,100,1,0800,1700,1,20260101,20261231,1111111,0,0,,0,0," & vbCrLf, Encoding.Unicode)
         send_profile_single()

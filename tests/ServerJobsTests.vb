@@ -108,6 +108,7 @@ Public Class ServerJobsTests
             Assert.StartsWith("REQCALLERINFO," & strResponseKey & ",100,PBX1,", Sent("REQCALLERINFO")(0))
             Assert.True(PumpUntil(Function() gBuddy.InfoBPText = "At lunch"))
             Assert.True(gBuddy.InfoBPSet)
+            Assert.True(.StatusInfo.Checked)
 
             Dim eve As AllBuddies.strucBuddy = Buddies.GetBuddyByDevice("201", "PBX1")
             Assert.False(eve.InfoSet)

@@ -206,18 +206,21 @@ Partial Public Class TsapiCallTests
                            End Sub)
     End Sub
 
-    ' Call diversion set in the Diversion editor (its steps go through the BS server to the telephone system) shows
-    ' on the status bar's Forward button, and the telephone system sends the calls for 201 on to the target at once.
+    ' Call diversion typed into the Diversion editor's number field (its steps go through the BS server to the
+    ' telephone system) shows on the status bar's Forward button as checked, and the telephone system sends the
+    ' calls for 201 on to the target at once.
     <Fact>
     Public Sub DiversionFromTheEditor_ShownOnForward_CallsGoToTheTarget()
         WithBSServer(False, Sub(tsPort As Integer)
                                 With MainWindow
                                     .StatusForward.PerformClick()
                                     Assert.True(PumpUntil(Function() gBuddy.DiversionTypeString = "0000000")) ' the editor shows the answer
-                                    .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "299", .Server = "127.0.0.1"}, True)
+                                    Assert.True(.Diversion_UserData.DetailButtonVisible) ' its button opens the number field
+                                    .Diversion_UserData.ToolStripButtonDetail.PerformClick()
+                                    .Diversion_UserData.cboPhone.Text = "299"
                                     .Diversion_chkDirect.Checked = True
                                     PerformItemClick(.FeatureDiversionEditButtonApply)
-                                    Assert.True(PumpUntil(Function() CType(.StatusForward.Tag, strucButtonTag).Checked2, 20))
+                                    Assert.True(PumpUntil(Function() .StatusForward.Checked, 20))
                                 End With
                                 Using caller As New Party(tsPort, "203")
                                     caller.Send("MakeCall|203|201")

@@ -298,6 +298,7 @@ Partial Public Class MainForm
                         If SBT Is Nothing Then SBT = New strucButtonTag
                         SBT.Checked2 = Buddy.DiversionSet
                         StatusForward.Tag = SBT
+                        StatusForward.Checked = SBT.Checked2
                         StatusForward.Invalidate()
                     End If
                 Case AllCommunications.enumConnectionState.SetInfoBPOnOff, _
@@ -333,6 +334,7 @@ Partial Public Class MainForm
                         If SBT Is Nothing Then SBT = New strucButtonTag
                         SBT.Checked2 = Buddy.InfoSet
                         StatusInfo.Tag = SBT
+                        StatusInfo.Checked = SBT.Checked2
                         StatusInfo.Invalidate()
                     End If
 

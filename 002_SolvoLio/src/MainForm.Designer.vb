@@ -770,8 +770,11 @@ Partial Class MainForm
         '
         Me.StatusConnect.Name = "StatusConnect"
         Me.StatusConnectWarning.Name = "StatusConnectWarning"
+        Me.StatusForward.Image = Me.ImageListGeneral24.Images("DIVERSION")
         Me.StatusForward.Name = "StatusForward"
+        Me.StatusProfile.Image = Me.ImageListGeneral24.Images("PROFILE")
         Me.StatusProfile.Name = "StatusProfile"
+        Me.StatusInfo.Image = Me.ImageListGeneral24.Images("INFO")
         Me.StatusInfo.Name = "StatusInfo"
         Me.StatusMute.Name = "StatusMute"
         Me.StatusVolumeSelect.Name = "StatusVolumeSelect"
@@ -878,6 +881,7 @@ Partial Class MainForm
         Me.FeatureDiversionPanel2.Controls.Add(Me.Diversion_grpDiversion)
         Me.FeatureDiversionPanel2.Name = "FeatureDiversionPanel2"
         Me.FeatureDiversionPanel2.Size = New System.Drawing.Size(300, 170)
+        Me.Diversion_UserData.DetailButtonVisible = True
         Me.Diversion_UserData.Name = "Diversion_UserData"
         Me.Diversion_grpDiversion.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbl_DiversionDirect, Me.Diversion_chkDirect, Me.lbl_DiversionOnBusy, Me.Diversion_chkBusyIntern, Me.Diversion_chkBusyExtern, Me.lbl_DiversionNoAnwser, Me.Diversion_chkNoAnswerIntern, Me.Diversion_chkNoAnswerExtern})
         Me.Diversion_grpDiversion.Location = New System.Drawing.Point(10, 5)

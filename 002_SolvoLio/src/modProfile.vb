@@ -856,6 +856,7 @@ Public Module modProfile
                             ' immediately change the status buttons
                             ButtonIn = CType(MainWindow.StatusProfile.Tag, strucButtonTag)
                             ButtonIn.Checked2 = True
+                            MainWindow.StatusProfile.Checked = True
                             MainWindow.StatusProfile.Invalidate()
                             Exit Sub
 
@@ -868,6 +869,7 @@ Public Module modProfile
             Try
                 ButtonIn = CType(MainWindow.StatusProfile.Tag, strucButtonTag)
                 ButtonIn.Checked2 = False
+                MainWindow.StatusProfile.Checked = False
                 MainWindow.StatusProfile.Invalidate()
             Catch ex As Exception
             End Try
