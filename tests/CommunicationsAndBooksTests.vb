@@ -140,6 +140,19 @@ Public Class CommunicationsAndBooksTests
         Assert.Equal("127.0.0.1", again.SQLServerName)
     End Sub
 
+    ' A search started in the search box (Enter or each key: PerformButtonClick) from the
+    ' Communications view shows the phone-book view, where its result book is.
+    <Fact>
+    Public Sub SearchFromTheCommunicationsViewShowsThePhonebooks()
+        Start_LoadAllPhonebooks()
+        MainWindow.Select_MainPanel("COMMUNICATION")
+        MainWindow.ToolStripSplitTextSearch.Text = "anna"
+        MainWindow.ToolStripSplitButtonSearchFixed.PerformButtonClick()
+        Assert.True(MainWindow.ToolStrip3Phonebooks.Checked)
+        Assert.False(MainWindow.ToolStrip3Communication.Checked)
+        Assert.Same(Books.GetResultBook.TabPage, MainWindow.PhonebookTabPages.CurrentPage)
+    End Sub
+
     ' The buddy field: Initiate_BuddyField builds maxrow x maxcol cells in CellPanelList (row by
     ' row, ControlList.Item(index) gives the cell), puts each saved buddy in the cell at its row
     ' and column, and unplaces a buddy beyond the grid.

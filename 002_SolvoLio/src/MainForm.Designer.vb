@@ -486,6 +486,8 @@ Partial Class MainForm
         Me.ToolStripSearch.Name = "ToolStripSearch"
         Me.ToolStripSplitButtonSearchFixed.Name = "ToolStripSplitButtonSearchFixed"
         Me.ToolStripSplitButtonSearchFixed.Tag = New strucButtonTag
+        ' Its click and Enter in the search box (PerformButtonClick) switch to the phone books as ToolStrip3_ItemClicked does.
+        AddHandler Me.ToolStripSplitButtonSearchFixed.ButtonClick, Sub() Me.ToolStrip3_ItemClicked(Me.ToolStripSearch, New System.Windows.Forms.ToolStripItemClickedEventArgs(Me.ToolStripSplitButtonSearchFixed))
         Me.ContextMenuSearch.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Search_InString, Me.Search_MatchCase, Me.Search_Immediate, Me.Search_BestMatch})
         Me.ContextMenuSearch.Name = "ContextMenuSearch"
         For Each SearchOption As ToolStripMenuItem In Me.ContextMenuSearch.Items
