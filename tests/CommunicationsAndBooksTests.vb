@@ -153,6 +153,25 @@ Public Class CommunicationsAndBooksTests
         Assert.Same(Books.GetResultBook.TabPage, MainWindow.PhonebookTabPages.CurrentPage)
     End Sub
 
+    ' An SMS through the BS server (SMSLocalServervar = 1): its tab's panel, shown as the main window
+    ' shows it, shows the SMS row, which turns to sent with the server's SMSRESPONSE.
+    <Fact>
+    Public Sub SmsThroughTheServerShowsItsRowInItsTab()
+        Using program As New ProgramOnBSServer
+            program.Connect()
+            SettingsBS.SMSLocalServervar = 1
+            SMSSend_forDelegate("0891234567", "Meeting at 3")
+            Dim sms As AllCommunications.clsCommunication = Communications.colCommunications(Communications.colCommunications.Count)
+            Using host As New Form
+                host.Controls.Add(sms.Panel)
+                sms.Panel.Visible = True
+                host.Show()
+                Assert.True(PumpUntil(Function() CStr(sms.SMSGrid.Rows(0).Cells(1).Value) = arrRes(SettingsBS.resvar, 612)))
+                Assert.True(sms.SMSGrid.Rows(0).Displayed)
+            End Using
+        End Using
+    End Sub
+
     ' The buddy field: Initiate_BuddyField builds maxrow x maxcol cells in CellPanelList (row by
     ' row, ControlList.Item(index) gives the cell), puts each saved buddy in the cell at its row
     ' and column, and unplaces a buddy beyond the grid.

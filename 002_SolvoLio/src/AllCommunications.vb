@@ -251,7 +251,7 @@ Public Class AllCommunications
                     Case enumCommTyp.SMS, enumCommTyp.UMMessage, enumCommTyp.InstantMessage
                         Duration.Visible = False
                         ' 0 state icon, 1 state text, 2 name, 3 number, 4 text, 5 resend box, 7 status code, 8 row key
-                        SMSGrid = New DataGridView With {.Dock = DockStyle.Fill, .Visible = False, .AllowUserToAddRows = False, .RowHeadersVisible = False}
+                        SMSGrid = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .RowHeadersVisible = False}
                         SMSGrid.Columns.Add(New DataGridViewImageColumn)
                         For i As Integer = 1 To 8
                             If i = 5 Then SMSGrid.Columns.Add(New DataGridViewCheckBoxColumn) Else SMSGrid.Columns.Add("Column" & i, "")
