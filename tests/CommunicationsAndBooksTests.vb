@@ -172,6 +172,30 @@ Public Class CommunicationsAndBooksTests
         End Using
     End Sub
 
+    ' Synchronize in the menu of an Outlook address-list book reads the list again through the MAPI
+    ' stand-in (its data in SOLVOLIO_OFFICE_DATA): the entry there appears in the book.
+    <Fact>
+    Public Sub AddressListBookSynchronizeShowsTheEntriesOfTheList()
+        Dim office As String = Environment.GetEnvironmentVariable("SOLVOLIO_OFFICE_DATA")
+        Environment.SetEnvironmentVariable("SOLVOLIO_OFFICE_DATA", dataDir)
+        Try
+            File.WriteAllText(dataDir & "SolvoLio.ini", String.Join(vbCrLf, "Phonebook=GAL", "_Active=yes", "_SourceType=3", "_OutlookFolderName=Global Address List"))
+            read_ini_BS("SolvoLio.ini", False, False)
+            Start_LoadAllPhonebooks()
+            Dim gal As AllPhoneBooks.strucPhonebook = Books.colPhonebooks(2)
+            Assert.Equal(0, gal.DataGrid.Rows.Count)
+            File.WriteAllText(dataDir & "MAPI.txt", "[AddressEntry]" & vbLf & "EntryID=E1" & vbLf & "DisplayName=Dora Lang" & vbLf & "HomeTelephoneNumber=+49 89 5550001" & vbLf)
+            MainWindow.PhonebookTabPages.CurrentPage = gal.TabPage
+            GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+                MainWindow.ContextMenuStripPhonebook, {New ToolStripItemClickedEventArgs(MainWindow.Phonebook_Synchronize)})
+            Assert.True(PumpUntil(Function() gal.DataGrid.Rows.Count = 1))
+            Assert.Equal("Dora Lang", CStr(gal.DataGrid.Rows(0).Cells(1).Value))
+        Finally
+            OutlookDisconnectAll()
+            Environment.SetEnvironmentVariable("SOLVOLIO_OFFICE_DATA", office)
+        End Try
+    End Sub
+
     ' The buddy field: Initiate_BuddyField builds maxrow x maxcol cells in CellPanelList (row by
     ' row, ControlList.Item(index) gives the cell), puts each saved buddy in the cell at its row
     ' and column, and unplaces a buddy beyond the grid.

@@ -152,12 +152,12 @@ Partial Public Class AllPhoneBooks
         OutlookPublicContacts = OutlookAdressList
         OpenLooksContacts = OutlookAdressList
         ExchangeLDAP = OutlookAdressList
+        LDAP_AD = OutlookAdressList
         LotusNotesAdressen = LotusNotesContacts
         LotusNotes = LotusNotesContacts
         msLotusNotes = LotusNotesContacts
         Url = Web
         LDAPSERVER = LDAP
-        LDAP_AD = LDAP
         SQLServer = SQL
         msSQLServer = SQL
         BusinessPhone = BSServerBMS
