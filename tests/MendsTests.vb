@@ -104,6 +104,42 @@ Public Class MendsTests
         "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
         "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send></scenario>"
 
+    ' SIP (issue 23): an incoming call that is answered keeps its number in the journal; the caller's ACK has no Contact.
+    <Fact>
+    Public Sub Sip_AnsweredCall_IsJournaledWithItsNumber()
+        Dim dir As String = NewTempDir()
+        File.WriteAllText(dir & "answer.xml", SippAnswerScenario)
+        SipCallTests.RunWithSipStack(FreeUdpPort(1),
+            Sub(localPort)
+                Journal_GridCreate()
+                Using sipp As New SipCallTests.Sipp("-sf " & dir & "answer.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
+                    Phone_Command("ANSWER", SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
+                    Assert.Equal(0, sipp.WaitExit())
+                    Assert.True(PumpUntil(Function() MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(7).Value) = "1004" AndAlso CStr(r.Cells(17).Value) = "2")))
+                End Using
+            End Sub)
+        Directory.Delete(dir, True)
+    End Sub
+
+    ' sipp calls from 1004, is answered, sends its ACK without a Contact and hangs up.
+    Private Const SippAnswerScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""answer"">" &
+        "<send retrans=""500""><![CDATA[" & vbLf &
+        "INVITE sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:1004@[local_ip]:[local_port]" & vbLf &
+        "Max-Forwards: 70" & vbLf & "Content-Type: application/sdp" & vbLf & "Content-Length: [len]" & vbLf & vbLf &
+        "v=0" & vbLf & "o=user1 53655765 2353687637 IN IP4 [local_ip]" & vbLf & "s=-" & vbLf & "c=IN IP4 [media_ip]" & vbLf & "t=0 0" & vbLf &
+        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>" &
+        "<recv response=""100"" optional=""true""/><recv response=""180""/><recv response=""200"" rrs=""true""/>" &
+        "<send><![CDATA[" & vbLf &
+        "ACK [next_url] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><pause milliseconds=""1000""/>" &
+        "<send><![CDATA[" & vbLf &
+        "BYE [next_url] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 2 BYE" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><recv response=""200""/></scenario>"
+
     ' The incoming-call popup: no empty logo picture lies over the caller's name and number.
     <Fact>
     Public Sub Popup_NoEmptyPictureLiesOverTheCallerData()

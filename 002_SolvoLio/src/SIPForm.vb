@@ -192,7 +192,8 @@ Public Class SIPForm
 
                 If chGot Or e.signaling.StartsWith("ACK") Then
                     objCallData = osess.CallData
-                    temp = ""
+                    ' An ACK without a Contact (it is optional there) keeps the number that the session has.
+                    temp = oSIP.CallSessions(l).CallerCalled
 
                     aTemp = Split(e.signaling, vbCrLf)
 
