@@ -140,6 +140,20 @@ Public Class MendsTests
         "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
         "Call-ID: [call_id]" & vbLf & "CSeq: 2 BYE" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><recv response=""200""/></scenario>"
 
+    ' A missed call's status reads "missed" (issue 23) in the journal, its filter and its export.
+    <Fact>
+    Public Sub Journal_MissedCallStatus_ReadsMissed()
+        Dim saved() As Object = {SettingsBS, appPath}
+        Try
+            SettingsBS = New clsStructINISettings With {.resvar = 0}
+            appPath = BuildDir & Path.DirectorySeparatorChar
+            read_resource()
+            Assert.Equal("missed", JournalGetValue_Status(enumJournalTypFine.CallMissed, enumJournalStatus.Missed))
+        Finally
+            SettingsBS = saved(0) : appPath = saved(1)
+        End Try
+    End Sub
+
     ' The incoming-call popup: no empty logo picture lies over the caller's name and number.
     <Fact>
     Public Sub Popup_NoEmptyPictureLiesOverTheCallerData()

@@ -1050,7 +1050,7 @@ Module modResourceLoad
                 End Try
                 f.Phone_grpACD.Text = arrRes(SettingsBS.resvar, 180)
                 f.Phone_chkACDPin.Text = arrRes(SettingsBS.resvar, 185) & ":" 'pin:
-                f.Phone_grpEmail.Text = arrRes(SettingsBS.resvar, 605) 'email
+                f.Phone_grpEmail.Text = arrRes(SettingsBS.resvar, 605) 'missed
                 f.Phone_chkEmailMissed.Text = arrRes(SettingsBS.resvar, 158).Replace("&", "") 'email missed calls
                 f.Phone_grpOther.Text = arrRes(SettingsBS.resvar, 1190) 'others
                 f.Phone_lblDoubleClick.Text = arrRes(SettingsBS.resvar, 1191) & ":" 'Double-Click on logged-out user
