@@ -300,11 +300,12 @@ Public Class MendsTests
         End Try
     End Sub
 
-    ' The language table shows the user no placeholder: no "Message NNN", no control or function name.
+    ' The language table shows the user no placeholder: no "Message NNN", no control or function name (such as "Help Trace",
+    ' "Bottom Close", issue 23).
     <Fact>
     Public Sub LanguageTable_HasNoPlaceholders()
         Dim text As String = File.ReadAllText(Path.Combine(BuildDir, "SolvoLio.rc"))
-        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export)( xx\d)*""", text)
+        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray) [A-Z][\w ]*)( xx\d)*""", text)
     End Sub
 
 End Class
