@@ -154,6 +154,50 @@ Public Class MendsTests
         End Try
     End Sub
 
+    ' TSAPI (issue 23): with no server name set, as on a new user's start, the connect fails: the telephone system
+    ' opens no stream to a server that it doesn't know, and the status stays not connected.
+    <Fact>
+    Public Sub Tsapi_ConnectWithoutServerName_Fails()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, protocolvar, ConnectInfo, goTSAPI, appPath, Environment.GetEnvironmentVariable("CSTA32_SERVER")}
+        Dim dir As String = NewTempDir()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Dim system As Process = StartProgram(Path.GetFullPath(Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe")), """" & dir & """ 0 /tsapiport=" & port, dir)
+        Try
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & port)
+            SettingsBS = New clsStructINISettings With {.resvar = 0, .Jabra = False, .UseRAServer = False}
+            protocolvar = enumProtocol.TSAPI
+            CreateProgramObjects()
+            ConnectInfo = New strucConnectInfo
+            Assert.True(PumpUntil(Function()
+                                      Try
+                                          Using New TcpClient("127.0.0.1", port)
+                                          End Using
+                                          Return True
+                                      Catch
+                                          Return False
+                                      End Try
+                                  End Function))
+            MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+            PumpUntil(Function() False, 1)
+            Assert.False(ConnectInfo.TSAPIconnected)
+            Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
+        Finally
+            Try
+                MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
+            Catch
+            End Try
+            AutoStart_Timer.Stop()
+            EndProcess(system)
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4) : gBuddy = saved(5)
+            SettingsBS = saved(6) : protocolvar = saved(7) : ConnectInfo = saved(8) : goTSAPI = saved(9) : appPath = saved(10)
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", saved(11))
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ' The incoming-call popup: no empty logo picture lies over the caller's name and number.
     <Fact>
     Public Sub Popup_NoEmptyPictureLiesOverTheCallerData()

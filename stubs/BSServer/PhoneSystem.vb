@@ -22,6 +22,7 @@ Public Class PhoneSystem
     ' Event classes and types (CSTA numbering).
     Private Const ACS_CONFIRMATION As Integer = 2, CSTA_CONFIRMATION As Integer = 5, CSTA_UNSOLICITED As Integer = 4
     Private Const ACS_OPEN_STREAM_CONF As Integer = 2, CSTA_ANSWER_CALL_CONF As Integer = 4
+    Private Const ACS_UNSOLICITED As Integer = 1, ACS_UNIVERSAL_FAILURE As Integer = 7, TSERVER_BAD_SERVERID As Integer = 23
     Private Const CSTA_CLEAR_CONNECTION_CONF As Integer = 10, CSTA_MAKE_CALL_CONF As Integer = 24
     Private Const CSTA_UNIVERSAL_FAILURE_CONF As Integer = 53, CSTA_CONNECTION_CLEARED As Integer = 56
     Private Const CSTA_DELIVERED As Integer = 57, CSTA_ESTABLISHED As Integer = 59, CSTA_ORIGINATED As Integer = 63
@@ -128,7 +129,12 @@ Public Class PhoneSystem
         Dim invoke As Integer = CInt(Val(f(0)))
         Select Case f(1)
             Case "OpenStream"
-                s.Send(ACS_CONFIRMATION, ACS_OPEN_STREAM_CONF, invoke)
+                ' A TSAPI library opens no stream to a server that it doesn't know: an empty server name ("!<port>") is refused.
+                If f(2).Split("!"c)(0).Trim() = "" Then
+                    s.Send(ACS_UNSOLICITED, ACS_UNIVERSAL_FAILURE, TSERVER_BAD_SERVERID)
+                Else
+                    s.Send(ACS_CONFIRMATION, ACS_OPEN_STREAM_CONF, invoke)
+                End If
             Case "MonitorDevice"
                 Dim m As New Monitor With {.Session = s, .Device = f(2), .XRef = NextId()}
                 monitors.Add(m)
