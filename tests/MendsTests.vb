@@ -104,6 +104,100 @@ Public Class MendsTests
         "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
         "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send></scenario>"
 
+    ' SIP (issue 23): an incoming call that is answered keeps its number in the journal; the caller's ACK has no Contact.
+    <Fact>
+    Public Sub Sip_AnsweredCall_IsJournaledWithItsNumber()
+        Dim dir As String = NewTempDir()
+        File.WriteAllText(dir & "answer.xml", SippAnswerScenario)
+        SipCallTests.RunWithSipStack(FreeUdpPort(1),
+            Sub(localPort)
+                Journal_GridCreate()
+                Using sipp As New SipCallTests.Sipp("-sf " & dir & "answer.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
+                    Phone_Command("ANSWER", SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
+                    Assert.Equal(0, sipp.WaitExit())
+                    Assert.True(PumpUntil(Function() MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(7).Value) = "1004" AndAlso CStr(r.Cells(17).Value) = "2")))
+                End Using
+            End Sub)
+        Directory.Delete(dir, True)
+    End Sub
+
+    ' sipp calls from 1004, is answered, sends its ACK without a Contact and hangs up.
+    Private Const SippAnswerScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""answer"">" &
+        "<send retrans=""500""><![CDATA[" & vbLf &
+        "INVITE sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:1004@[local_ip]:[local_port]" & vbLf &
+        "Max-Forwards: 70" & vbLf & "Content-Type: application/sdp" & vbLf & "Content-Length: [len]" & vbLf & vbLf &
+        "v=0" & vbLf & "o=user1 53655765 2353687637 IN IP4 [local_ip]" & vbLf & "s=-" & vbLf & "c=IN IP4 [media_ip]" & vbLf & "t=0 0" & vbLf &
+        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>" &
+        "<recv response=""100"" optional=""true""/><recv response=""180""/><recv response=""200"" rrs=""true""/>" &
+        "<send><![CDATA[" & vbLf &
+        "ACK [next_url] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><pause milliseconds=""1000""/>" &
+        "<send><![CDATA[" & vbLf &
+        "BYE [next_url] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
+        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 2 BYE" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><recv response=""200""/></scenario>"
+
+    ' A missed call's status reads "missed" (issue 23) in the journal, its filter and its export.
+    <Fact>
+    Public Sub Journal_MissedCallStatus_ReadsMissed()
+        Dim saved() As Object = {SettingsBS, appPath}
+        Try
+            SettingsBS = New clsStructINISettings With {.resvar = 0}
+            appPath = BuildDir & Path.DirectorySeparatorChar
+            read_resource()
+            Assert.Equal("missed", JournalGetValue_Status(enumJournalTypFine.CallMissed, enumJournalStatus.Missed))
+        Finally
+            SettingsBS = saved(0) : appPath = saved(1)
+        End Try
+    End Sub
+
+    ' TSAPI (issue 23): with no server name set, as on a new user's start, the connect fails: the telephone system
+    ' opens no stream to a server that it doesn't know, and the status stays not connected.
+    <Fact>
+    Public Sub Tsapi_ConnectWithoutServerName_Fails()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, protocolvar, ConnectInfo, goTSAPI, appPath, Environment.GetEnvironmentVariable("CSTA32_SERVER")}
+        Dim dir As String = NewTempDir()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        Dim system As Process = StartProgram(Path.GetFullPath(Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe")), """" & dir & """ 0 /tsapiport=" & port, dir)
+        Try
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & port)
+            SettingsBS = New clsStructINISettings With {.resvar = 0, .Jabra = False, .UseRAServer = False}
+            protocolvar = enumProtocol.TSAPI
+            CreateProgramObjects()
+            ConnectInfo = New strucConnectInfo
+            Assert.True(PumpUntil(Function()
+                                      Try
+                                          Using New TcpClient("127.0.0.1", port)
+                                          End Using
+                                          Return True
+                                      Catch
+                                          Return False
+                                      End Try
+                                  End Function))
+            MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+            PumpUntil(Function() False, 1)
+            Assert.False(ConnectInfo.TSAPIconnected)
+            Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
+        Finally
+            Try
+                MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
+            Catch
+            End Try
+            AutoStart_Timer.Stop()
+            EndProcess(system)
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4) : gBuddy = saved(5)
+            SettingsBS = saved(6) : protocolvar = saved(7) : ConnectInfo = saved(8) : goTSAPI = saved(9) : appPath = saved(10)
+            Environment.SetEnvironmentVariable("CSTA32_SERVER", saved(11))
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ' The incoming-call popup: no empty logo picture lies over the caller's name and number.
     <Fact>
     Public Sub Popup_NoEmptyPictureLiesOverTheCallerData()
@@ -250,11 +344,12 @@ Public Class MendsTests
         End Try
     End Sub
 
-    ' The language table shows the user no placeholder: no "Message NNN", no control or function name.
+    ' The language table shows the user no placeholder: no "Message NNN", no control or function name (such as "Help Trace",
+    ' "Bottom Close", issue 23).
     <Fact>
     Public Sub LanguageTable_HasNoPlaceholders()
         Dim text As String = File.ReadAllText(Path.Combine(BuildDir, "SolvoLio.rc"))
-        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export)( xx\d)*""", text)
+        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray) [A-Z][\w ]*)( xx\d)*""", text)
     End Sub
 
 End Class
