@@ -154,6 +154,22 @@ Public Class MendsTests
         End Try
     End Sub
 
+    ' Journal CSV export: each column name of the header stands in quotes of its own, the e-mail column's too.
+    <Fact>
+    Public Sub JournalCsvExport_HeaderFieldsEachQuoted()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, appPath}
+        Dim file As String = NewTempDir() & "journal.csv"
+        Try
+            SettingsBS = New clsStructINISettings
+            CreateProgramObjects()
+            export_journal_csv(file)
+            Assert.Matches("^""[^""]+""(,""[^""]+"")+$", IO.File.ReadAllText(file))
+        Finally
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3)
+            gDevice = saved(4) : gBuddy = saved(5) : SettingsBS = saved(6) : appPath = saved(7)
+        End Try
+    End Sub
+
     ' TSAPI (issue 23): with no server name set, as on a new user's start, the connect fails: the telephone system
     ' opens no stream to a server that it doesn't know, and the status stays not connected.
     <Fact>

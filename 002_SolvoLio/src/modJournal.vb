@@ -1402,7 +1402,7 @@ Module modJournal
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 1004)) & """,""" & _
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 485)) & """,""" & _
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 486)) & """,""" & _
-                clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 1102)) & """,""Email , """ & _
+                clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 1102)) & """,""Email"",""" & _
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 454)) & """,""" & _
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 456)) & """,""" & _
                 clsGeneral.StringNormalize(arrRes(SettingsBS.resvar, 452)) & """"
