@@ -349,7 +349,7 @@ Public Class MendsTests
     <Fact>
     Public Sub LanguageTable_HasNoPlaceholders()
         Dim text As String = File.ReadAllText(Path.Combine(BuildDir, "SolvoLio.rc"))
-        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|Select Tool Strip Menu Item|CMS Journal Export|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray) [A-Z][\w ]*)( xx\d)*""", text)
+        Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|CMS Journal Export|Err Text|Str Name|Mod SMS FAX|Tab Pages|Columns|Text Col\d|[\w ]*(Tool Strip Menu Item|Label|Button Text)|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray|Status|Feature Edit) [A-Z][\w ]*)( xx\d)*""", text)
     End Sub
 
 End Class
