@@ -84,15 +84,20 @@ Public Class MendsTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' sipp calls, waits for the ringing and hangs up with CANCEL.
-    Private Const SippCancelScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""cancel"">" &
-        "<send retrans=""500""><![CDATA[" & vbLf &
+    ' sipp's INVITE from the caller's number, the start of each scenario.
+    Private Shared Function SippInvite(ByVal caller As String) As String
+        Return ("<send retrans=""500""><![CDATA[" & vbLf &
         "INVITE sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
-        "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
-        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:0301234567@[local_ip]:[local_port]" & vbLf &
+        "From: <sip:#@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
+        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:#@[local_ip]:[local_port]" & vbLf &
         "Max-Forwards: 70" & vbLf & "Content-Type: application/sdp" & vbLf & "Content-Length: [len]" & vbLf & vbLf &
         "v=0" & vbLf & "o=user1 53655765 2353687637 IN IP4 [local_ip]" & vbLf & "s=-" & vbLf & "c=IN IP4 [media_ip]" & vbLf & "t=0 0" & vbLf &
-        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>" &
+        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>").Replace("#", caller)
+    End Function
+
+    ' sipp calls, waits for the ringing and hangs up with CANCEL.
+    Private Shared ReadOnly SippCancelScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""cancel"">" &
+        SippInvite("0301234567") &
         "<recv response=""100"" optional=""true""/><recv response=""180""/><pause milliseconds=""1000""/>" &
         "<send><![CDATA[" & vbLf &
         "CANCEL sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch-2]" & vbLf &
@@ -122,14 +127,8 @@ Public Class MendsTests
     End Sub
 
     ' sipp calls from 1004, is answered, sends its ACK without a Contact and hangs up.
-    Private Const SippAnswerScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""answer"">" &
-        "<send retrans=""500""><![CDATA[" & vbLf &
-        "INVITE sip:[service]@[remote_ip]:[remote_port] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
-        "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>" & vbLf &
-        "Call-ID: [call_id]" & vbLf & "CSeq: 1 INVITE" & vbLf & "Contact: sip:1004@[local_ip]:[local_port]" & vbLf &
-        "Max-Forwards: 70" & vbLf & "Content-Type: application/sdp" & vbLf & "Content-Length: [len]" & vbLf & vbLf &
-        "v=0" & vbLf & "o=user1 53655765 2353687637 IN IP4 [local_ip]" & vbLf & "s=-" & vbLf & "c=IN IP4 [media_ip]" & vbLf & "t=0 0" & vbLf &
-        "m=audio [media_port] RTP/AVP 0" & vbLf & "a=rtpmap:0 PCMU/8000" & vbLf & "]]></send>" &
+    Private Shared ReadOnly SippAnswerScenario As String = "<?xml version=""1.0"" encoding=""ISO-8859-1"" ?><scenario name=""answer"">" &
+        SippInvite("1004") &
         "<recv response=""100"" optional=""true""/><recv response=""180""/><recv response=""200"" rrs=""true""/>" &
         "<send><![CDATA[" & vbLf &
         "ACK [next_url] SIP/2.0" & vbLf & "Via: SIP/2.0/[transport] [local_ip]:[local_port];branch=[branch]" & vbLf &
@@ -167,50 +166,6 @@ Public Class MendsTests
         Finally
             MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3)
             gDevice = saved(4) : gBuddy = saved(5) : SettingsBS = saved(6) : appPath = saved(7)
-        End Try
-    End Sub
-
-    ' TSAPI (issue 23): with no server name set, as on a new user's start, the connect fails: the telephone system
-    ' opens no stream to a server that it doesn't know, and the status stays not connected.
-    <Fact>
-    Public Sub Tsapi_ConnectWithoutServerName_Fails()
-        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, protocolvar, ConnectInfo, goTSAPI, appPath, Environment.GetEnvironmentVariable("CSTA32_SERVER")}
-        Dim dir As String = NewTempDir()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Dim system As Process = StartProgram(Path.GetFullPath(Path.Combine(BuildDir, "..", "..", "..", "..", "stubs", "BSServer", "bin", "Release", "net48", "SolvoLioBSServer.exe")), """" & dir & """ 0 /tsapiport=" & port, dir)
-        Try
-            Environment.SetEnvironmentVariable("CSTA32_SERVER", "127.0.0.1:" & port)
-            SettingsBS = New clsStructINISettings With {.resvar = 0, .Jabra = False, .UseRAServer = False}
-            protocolvar = enumProtocol.TSAPI
-            CreateProgramObjects()
-            ConnectInfo = New strucConnectInfo
-            Assert.True(PumpUntil(Function()
-                                      Try
-                                          Using New TcpClient("127.0.0.1", port)
-                                          End Using
-                                          Return True
-                                      Catch
-                                          Return False
-                                      End Try
-                                  End Function))
-            MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
-            PumpUntil(Function() False, 1)
-            Assert.False(ConnectInfo.TSAPIconnected)
-            Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
-        Finally
-            Try
-                MainWindow.InitializeCommunications(MainForm.enumConnectCommand.DISCONNECT_FORCED)
-            Catch
-            End Try
-            AutoStart_Timer.Stop()
-            EndProcess(system)
-            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4) : gBuddy = saved(5)
-            SettingsBS = saved(6) : protocolvar = saved(7) : ConnectInfo = saved(8) : goTSAPI = saved(9) : appPath = saved(10)
-            Environment.SetEnvironmentVariable("CSTA32_SERVER", saved(11))
-            Directory.Delete(dir, True)
         End Try
     End Sub
 

@@ -72,6 +72,20 @@ Public Class TsapiCallTests
         info.Close()
     End Sub
 
+    ' With no server name set, as on a new user's start, the connect fails: the telephone system opens no stream to
+    ' a server that it doesn't know, and the status stays not connected.
+    <Fact>
+    Public Sub Connect_WithoutServerName_Fails()
+        SettingsBS = New clsStructINISettings With {.resvar = 0, .Jabra = False, .UseRAServer = False}
+        protocolvar = enumProtocol.TSAPI
+        CreateProgramObjects()
+        ConnectInfo = New strucConnectInfo
+        MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+        PumpUntil(Function() False, 1)
+        Assert.False(ConnectInfo.TSAPIconnected)
+        Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
+    End Sub
+
     ' Dial from the To field: the call tab rings back, then is connected when 202 answers; a number that nobody
     ' monitors connects when the stand-in answers. Down clears it.
     <Fact>
