@@ -154,7 +154,7 @@ Public Class CommunicationsAndBooksTests
     End Sub
 
     ' An SMS through the BS server (SMSLocalServervar = 1): its tab's panel, shown as the main window
-    ' shows it, shows the SMS row, which turns to sent with the server's SMSRESPONSE.
+    ' shows it, shows the SMS row under the grid's column headers; the row turns to sent with the server's SMSRESPONSE.
     <Fact>
     Public Sub SmsThroughTheServerShowsItsRowInItsTab()
         Using program As New ProgramOnBSServer
@@ -168,6 +168,7 @@ Public Class CommunicationsAndBooksTests
                 host.Show()
                 Assert.True(PumpUntil(Function() CStr(sms.SMSGrid.Rows(0).Cells(1).Value) = arrRes(SettingsBS.resvar, 612)))
                 Assert.True(sms.SMSGrid.Rows(0).Displayed)
+                Assert.Equal(arrRes(SettingsBS.resvar, 485), sms.SMSGrid.Columns(modSMS_FAX.enumSMSPos.NAME).HeaderText)
             End Using
         End Using
     End Sub

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports SolvoLio
@@ -30,30 +31,75 @@ Public Class MainWindowTests
     End Sub
 
     ' Undocking the buddy field collapses the right panel and leaves the buddy window its width, a window of
-    ' its own; docking it again gives the panel that width back. The main window is shown (its layout skips
-    ' hidden controls); the rest of the start-up, which its Load starts, is not run.
+    ' its own; docking it again gives the panel that width back.
     <Fact>
     Public Sub BuddyField_Undocked_KeepsItsWidth_AndDocksBackAtIt()
+        Shown(Sub()
+                  BuddyWindow.Opacity = 0
+                  BuddyWindow.Visible = True
+                  MainWindow.BuddyField_ExternIntern(False)
+                  Application.DoEvents()
+                  Dim docked As Integer = MainWindow.PanelR.Width
+                  Assert.True(docked > 100, "docked panel " & docked)
+
+                  MainWindow.BuddyField_ExternIntern(True)
+                  Application.DoEvents()
+                  Assert.Equal(0, MainWindow.PanelR.Width)
+                  Assert.True(BuddyWindow.TopLevel)
+                  Assert.True(BuddyWindow.Width > 100, "floating buddy window " & BuddyWindow.Width)
+
+                  MainWindow.BuddyField_ExternIntern(False)
+                  Assert.True(MainWindow.PanelR.Width > 100, "docked again " & MainWindow.PanelR.Width)
+              End Sub)
+    End Sub
+
+    ' A new SMS (issue 26): once the type is SMS, the call buttons' strip is laid out again, so a click where Send SMS
+    ' is drawn lands on it; F2 sends the SMS.
+    <Fact>
+    Public Sub NewSms_SendSmsTakesTheClick_F2SendsIt()
+        Shown(Sub()
+                  load_MainWindow()
+                  SetPBXspecificParameters("")
+                  With MainWindow
+                      .PhoneNewCombo.SelectedIndex = 0
+                      .Size = New Drawing.Size(1000, 700) ' the strip laid out by its panel, as after any resize
+                      PumpUntil(Function() False, 1)
+                      .PhoneNewCombo.SelectedIndex = 2
+                      Application.DoEvents()
+                      Dim sms As Drawing.Rectangle = .PhoneControlToolStrip_SendSMS.Bounds
+                      Assert.Same(.PhoneControlToolStrip_SendSMS, .CommToolStrip1.GetItemAt(sms.X + sms.Width \ 2, sms.Y + sms.Height \ 2))
+                      .PhoneRichtTextTo.Text = "001701234567"
+                      .PhoneSMSText.Text = "Hello"
+                      GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainWindow, {New KeyEventArgs(Keys.F2)})
+                  End With
+                  Assert.Equal(AllCommunications.enumCommTyp.SMS, Assert.Single(Communications.colCommunications.Cast(Of AllCommunications.clsCommunication)()).CommTyp)
+              End Sub)
+    End Sub
+
+    ' A phone book opened in select mode from the Diversion page (issue 26): its Close brings the Diversion page back.
+    <Fact>
+    Public Sub PhonebookFromTheDiversionPage_CloseShowsTheDiversionPageAgain()
+        Shown(Sub()
+                  Start_LoadAllPhonebooks()
+                  With MainWindow
+                      .ToolStripSplitButtonDiversion.PerformClick()
+                      .Diversion_UserData.ToolStripButtonOpenPhonebook.PerformClick()
+                      Assert.False(.FeatureDiversionPanel.Visible)
+                      Books.GetResultBook.Bottom_Close.PerformClick()
+                      Assert.True(.FeatureDiversionPanel.Visible)
+                  End With
+              End Sub)
+    End Sub
+
+    ' Runs body with the main window shown (its layout skips hidden controls); the rest of the start-up, which its
+    ' Load starts, is not run.
+    Private Sub Shown(ByVal body As Action)
         Dim startUp As Timers.Timer = CType(GetType(MainForm).GetProperty("StartupForm_timer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainWindow), Timers.Timer)
         startUp.Interval = Integer.MaxValue
         MainWindow.Show()
         startUp.Stop()
         Try
-            BuddyWindow.Opacity = 0
-            BuddyWindow.Visible = True
-            MainWindow.BuddyField_ExternIntern(False)
-            Application.DoEvents()
-            Dim docked As Integer = MainWindow.PanelR.Width
-            Assert.True(docked > 100, "docked panel " & docked)
-
-            MainWindow.BuddyField_ExternIntern(True)
-            Application.DoEvents()
-            Assert.Equal(0, MainWindow.PanelR.Width)
-            Assert.True(BuddyWindow.TopLevel)
-            Assert.True(BuddyWindow.Width > 100, "floating buddy window " & BuddyWindow.Width)
-
-            MainWindow.BuddyField_ExternIntern(False)
-            Assert.True(MainWindow.PanelR.Width > 100, "docked again " & MainWindow.PanelR.Width)
+            body()
         Finally
             ' As the program's exit does (WindowsClose_Click): Mono's finalizers of shown controls fail at the end.
             MainWindow.Hide()

@@ -323,4 +323,35 @@ Public Class MendsTests
         Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|CMS Journal Export|Err Text|Str Name|Mod SMS FAX|Tab Pages|Columns|Text Col\d|[\w ]*(Tool Strip Menu Item|Label|Button Text)|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray|Status|Feature Edit) [A-Z][\w ]*)( xx\d)*""", text)
     End Sub
 
+    ' Texts on screen read once and as their use wants (issue 27): no ":", "..." or "IP " twice where the code adds its own,
+    ' the close-key box's first choice "never", the no-answer boxes without "on busy", View > Functions' mailbox item named
+    ' as its button, a text for the call card's link when you are the caller.
+    <Fact>
+    Public Sub ScreenTexts_ReadOnceAndAsTheirUseWants()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, appPath, oTCPConnection}
+        Try
+            SettingsBS = New clsStructINISettings With {.resvar = 0}
+            CreateProgramObjects()
+            oTCPConnection = New clsTCPConnection
+            OpenPropertiesWindow()
+            Dim texts As New List(Of String)
+            For Each form As Form In {MainWindow, PropertiesWindow}
+                For Each field As Reflection.FieldInfo In form.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+                    Dim value As Object = field.GetValue(form)
+                    If TypeOf value Is Control OrElse TypeOf value Is ToolStripItem Then texts.Add(field.Name & "=" & CStr(value.Text))
+                Next
+            Next
+            Assert.DoesNotMatch("::|\.{6}|IP IP", String.Join(vbLf, texts))
+            Assert.Equal(arrRes(0, 34), PropertiesWindow.Phone_cboClose.Items(0))
+            Assert.DoesNotContain(arrRes(0, 202), MainWindow.Diversion_chkNoAnswerIntern.Text)
+            Assert.Equal(MainWindow.Comm_Strip1Mailbox.Text, MainWindow.Toolbar_Strip1Mailbox.Text)
+            Assert.NotEqual("", arrRes(0, 1025))
+        Finally
+            If PropertiesWindow IsNot Nothing Then PropertiesWindow.Dispose()
+            PropertiesWindow = Nothing
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : SettingsBS = saved(6) : appPath = saved(7) : oTCPConnection = saved(8)
+        End Try
+    End Sub
+
 End Class

@@ -208,7 +208,7 @@ Partial Public Class TsapiCallTests
 
     ' Call diversion typed into the Diversion editor's number field (its steps go through the BS server to the
     ' telephone system) shows on the status bar's Forward button as checked, and the telephone system sends the
-    ' calls for 201 on to the target at once.
+    ' calls for 201 on to the target at once. The editor's window holds its Apply/Close strip, and Close hides it.
     <Fact>
     Public Sub DiversionFromTheEditor_ShownOnForward_CallsGoToTheTarget()
         WithBSServer(False, Sub(tsPort As Integer)
@@ -217,10 +217,17 @@ Partial Public Class TsapiCallTests
                                     Assert.True(PumpUntil(Function() gBuddy.DiversionTypeString = "0000000")) ' the editor shows the answer
                                     Assert.True(.Diversion_UserData.DetailButtonVisible) ' its button opens the number field
                                     .Diversion_UserData.ToolStripButtonDetail.PerformClick()
+                                    Application.DoEvents()
+                                    ' Apply/Close lie inside the window, below the target's fields.
+                                    Dim strip As Drawing.Rectangle = DiversionWindow.RectangleToClient(.FeatureDiversionEditToolStrip.RectangleToScreen(.FeatureDiversionEditToolStrip.ClientRectangle))
+                                    Assert.True(DiversionWindow.ClientRectangle.Contains(strip), "strip at " & strip.ToString)
+                                    Assert.True(strip.Top >= DiversionWindow.RectangleToClient(.Diversion_UserData.RectangleToScreen(.Diversion_UserData.ClientRectangle)).Bottom)
                                     .Diversion_UserData.cboPhone.Text = "299"
                                     .Diversion_chkDirect.Checked = True
                                     PerformItemClick(.FeatureDiversionEditButtonApply)
                                     Assert.True(PumpUntil(Function() .StatusForward.Checked, 20))
+                                    PerformItemClick(.FeatureDiversionEditButtonClose)
+                                    Assert.True(PumpUntil(Function() Not DiversionWindow.Visible))
                                 End With
                                 Using caller As New Party(tsPort, "203")
                                     caller.Send("MakeCall|203|201")

@@ -86,6 +86,15 @@ Public Class TsapiCallTests
         Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
     End Sub
 
+    ' Connect with no device, as a new user's logon with the device field empty (issue 27): the telephone system has
+    ' no record of that device and refuses to monitor it; the program drops the stream and shows not connected.
+    <Fact>
+    Public Sub Connect_WithoutDevice_EndsNotConnected()
+        Connect("")
+        Assert.True(PumpUntil(Function() MainWindow.StatusConnectWarning.Text = arrRes(SettingsBS.resvar, 1031)))
+        Assert.False(ConnectInfo.TSAPIconnected)
+    End Sub
+
     ' Dial from the To field: the call tab rings back, then is connected when 202 answers; a number that nobody
     ' monitors connects when the stand-in answers. Down clears it.
     <Fact>
@@ -127,6 +136,25 @@ Public Class TsapiCallTests
             other.Send("ClearConnection|" & id & ":201")
             Assert.True(PumpUntil(Function() call1.CallData.ConnectionState = AllCommunications.enumConnectionState.Idle))
             Assert.Equal(0, Communications.colCommunications.Count)
+        End Using
+    End Sub
+
+    ' F2 (issue 26) clicks Answer/Dial only while it is shown and enabled: with SMS chosen it places no call; on a
+    ' ringing call it answers.
+    <Fact>
+    Public Sub F2_WithSmsChosenPlacesNoCall_OnARingingCallAnswers()
+        Connect("202")
+        Dim f2 As Action = Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainWindow, {New KeyEventArgs(Keys.F2)})
+        SetPBXspecificParameters("")
+        MainWindow.PhoneNewCombo.SelectedIndex = 2
+        MainWindow.PhoneRichtTextTo.Text = "299"
+        f2()
+        Assert.False(PumpUntil(Function() Communications.colCommunications.Count > 0, 2))
+        Using other As New Party(port, "201")
+            other.Send("MakeCall|201|202")
+            Dim call1 As AllCommunications.clsCommunication = WaitForCall(AllCommunications.enumConnectionState.Alerting)
+            f2()
+            Assert.True(PumpUntil(Function() call1.CallData.ConnectionState = AllCommunications.enumConnectionState.Connected))
         End Using
     End Sub
 
@@ -202,6 +230,7 @@ Public Class TsapiCallTests
         gDevice.Device = device
         ConnectInfo = New strucConnectInfo
         MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
+        If device = "" Then Return ' no device: its test looks at what follows
         Assert.True(ConnectInfo.AllConnected)
         Assert.True(PumpUntil(Function() goTSAPI.isMonitored(device)))
     End Sub

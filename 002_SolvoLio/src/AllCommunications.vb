@@ -250,13 +250,9 @@ Public Class AllCommunications
                 Select Case CommTyp
                     Case enumCommTyp.SMS, enumCommTyp.UMMessage, enumCommTyp.InstantMessage
                         Duration.Visible = False
-                        ' 0 state icon, 1 state text, 2 name, 3 number, 4 text, 5 resend box, 7 status code, 8 row key
-                        SMSGrid = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .RowHeadersVisible = False}
-                        SMSGrid.Columns.Add(New DataGridViewImageColumn)
-                        For i As Integer = 1 To 8
-                            If i = 5 Then SMSGrid.Columns.Add(New DataGridViewCheckBoxColumn) Else SMSGrid.Columns.Add("Column" & i, "")
-                            If i > 5 Then SMSGrid.Columns(i).Visible = False
-                        Next
+                        ' Shown at once: a row sent through the BS server is added without showing the grid.
+                        SMSGrid = SMS_Grid_Create()
+                        SMSGrid.Visible = True
                         Panel.Controls.Add(SMSGrid)
                         SMSGrid.BringToFront()
                     Case Else

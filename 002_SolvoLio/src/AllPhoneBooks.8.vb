@@ -310,7 +310,7 @@ Partial Public Class AllPhoneBooks
                 ' select mode.
                 Select Case gUserData.ComeFrom
                     Case UserDataDisplay.enumComeFrom.MainWindow
-                        MainWindow.ToolStripSplitButtonDiversion.PerformButtonClick()
+                        PerformItemClick(MainWindow.ToolStripSplitButtonDiversion)
                     Case UserDataDisplay.enumComeFrom.DiversionWindow
                         DiversionWindow.BringToFront()
                     Case UserDataDisplay.enumComeFrom.PropertiesProfile

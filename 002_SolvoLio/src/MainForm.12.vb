@@ -596,9 +596,9 @@ Partial Public Class MainForm
     Public Sub Forward_EnableDisable(ByVal Control_Enabled As Boolean)
         Dim ctl As Control
 
-        ' Only direct children are visited. Controls nested in a child container follow that
-        ' container's Enabled state.
-        For Each ctl In FeatureDiversionPanel.Controls
+        ' Only the direct children of the layout (which holds the strip) are visited. Controls
+        ' nested in a child container follow that container's Enabled state.
+        For Each ctl In FeatureDiversionLayout.Controls
             If ctl Is FeatureDiversionEditToolStrip Then
                 ctl.Enabled = True
             Else

@@ -472,20 +472,20 @@ Partial Public Class MainForm
                         End If
 
                     Case Keys.F2
-                        Me.PhoneControlToolStrip_Up.PerformClick()
+                        PerformItemClick(Me.PhoneControlToolStrip_Up)
                         ' F2 first clicks Up, then sends whichever of SMS or UM is visible;
                         ' both fire if both are visible.
                         If Me.PhoneControlToolStrip_SendSMS.Visible Then
-                            Me.PhoneControlToolStrip_SendSMS.PerformClick()
+                            PerformItemClick(Me.PhoneControlToolStrip_SendSMS)
 
                         End If
-                        If Me.PhoneControlToolStrip_SendUM.Visible Then Me.PhoneControlToolStrip_SendUM.PerformClick()
+                        If Me.PhoneControlToolStrip_SendUM.Visible Then PerformItemClick(Me.PhoneControlToolStrip_SendUM)
 
                     Case Keys.F3
-                        Me.PhoneControlToolStrip_Down.PerformClick()
+                        PerformItemClick(Me.PhoneControlToolStrip_Down)
 
                     Case Keys.F5
-                        Me.PhoneControlToolStrip_Transfer.PerformClick()
+                        PerformItemClick(Me.PhoneControlToolStrip_Transfer)
 
                     Case Keys.F6
                         PerformItemClick(Me.Help_Trace)

@@ -863,10 +863,10 @@ Partial Class MainForm
         Me.FeatureProfilePanel.Visible = False
         '
         'FeatureDiversionPanel (also shown in DiversionForm): header, FeatureDiversionLayout with
-        'the diversion kinds (FeatureDiversionPanel2) and the target (Diversion_UserData), Apply/Close
+        'the diversion kinds (FeatureDiversionPanel2), the target (Diversion_UserData) and Apply/Close,
+        'so the window sized from the layout (FeatureDiversionLayout_Resize) holds all three
         '
         Me.FeatureDiversionPanel.Controls.Add(Me.FeatureDiversionLayout)
-        Me.FeatureDiversionPanel.Controls.Add(Me.FeatureDiversionEditToolStrip)
         Me.FeatureDiversionPanel.Controls.Add(Me.HeaderDiversion)
         Me.FeatureDiversionPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FeatureDiversionPanel.Name = "FeatureDiversionPanel"
@@ -877,6 +877,7 @@ Partial Class MainForm
         Me.FeatureDiversionLayout.ColumnCount = 1
         Me.FeatureDiversionLayout.Controls.Add(Me.FeatureDiversionPanel2, 0, 0)
         Me.FeatureDiversionLayout.Controls.Add(Me.Diversion_UserData, 0, 1)
+        Me.FeatureDiversionLayout.Controls.Add(Me.FeatureDiversionEditToolStrip, 0, 2)
         Me.FeatureDiversionLayout.Dock = System.Windows.Forms.DockStyle.Top
         Me.FeatureDiversionLayout.Name = "FeatureDiversionLayout"
         Me.FeatureDiversionLayout.Size = New System.Drawing.Size(310, 240)
@@ -913,7 +914,7 @@ Partial Class MainForm
         Me.Diversion_chkNoAnswerExtern.Location = New System.Drawing.Point(125, 128)
         Me.Diversion_chkNoAnswerExtern.Name = "Diversion_chkNoAnswerExtern"
         Me.Diversion_chkNoAnswerExtern.Size = New System.Drawing.Size(150, 20)
-        Me.FeatureDiversionEditToolStrip.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.FeatureDiversionEditToolStrip.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FeatureDiversionEditToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
         Me.FeatureDiversionEditToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FeatureDiversionEditButtonApply, Me.FeatureDiversionEditButtonClose})
         Me.FeatureDiversionEditToolStrip.Name = "FeatureDiversionEditToolStrip"

@@ -620,9 +620,9 @@ Partial Public Class MainForm
 							Phonebook_resolve_timer_Tick(Nothing, Nothing)
 							If SettingsBS.DialAfterEnter AndAlso clsGeneral.CountDelimiter(PhoneRichtTextTo.Text, ";") = 1 Then DialNow = True
 						End If
-						If DialNow Then PhoneControlToolStrip_Up.PerformClick()
+						If DialNow Then PerformItemClick(PhoneControlToolStrip_Up)
 					Else
-						PhoneControlToolStrip_Up.PerformClick()
+						PerformItemClick(PhoneControlToolStrip_Up)
 					End If
 				End If
 			End If

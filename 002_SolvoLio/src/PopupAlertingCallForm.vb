@@ -102,12 +102,12 @@ Public Class PopupAlertingCallForm
             With MainWindow
                 Select Case e.KeyCode
                     Case Keys.F2
-                        .PhoneControlToolStrip_Up.PerformClick()
+                        PerformItemClick(.PhoneControlToolStrip_Up)
                         ' F2 runs the main window's Up action, then its SMS or UM send button if
                         ' that button is visible. KeyPreview lets the form see the key before its
                         ' child controls.
-                        If .PhoneControlToolStrip_SendSMS.Visible Then .PhoneControlToolStrip_SendSMS.PerformClick()
-                        If .PhoneControlToolStrip_SendUM.Visible Then .PhoneControlToolStrip_SendUM.PerformClick()
+                        If .PhoneControlToolStrip_SendSMS.Visible Then PerformItemClick(.PhoneControlToolStrip_SendSMS)
+                        If .PhoneControlToolStrip_SendUM.Visible Then PerformItemClick(.PhoneControlToolStrip_SendUM)
                 End Select
             End With
         Catch

@@ -1110,6 +1110,8 @@ Module modApplication
                 .PhoneControlToolStrip_SendIM.Visible = t = AllCommunications.enumCommTyp.InstantMessage
                 .PhoneControlToolStrip_DeleteIM.Visible = t = AllCommunications.enumCommTyp.InstantMessage
                 .PhoneControlToolStrip_Up.Visible = t <> AllCommunications.enumCommTyp.SMS And t <> AllCommunications.enumCommTyp.UMMessage And t <> AllCommunications.enumCommTyp.InstantMessage
+                ' Mono doesn't lay the strip out again when an item's Visible changes.
+                .CommToolStrip1.PerformLayout()
             End With
         Catch
         End Try

@@ -574,6 +574,7 @@ Module modResourceLoad
                 f.Toolbar_Strip1MSUDial.Text = f.Comm_Strip1MSUDial.Text
                 f.Toolbar_Strip1MSUAnswer.Text = f.Comm_Strip1MSUAnswer.Text
                 f.Toolbar_Strip1MSUTransfer.Text = f.Comm_Strip1MSUTransfer.Text
+                f.Toolbar_Strip1Mailbox.Text = f.Comm_Strip1Mailbox.Text
 
                 'Function Buttons
                 f.PhoneControlToolStrip_Campon.Text = f.Comm_Strip1Campon.Text
@@ -1043,7 +1044,7 @@ Module modResourceLoad
                 Try
                     f.Phone_grpClose.Text = arrRes(SettingsBS.resvar, 1197) 'close key
                     f.Phone_cboClose.Items.Clear()
-                    f.Phone_cboClose.Items.Add(arrRes(SettingsBS.resvar, 32).Replace("&", "")) 'never
+                    f.Phone_cboClose.Items.Add(arrRes(SettingsBS.resvar, 34).Replace("&", "")) 'never
                     f.Phone_cboClose.Items.Add(arrRes(SettingsBS.resvar, 257).Replace("&", "")) 'if no call active
                     f.Phone_cboClose.Items.Add(arrRes(SettingsBS.resvar, 1198).Replace("&", "")) 'only if no second call active
                 Catch ex As Exception

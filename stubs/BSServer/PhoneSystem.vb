@@ -22,7 +22,7 @@ Public Class PhoneSystem
     ' Event classes and types (CSTA numbering).
     Private Const ACS_CONFIRMATION As Integer = 2, CSTA_CONFIRMATION As Integer = 5, CSTA_UNSOLICITED As Integer = 4
     Private Const ACS_OPEN_STREAM_CONF As Integer = 2, CSTA_ANSWER_CALL_CONF As Integer = 4
-    Private Const ACS_UNSOLICITED As Integer = 1, ACS_UNIVERSAL_FAILURE As Integer = 7, TSERVER_BAD_SERVERID As Integer = 23
+    Private Const ACS_UNSOLICITED As Integer = 1, ACS_UNIVERSAL_FAILURE As Integer = 7, TSERVER_BAD_SERVERID As Integer = 23, TSERVER_NO_DEVICE_RECORD As Integer = 27
     Private Const CSTA_CLEAR_CONNECTION_CONF As Integer = 10, CSTA_MAKE_CALL_CONF As Integer = 24
     Private Const CSTA_UNIVERSAL_FAILURE_CONF As Integer = 53, CSTA_CONNECTION_CLEARED As Integer = 56
     Private Const CSTA_DELIVERED As Integer = 57, CSTA_ESTABLISHED As Integer = 59, CSTA_ORIGINATED As Integer = 63
@@ -136,9 +136,14 @@ Public Class PhoneSystem
                     s.Send(ACS_CONFIRMATION, ACS_OPEN_STREAM_CONF, invoke)
                 End If
             Case "MonitorDevice"
-                Dim m As New Monitor With {.Session = s, .Device = f(2), .XRef = NextId()}
-                monitors.Add(m)
-                s.Send(CSTA_CONFIRMATION, CSTA_MONITOR_CONF, invoke, Int(m.XRef))
+                ' A TSAPI server monitors no device that has no record on it: an empty number is refused.
+                If f(2).Trim() = "" Then
+                    s.Send(ACS_UNSOLICITED, ACS_UNIVERSAL_FAILURE, TSERVER_NO_DEVICE_RECORD)
+                Else
+                    Dim m As New Monitor With {.Session = s, .Device = f(2), .XRef = NextId()}
+                    monitors.Add(m)
+                    s.Send(CSTA_CONFIRMATION, CSTA_MONITOR_CONF, invoke, Int(m.XRef))
+                End If
             Case "SnapshotDevice"
                 Dim items As New List(Of String)
                 Dim own As List(Of PhoneCall) = calls.FindAll(Function(c) c.State.ContainsKey(f(2)))
