@@ -349,7 +349,7 @@ Public Module modGUI
                         InClose = True
                         FadeForm.Close()
                     Case enumHiddenMode.Dispose : FadeForm.Dispose()
-                    Case Else
+                    Case enumHiddenMode.DoNothing
                         ' Mono on X11 can draw a form at Opacity 0, and it still takes clicks there.
                         If Type.GetType("Mono.Runtime") IsNot Nothing Then FadeForm.Hide()
                 End Select
