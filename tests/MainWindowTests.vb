@@ -83,7 +83,8 @@ Public Class MainWindowTests
                   Start_LoadAllPhonebooks()
                   With MainWindow
                       .ToolStripSplitButtonDiversion.PerformClick()
-                      .Diversion_UserData.ToolStripButtonOpenPhonebook.PerformClick()
+                      .Forward_EnableDisable(True) ' as once connected
+                      PerformItemClick(.Diversion_UserData.ToolStripButtonOpenPhonebook) ' clicked only while shown (issue 30)
                       Assert.False(.FeatureDiversionPanel.Visible)
                       Books.GetResultBook.Bottom_Close.PerformClick()
                       Assert.True(.FeatureDiversionPanel.Visible)

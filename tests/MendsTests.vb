@@ -325,7 +325,7 @@ Public Class MendsTests
 
     ' Texts on screen read once and as their use wants (issue 27): no ":", "..." or "IP " twice where the code adds its own,
     ' the close-key box's first choice "never", the no-answer boxes without "on busy", View > Functions' mailbox item named
-    ' as its button, a text for the call card's link when you are the caller.
+    ' as its button, a text for the call card's link when you are the caller; no German word, doubled word or "...:" (issue 31).
     <Fact>
     Public Sub ScreenTexts_ReadOnceAndAsTheirUseWants()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, appPath, oTCPConnection}
@@ -341,7 +341,8 @@ Public Class MendsTests
                     If TypeOf value Is Control OrElse TypeOf value Is ToolStripItem Then texts.Add(field.Name & "=" & CStr(value.Text))
                 Next
             Next
-            Assert.DoesNotMatch("::|\.{6}|IP IP", String.Join(vbLf, texts))
+            texts.Add(arrRes(0, 984) & vbLf & arrRes(0, 1101))
+            Assert.DoesNotMatch("::|\.{6}|\.\.\.:|IP IP|\b(\w{4,}) +\(?\1|(?i)\b(enddatum|wochentag|montag|dienstag|mittwoch|donnerstag|freitag|samstag|sonntag|benutzt|ausrichtung|anrufer|umleitung|angerufene|kundennummer|links|rechts|typ)\b", String.Join(vbLf, texts))
             Assert.Equal(arrRes(0, 34), PropertiesWindow.Phone_cboClose.Items(0))
             Assert.DoesNotContain(arrRes(0, 202), MainWindow.Diversion_chkNoAnswerIntern.Text)
             Assert.Equal(MainWindow.Comm_Strip1Mailbox.Text, MainWindow.Toolbar_Strip1Mailbox.Text)

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
 Imports SolvoLio
 Imports Xunit
 
@@ -141,11 +143,24 @@ Public Class StartAndSettingsTests
             PropertiesWindow.Numberingplan_txtArea.Text = "30"
             PropertiesWindow.SelectNodeWithTag("PHONE")
             PropertiesWindow.Phone_txtEmail.Text = "x@example.invalid"
+            ' Buddies > allow: the superuser password, answered in the dialog, unlocks the options' ticks (issue 30).
+            SettingsBS.blfmasterpasswordvar = "test"
+            Dim answer As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As PasswordForm In Application.OpenForms.OfType(Of PasswordForm)().ToList()
+                                            answer.Stop() : f.txtPassword.Text = "test" : f.cmdOK.PerformClick()
+                                        Next
+                                    End Sub
+            PropertiesWindow.SelectNodeWithTag("BUDDY")
+            PropertiesWindow.Buddy_cmdAllow.PerformClick()
+            Assert.False(PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).ReadOnly)
+            PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).Value = True
             PropertiesWindow.OK_Button.PerformClick()
 
             Dim ini As String = File.ReadAllText(data & "SolvoLio.ini", Text.Encoding.Unicode)
             Assert.Contains(vbCrLf & "strAreaCode=30" & vbCrLf, ini)
             Assert.Contains(vbCrLf & "strMissedEmailAddress=x@example.invalid" & vbCrLf, ini)
+            Assert.Contains(vbCrLf & "showpickupnamevar=yes" & vbCrLf, ini)
 
             SettingsBS = New clsStructINISettings
             read_ini_BS("SolvoLio.ini", True, False)

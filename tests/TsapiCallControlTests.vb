@@ -159,7 +159,8 @@ Partial Public Class TsapiCallTests
         End Using
     End Sub
 
-    ' Buddy presence from the buddy's TSAPI monitor: 202 ringing, connected and idle as its call changes.
+    ' Buddy presence from the buddy's TSAPI monitor: 202 ringing, connected and idle as its call changes; the buddy's
+    ' Communications window shows the call's other party (issue 30).
     <Fact>
     Public Sub BuddyFollowsItsDevicesCalls()
         Connect("201")
@@ -171,6 +172,15 @@ Partial Public Class TsapiCallTests
                 Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
                 other.Send("AnswerCall|" & other.WaitFor(57)(0) & ":202")
                 Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Connected))
+                ' Its Communications window (with showpickupnamevar): the caller's card, wide enough for its "Caller" link.
+                SettingsBS.showpickupnamevar = True
+                load_BuddyWindow() ' the buddy menu's texts, as at the start
+                PerformBuddyMenu(buddy, MainWindow.Buddylist_Communications)
+                Using window As BuddyCommunicationForm = Buddies.GetBuddyByID("b1").BuddyCommunication
+                    Dim card As UserDataDisplay = window.LayoutComms.Controls.OfType(Of UserDataDisplay)().Single()
+                    Assert.True(card.Width > card.ToolStripDetail.Width, "card " & card.Width)
+                    Assert.Equal(arrRes(SettingsBS.resvar, 1026), card.ToolStripButtonDetail.Text)
+                End Using
                 other.Send("ClearConnection|" & other.WaitFor(59)(0) & ":202")
                 Assert.True(PumpUntil(Function() buddy.colCommunications.Count = 0))
             End Using

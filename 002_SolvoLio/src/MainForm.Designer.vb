@@ -885,6 +885,7 @@ Partial Class MainForm
         Me.FeatureDiversionPanel2.Name = "FeatureDiversionPanel2"
         Me.FeatureDiversionPanel2.Size = New System.Drawing.Size(300, 170)
         Me.Diversion_UserData.DetailButtonVisible = True
+        Me.Diversion_UserData.OpenPhonebookButtonVisible = True
         Me.Diversion_UserData.Name = "Diversion_UserData"
         Me.Diversion_grpDiversion.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbl_DiversionDirect, Me.Diversion_chkDirect, Me.lbl_DiversionOnBusy, Me.Diversion_chkBusyIntern, Me.Diversion_chkBusyExtern, Me.lbl_DiversionNoAnwser, Me.Diversion_chkNoAnswerIntern, Me.Diversion_chkNoAnswerExtern})
         Me.Diversion_grpDiversion.Location = New System.Drawing.Point(10, 5)

@@ -45,6 +45,7 @@ Partial Public Class PropertiesForm
                 Buddy_grpGeneral.Enabled = True
                 For Each row As DataGridViewRow In Buddy_GridGeneral.Rows
                     row.DefaultCellStyle.BackColor = GUIColorChecked
+                    row.Cells(0).ReadOnly = False
                 Next
             Else
                 MsgBox(arrRes(SettingsBS.resvar, 689), , )

@@ -72,7 +72,7 @@ Imports System.Threading
 #End Region
 
     Public AttributeComplete As Boolean
-    Public VerySmallLenght As Integer
+    Public VerySmallLenght As Integer = 385
 
     Public boolVisibleOnlyNumberField As Boolean
 End Class
