@@ -72,6 +72,7 @@ Imports System.Threading
 #End Region
 
     Public AttributeComplete As Boolean
+    ' The very small card's width (SetSmall), at first the small card's 385; the alerting pop-up widens it for long button texts.
     Public VerySmallLenght As Integer = 385
 
     Public boolVisibleOnlyNumberField As Boolean
