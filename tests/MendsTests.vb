@@ -66,18 +66,24 @@ Public Class MendsTests
     ' SIP: a caller that hangs up (CANCEL) while the call rings leaves a missed call in the journal.
     <Fact>
     Public Sub Sip_CallerHangsUpWhileRinging_IsJournaledAsMissed()
+        CallFromSipp(SippCancelScenario, Sub(ringing) Assert.NotNull(ringing), "0301234567", "4")
+    End Sub
+
+    ' sipp runs the scenario against the SIP stack; act gets the ringing call; once sipp has ended well, the journal's
+    ' first row of the number gets the status.
+    Private Shared Sub CallFromSipp(ByVal scenario As String, ByVal act As Action(Of AllCommunications.clsCommunication), ByVal number As String, ByVal status As String)
         Dim dir As String = NewTempDir()
-        File.WriteAllText(dir & "cancel.xml", SippCancelScenario)
+        File.WriteAllText(dir & "scenario.xml", scenario)
         SipCallTests.RunWithSipStack(FreeUdpPort(1),
             Sub(localPort)
                 Journal_GridCreate()
-                Using sipp As New SipCallTests.Sipp("-sf " & dir & "cancel.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
-                    Assert.NotNull(SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
+                Using sipp As New SipCallTests.Sipp("-sf " & dir & "scenario.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
+                    act(SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
                     Assert.Equal(0, sipp.WaitExit())
                     Dim row As DataGridViewRow = Nothing
                     Assert.True(PumpUntil(Function()
-                                              row = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells(7).Value) = "0301234567")
-                                              Return row IsNot Nothing AndAlso CStr(row.Cells(17).Value) = "4"
+                                              row = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CStr(r.Cells(7).Value) = number)
+                                              Return row IsNot Nothing AndAlso CStr(row.Cells(17).Value) = status
                                           End Function))
                 End Using
             End Sub)
@@ -112,18 +118,7 @@ Public Class MendsTests
     ' SIP (issue 23): an incoming call that is answered keeps its number in the journal; the caller's ACK has no Contact.
     <Fact>
     Public Sub Sip_AnsweredCall_IsJournaledWithItsNumber()
-        Dim dir As String = NewTempDir()
-        File.WriteAllText(dir & "answer.xml", SippAnswerScenario)
-        SipCallTests.RunWithSipStack(FreeUdpPort(1),
-            Sub(localPort)
-                Journal_GridCreate()
-                Using sipp As New SipCallTests.Sipp("-sf " & dir & "answer.xml -s 100 -m 1 127.0.0.1:" & localPort, FreeUdpPort(1))
-                    Phone_Command("ANSWER", SipCallTests.WaitForCall(AllCommunications.enumConnectionState.Alerting))
-                    Assert.Equal(0, sipp.WaitExit())
-                    Assert.True(PumpUntil(Function() MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(7).Value) = "1004" AndAlso CStr(r.Cells(17).Value) = "2")))
-                End Using
-            End Sub)
-        Directory.Delete(dir, True)
+        CallFromSipp(SippAnswerScenario, Sub(ringing) Phone_Command("ANSWER", ringing), "1004", "2")
     End Sub
 
     ' sipp calls from 1004, is answered, sends its ACK without a Contact and hangs up.
