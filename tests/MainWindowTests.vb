@@ -77,13 +77,22 @@ Public Class MainWindowTests
     End Sub
 
     ' A phone book opened in select mode from the Diversion page (issue 26): its Close brings the Diversion page back.
+    ' On its first opening the page shows the kinds' box whole, and with the target's fields open it scrolls to Apply
+    ' (issue 34).
     <Fact>
     Public Sub PhonebookFromTheDiversionPage_CloseShowsTheDiversionPageAgain()
         Shown(Sub()
                   Start_LoadAllPhonebooks()
                   With MainWindow
                       .ToolStripSplitButtonDiversion.PerformClick()
+                      Application.DoEvents()
+                      ' The kinds' box reaches the page's right edge, less its own 5 px margin and its cell's.
+                      Assert.InRange(.FeatureDiversionLayout.Width - .FeatureDiversionLayout.PointToClient(.Diversion_grpDiversion.PointToScreen(New Drawing.Point(.Diversion_grpDiversion.Width, 0))).X, 0, 10)
                       .Forward_EnableDisable(True) ' as once connected
+                      .Diversion_UserData.ToolStripButtonDetail.PerformClick()
+                      Application.DoEvents()
+                      .FeatureDiversionPanel.ScrollControlIntoView(.FeatureDiversionEditToolStrip)
+                      Assert.True(.FeatureDiversionPanel.ClientRectangle.Contains(.FeatureDiversionPanel.RectangleToClient(.FeatureDiversionEditToolStrip.RectangleToScreen(.FeatureDiversionEditToolStrip.ClientRectangle))))
                       PerformItemClick(.Diversion_UserData.ToolStripButtonOpenPhonebook) ' clicked only while shown (issue 30)
                       Assert.False(.FeatureDiversionPanel.Visible)
                       Books.GetResultBook.Bottom_Close.PerformClick()

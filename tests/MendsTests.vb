@@ -320,7 +320,8 @@ Public Class MendsTests
 
     ' Texts on screen read once and as their use wants (issue 27): no ":", "..." or "IP " twice where the code adds its own,
     ' the close-key box's first choice "never", the no-answer boxes without "on busy", View > Functions' mailbox item named
-    ' as its button, a text for the call card's link when you are the caller; no German word, doubled word or "...:" (issue 31).
+    ' as its button, a text for the call card's link when you are the caller; no German word, doubled word or "...:" (issue 31);
+    ' the To Phone page's tone labels "DTMF - Intern:" (issue 34).
     <Fact>
     Public Sub ScreenTexts_ReadOnceAndAsTheirUseWants()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, appPath, oTCPConnection}
@@ -342,6 +343,7 @@ Public Class MendsTests
             Assert.DoesNotContain(arrRes(0, 202), MainWindow.Diversion_chkNoAnswerIntern.Text)
             Assert.Equal(MainWindow.Comm_Strip1Mailbox.Text, MainWindow.Toolbar_Strip1Mailbox.Text)
             Assert.NotEqual("", arrRes(0, 1025))
+            Assert.StartsWith("DTMF - ", PropertiesWindow.Phone_lblInternal.Text)
         Finally
             If PropertiesWindow IsNot Nothing Then PropertiesWindow.Dispose()
             PropertiesWindow = Nothing

@@ -155,7 +155,11 @@ Public Class StartAndSettingsTests
             PropertiesWindow.Buddy_cmdAllow.PerformClick()
             Assert.False(PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).ReadOnly)
             PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).Value = True
+            ' Profile > add: the new profile's dates are today's, as the profile file holds them (issue 34).
+            PropertiesWindow.SelectNodeWithTag("PROFILE")
+            PropertiesWindow.AddNewProfileToolStripMenuItem.PerformClick()
             PropertiesWindow.OK_Button.PerformClick()
+            Assert.Contains("," & Format(Today, "yyyyMMdd") & "," & Format(Today, "yyyyMMdd") & ",", File.ReadAllText(data & "CALLPROFILE.TXT"))
 
             Dim ini As String = File.ReadAllText(data & "SolvoLio.ini", Text.Encoding.Unicode)
             Assert.Contains(vbCrLf & "strAreaCode=30" & vbCrLf, ini)
@@ -181,6 +185,7 @@ Public Class StartAndSettingsTests
             gDevice = Nothing
             gBuddy = Nothing
             oTCPConnection = Nothing
+            colProfiles.Clear()
             appPathData = savedData
             appPath = savedAppPath
             SettingsBS = savedSettings

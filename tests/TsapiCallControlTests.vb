@@ -191,17 +191,18 @@ Partial Public Class TsapiCallTests
     End Sub
 
     ' Through the BS server (its own stand-in program here, with a TCP port of its own): the buddy 202, monitored
-    ' there, follows its call from the EVSTATUPD lines; with ControlViaBSServer a dial goes out as CALLMAKECALL and
-    ' the telephone system places it; Deflect (from) in the buddy menu sends REQDEFLECT, and the call ringing at 202
-    ' rings here.
+    ' there while a call already rings at it, shows that call from the snapshot (issue 34) and follows it from the
+    ' EVSTATUPD lines; with ControlViaBSServer a dial goes out as CALLMAKECALL and the telephone system places it;
+    ' Deflect (from) in the buddy menu sends REQDEFLECT, and the call ringing at 202 rings here.
     <Fact>
     Public Sub ViaBSServer_PresenceDialAndDeflect()
         WithBSServer(True, Sub(tsPort As Integer)
-                               Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
                                Using other As New Party(tsPort, "202"), caller As New Party(tsPort, "203")
+                                   caller.Send("MakeCall|203|202")
+                                   other.WaitFor(57)
+                                   Dim buddy As AllBuddies.strucBuddy = AddBuddy("202")
                                    ' Presence and the own calls from EVSTATUPD alone: the program forgets its TSAPI monitors.
                                    goTSAPI.colMonXTable.Clear()
-                                   caller.Send("MakeCall|203|202")
                                    Assert.True(PumpUntil(Function() BuddyState(buddy) = State.Alerting))
                                    PerformBuddyMenu(buddy, MainWindow.Buddylist_DeflectFrom)
                                    Assert.Equal("201", other.WaitFor(58)(2))

@@ -864,17 +864,19 @@ Partial Class MainForm
         '
         'FeatureDiversionPanel (also shown in DiversionForm): header, FeatureDiversionLayout with
         'the diversion kinds (FeatureDiversionPanel2), the target (Diversion_UserData) and Apply/Close,
-        'so the window sized from the layout (FeatureDiversionLayout_Resize) holds all three
+        'so the window sized from the layout (FeatureDiversionLayout_Resize) holds all three; the page scrolls to them
         '
         Me.FeatureDiversionPanel.Controls.Add(Me.FeatureDiversionLayout)
         Me.FeatureDiversionPanel.Controls.Add(Me.HeaderDiversion)
         Me.FeatureDiversionPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FeatureDiversionPanel.AutoScroll = True
         Me.FeatureDiversionPanel.Name = "FeatureDiversionPanel"
         Me.FeatureDiversionPanel.Visible = False
         Me.HeaderDiversion.Name = "HeaderDiversion"
         Me.FeatureDiversionLayout.AutoSize = True
         Me.FeatureDiversionLayout.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FeatureDiversionLayout.ColumnCount = 1
+        Me.FeatureDiversionLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100))
         Me.FeatureDiversionLayout.Controls.Add(Me.FeatureDiversionPanel2, 0, 0)
         Me.FeatureDiversionLayout.Controls.Add(Me.Diversion_UserData, 0, 1)
         Me.FeatureDiversionLayout.Controls.Add(Me.FeatureDiversionEditToolStrip, 0, 2)
@@ -882,6 +884,7 @@ Partial Class MainForm
         Me.FeatureDiversionLayout.Name = "FeatureDiversionLayout"
         Me.FeatureDiversionLayout.Size = New System.Drawing.Size(310, 240)
         Me.FeatureDiversionPanel2.Controls.Add(Me.Diversion_grpDiversion)
+        Me.FeatureDiversionPanel2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FeatureDiversionPanel2.Name = "FeatureDiversionPanel2"
         Me.FeatureDiversionPanel2.Size = New System.Drawing.Size(300, 170)
         Me.Diversion_UserData.DetailButtonVisible = True
@@ -889,6 +892,7 @@ Partial Class MainForm
         Me.Diversion_UserData.Name = "Diversion_UserData"
         Me.Diversion_grpDiversion.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbl_DiversionDirect, Me.Diversion_chkDirect, Me.lbl_DiversionOnBusy, Me.Diversion_chkBusyIntern, Me.Diversion_chkBusyExtern, Me.lbl_DiversionNoAnwser, Me.Diversion_chkNoAnswerIntern, Me.Diversion_chkNoAnswerExtern})
         Me.Diversion_grpDiversion.Location = New System.Drawing.Point(10, 5)
+        Me.Diversion_grpDiversion.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.Diversion_grpDiversion.Name = "Diversion_grpDiversion"
         Me.Diversion_grpDiversion.Size = New System.Drawing.Size(285, 160)
         Me.lbl_DiversionDirect.Location = New System.Drawing.Point(10, 22)

@@ -293,8 +293,7 @@ Partial Public Class PropertiesForm
 
     ''' <summary>
     ''' Defaults for a new profile: active, all weekdays, DataType "3", LoggedOff "0". Times and
-    ''' dates hold CStr(Now) and CStr(Today) in the current culture's format, not the HHmm or
-    ''' yyyyMMdd text that Profile_SaveOpenProfileData writes.
+    ''' dates hold now and today as the HHmm and yyyyMMdd text that Profile_SaveOpenProfileData writes.
     ''' </summary>
     Private Sub Profile_AddNew(ByVal ProfileName As String)
         Dim lvi As ListViewItem
@@ -312,10 +311,10 @@ Partial Public Class PropertiesForm
         tmpStruc.WeekDay = "0123456"
         tmpStruc.InternExtern = "2"
         tmpStruc.TimeAlways = "0"
-        tmpStruc.StartTime = CStr(Now)
-        tmpStruc.EndTime = CStr(Now)
-        tmpStruc.StartDate = CStr(Today)
-        tmpStruc.EndDate = CStr(Today)
+        tmpStruc.StartTime = Format(Now, "HHmm")
+        tmpStruc.EndTime = Format(Now, "HHmm")
+        tmpStruc.StartDate = Format(Today, "yyyyMMdd")
+        tmpStruc.EndDate = Format(Today, "yyyyMMdd")
         lvi.Text = tmpStruc.Name
         lvi.Tag = tmpStruc
         lvi.Checked = True

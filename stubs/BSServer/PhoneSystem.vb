@@ -407,6 +407,17 @@ Public Class PhoneSystem
         Later(0, Sub() Handle(New Session, ("0|" & request).Split("|"c)))
     End Sub
 
+    ' The BS server's snapshot of a device (REQSNAPSHOT), on the system's own thread: report(partner, state, call id)
+    ' for each of its current calls, then done.
+    Public Shared Sub Snapshot(ByVal device As String, ByVal report As Action(Of String, Integer, Integer), ByVal done As Action)
+        Later(0, Sub()
+                     For Each c As PhoneCall In calls.FindAll(Function(x) x.State.ContainsKey(device))
+                         report(Partner(c, device), c.State(device), c.Id)
+                     Next
+                     done()
+                 End Sub)
+    End Sub
+
     Private Shared Function Partner(ByVal c As PhoneCall, ByVal device As String) As String
         For Each d As String In c.State.Keys
             If d <> device Then Return d
