@@ -88,6 +88,16 @@ Public Class ServerJobsTests
             later.Send("REQFORWARDQUERY,key,100,PBX1,7")
             Assert.Equal("CNF_REQFORWARDQUERY,100$$PBX1,PBX1,7,x,1000000,201", later.WaitFor("CNF_REQFORWARDQUERY"))
         End Using
+        ' Direct again with no target, after that Apply: every kind is sent as off and the diversion is gone (issue 37).
+        With MainWindow
+            .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "", .Server = "PBX1"}, True)
+            .Diversion_chkDirect.Checked = True
+            PerformItemClick(.FeatureDiversionEditButtonApply)
+            Assert.True(PumpUntil(Function() Sent("REQFORWARDQUERY").Count = 4, 20)) ' the third is the later session's
+            Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,0,0,$", Sent("REQFORWARD")(9))
+            Assert.True(PumpUntil(Function() Not gBuddy.DiversionSet))
+            Assert.False(CType(.StatusForward.Tag, strucButtonTag).Checked2)
+        End With
     End Sub
 
     ' Predefined info: the status-bar button opens the info window for the own device; Save with the free

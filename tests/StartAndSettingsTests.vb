@@ -158,8 +158,22 @@ Public Class StartAndSettingsTests
             ' Profile > add: the new profile's dates are today's, as the profile file holds them (issue 34).
             PropertiesWindow.SelectNodeWithTag("PROFILE")
             PropertiesWindow.AddNewProfileToolStripMenuItem.PerformClick()
-            PropertiesWindow.OK_Button.PerformClick()
-            Assert.Contains("," & Format(Today, "yyyyMMdd") & "," & Format(Today, "yyyyMMdd") & ",", File.ReadAllText(data & "CALLPROFILE.TXT"))
+            ' Remove: the profile that moves into the removed one's row shows, and keeps, its own data (issue 37).
+            With PropertiesWindow
+                .Profile_txtProfileName.Text = "Temp A"
+                .AddNewProfileToolStripMenuItem.PerformClick()
+                .Profile_txtProfileName.Text = "Temp B"
+                .Profile_lviewProfiles.Items(0).Selected = True
+                .RemoveProfileToolStripMenuItem.PerformClick()
+                .Profile_lviewProfiles.Items(0).Selected = True
+                Assert.Equal("Temp B", .Profile_txtProfileName.Text)
+                .Profile_txtProfileName.Text = "Temp B2"
+                .OK_Button.PerformClick()
+            End With
+            Dim profiles As String = File.ReadAllText(data & "CALLPROFILE.TXT")
+            Assert.Contains("," & Format(Today, "yyyyMMdd") & "," & Format(Today, "yyyyMMdd") & ",", profiles)
+            Assert.Contains("Temp B2", profiles)
+            Assert.DoesNotContain("Temp A", profiles)
 
             Dim ini As String = File.ReadAllText(data & "SolvoLio.ini", Text.Encoding.Unicode)
             Assert.Contains(vbCrLf & "strAreaCode=30" & vbCrLf, ini)

@@ -95,6 +95,7 @@ Partial Public Class MainForm
                         gForwardTargetPhoneData.Attribute = AllPhoneBooks.enumAttribute.Intern
                     End If
 
+                    forwardinginfo = 0
                     If Len(forwardtarget) > 0 Then
                         If Diversion_chkDirect.Checked Then
                             forwardinginfo = forwardinginfo + 8 + 64

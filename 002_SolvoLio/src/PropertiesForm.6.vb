@@ -378,6 +378,7 @@ Partial Public Class PropertiesForm
                 tmpStruc = CType(lvi.Tag, clsStrucProfile)
                 If tmpStruc.GUID = ProfileToDelete.GUID Then
                     Profile_lviewProfiles.Items.Remove(lvi)
+                    ProfileLastSelectedIndex = -1
                     Exit For
                 End If
             Next
