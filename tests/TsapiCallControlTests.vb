@@ -220,12 +220,21 @@ Partial Public Class TsapiCallTests
     ' Call diversion typed into the Diversion editor's number field (its steps go through the BS server to the
     ' telephone system) shows on the status bar's Forward button as checked, and the telephone system sends the
     ' calls for 201 on to the target at once. The editor's window holds its Apply/Close strip, and Close hides it.
+    ' Opened before or after the Diversion page (issue 40), the window holds the kinds' box whole and Apply/Close on the strip.
     <Fact>
     Public Sub DiversionFromTheEditor_ShownOnForward_CallsGoToTheTarget()
         WithBSServer(False, Sub(tsPort As Integer)
                                 With MainWindow
+                                    Dim whole As Action = Sub()
+                                                              Application.DoEvents()
+                                                              Dim kind As Drawing.Rectangle = DiversionWindow.RectangleToClient(.Diversion_chkDirect.RectangleToScreen(.Diversion_chkDirect.ClientRectangle))
+                                                              Assert.True(kind.Right <= DiversionWindow.ClientSize.Width AndAlso .Diversion_chkDirect.Right <= .Diversion_grpDiversion.ClientSize.Width,
+                                                                          "kinds to " & kind.Right & " in " & DiversionWindow.ClientSize.Width & ", their box " & .Diversion_grpDiversion.Width)
+                                                              Assert.False(.FeatureDiversionEditButtonApply.IsOnOverflow OrElse .FeatureDiversionEditButtonClose.IsOnOverflow)
+                                                          End Sub
                                     .StatusForward.PerformClick()
                                     Assert.True(PumpUntil(Function() gBuddy.DiversionTypeString = "0000000")) ' the editor shows the answer
+                                    whole()
                                     Assert.True(.Diversion_UserData.DetailButtonVisible) ' its button opens the number field
                                     .Diversion_UserData.ToolStripButtonDetail.PerformClick()
                                     Application.DoEvents()
@@ -239,6 +248,9 @@ Partial Public Class TsapiCallTests
                                     Assert.True(PumpUntil(Function() .StatusForward.Checked, 20))
                                     PerformItemClick(.FeatureDiversionEditButtonClose)
                                     Assert.True(PumpUntil(Function() Not DiversionWindow.Visible))
+                                    .ToolStripSplitButtonDiversion.PerformClick()
+                                    .StatusForward.PerformClick()
+                                    whole()
                                 End With
                                 Using caller As New Party(tsPort, "203")
                                     caller.Send("MakeCall|203|201")

@@ -8,6 +8,9 @@ Friend Class DiversionForm
 
         ' Add any initialization after the InitializeComponent() call.
         Width = MainWindow.Diversion_UserData.Width
+        ' It never gets narrower than the diversion kinds' box as designed (FeatureDiversionPanel2, 300 wide)
+        ' with the layout's margins and the 10 that FeatureDiversionLayout_Resize adds, so Apply/Close stay on the strip.
+        MinimumSize = New Size(316, 0)
         ' Height is fixed here and overrides the designer size; only the width follows the stored
         ' diversion data.
         Height = 390

@@ -463,7 +463,8 @@ NextFaxKind:
         ' This handler can fire before the diversion window exists.
         If DiversionWindow Is Nothing Then Exit Sub
         DiversionWindow.Height = FeatureDiversionLayout.Height + HeaderDiversion.Height + 34
-        DiversionWindow.Width = FeatureDiversionLayout.Width + 10
+        ' Mono does not hold a width set here to the window's MinimumSize, so the width takes it itself.
+        DiversionWindow.Width = Math.Max(FeatureDiversionLayout.Width + 10, DiversionWindow.MinimumSize.Width)
     End Sub
 
     Private Sub InfoBS_llblCallMeOn_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles InfoBS_llblCallMeOn.LinkClicked
