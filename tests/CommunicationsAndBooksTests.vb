@@ -126,6 +126,11 @@ Public Class CommunicationsAndBooksTests
         Next
         found.Sort()
         Assert.Equal({"Anna Miller/0891234567", "Anna Stone/201"}, found.ToArray)
+        ' SMS in the book's menu on a found entry makes the new communication an SMS.
+        SetPBXspecificParameters("")
+        result.DataGrid.Rows(0).Selected = True
+        PerformItemClick(MainWindow.Phonebook_SMS)
+        Assert.Equal(PhoneNewComboSelections(2), MainWindow.PhoneNewCombo.Text)
 
         write_ini(False)
         Books = New AllPhoneBooks

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Net
+Imports System.Net.NetworkInformation
 Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
@@ -131,6 +132,11 @@ Public Class JobsTests
             page = HttpGet("http://127.0.0.1:" & port & "/?Command=Journal")
             Assert.Contains("<td>Carl Berg</td>", page)
             Assert.Contains("0897654321", page)
+            ' It serves this machine alone: its other addresses are refused.
+            For Each other As IPAddress In NetworkInterface.GetAllNetworkInterfaces().SelectMany(Function(n) n.GetIPProperties().UnicastAddresses).
+                    Select(Function(u) u.Address).Where(Function(a) a.AddressFamily = AddressFamily.InterNetwork AndAlso Not IPAddress.IsLoopback(a))
+                Assert.Throws(Of SocketException)(Sub() Call New TcpClient(other.ToString, port).Close())
+            Next
         Finally
             SettingsBS.WebServer = False
             Start_WebServer()

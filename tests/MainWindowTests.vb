@@ -101,6 +101,65 @@ Public Class MainWindowTests
               End Sub)
     End Sub
 
+    ' The buddy list's menu on a group, opened with a right click in the list: Rename group edits the group's name,
+    ' and Remove (the superuser's password given) offers the phone-book box free to tick and removes the group.
+    ' A list without any group shows the help hint.
+    <Fact>
+    Public Sub BuddyList_GroupMenu_RenamesAndRemovesTheGroup()
+        Shown(Sub()
+                  BuddyWindow.Opacity = 0
+                  BuddyWindow.Visible = True
+                  Dim tree As TreeView = MainWindow.BuddyTreeView
+                  tree.Nodes.Clear()
+                  Dim team As TreeNode = tree.Nodes.Add("Team")
+                  team.Tag = New AllBuddies.strucBuddy With {.BuddyName = "Team"}
+                  team.Nodes.Add("Anna Berg").Tag = New AllBuddies.strucBuddy With {.BuddyName = "Anna Berg"}
+                  tree.Nodes.Add("Other").Tag = New AllBuddies.strucBuddy With {.BuddyName = "Other"}
+                  MainWindow.Initiate_BuddyListDataFromPhonebook() ' as the start places the list
+                  Application.DoEvents()
+                  Dim rightClick As Action = Sub() GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree,
+                      {New MouseEventArgs(MouseButtons.Right, 1, team.Bounds.X + 5, team.Bounds.Y + 5, 0)})
+                  rightClick()
+                  PerformItemClick(MainWindow.Buddylist_RenameGroup)
+                  Assert.True(team.IsEditing, "rename")
+                  team.EndEdit(True)
+
+                  Dim boxFree As Boolean, status As PasswordForm.enumPWTyp = PasswordStatus
+                  PasswordStatus = PasswordForm.enumPWTyp.SUPERUSER ' its password given earlier
+                  Dim answer As New Timer With {.Interval = 200, .Enabled = True}
+                  AddHandler answer.Tick, Sub()
+                                              For Each f As BuddyRemoveForm In Application.OpenForms.OfType(Of BuddyRemoveForm)().ToList()
+                                                  answer.Stop() : boxFree = f.chkPhonebook.Visible AndAlso f.chkPhonebook.Enabled
+                                                  f.chkPhonebook.Checked = True : f.cmdOK.PerformClick()
+                                              Next
+                                          End Sub
+                  rightClick()
+                  Try
+                      PerformItemClick(MainWindow.Buddylist_DeleteEntry)
+                  Finally
+                      answer.Stop() : PasswordStatus = status
+                  End Try
+                  Assert.True(boxFree, "phone-book box")
+                  Assert.False(tree.Nodes.Contains(team))
+
+                  tree.Nodes.Clear()
+                  BuddyWindow.HelpCheck()
+                  Assert.True(BuddyWindow.lblBuddyHelp.Visible, "hint")
+              End Sub)
+    End Sub
+
+    ' A click on the window's resize grip that doesn't drag leaves the window's size as it is.
+    <Fact>
+    Public Sub ResizeGrip_ClickWithoutDrag_KeepsTheSize()
+        Shown(Sub()
+                  Dim size As Drawing.Size = MainWindow.Size
+                  For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                      GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainWindow.lblGrip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
+                  Next
+                  Assert.Equal(size, MainWindow.Size)
+              End Sub)
+    End Sub
+
     ' Runs body with the main window shown (its layout skips hidden controls); the rest of the start-up, which its
     ' Load starts, is not run.
     Private Sub Shown(ByVal body As Action)

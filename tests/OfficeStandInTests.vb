@@ -94,6 +94,7 @@ Public Class OfficeStandInTests
     ' An Outlook contacts book (folder Contacts) and an address-list book fill their tabs from the
     ' stand-ins; a contact and an address entry without a number give no row. Each book is saved to
     ' its cache, which the next start shows before it synchronises again and shows the new numbers.
+    ' A contacts book whose folder Outlook doesn't have stays empty.
     <Fact>
     Public Sub OutlookContactsAndAddressListBooksFillAndSyncAgain()
         File.WriteAllText(officeDir & "Outlook.txt", "[Contact]" & vbLf & "EntryID=C1" & vbLf & "FileAs=Anna Miller" & vbLf &
@@ -101,11 +102,13 @@ Public Class OfficeStandInTests
         File.WriteAllText(officeDir & "MAPI.txt", "[AddressEntry]" & vbLf & "EntryID=E1" & vbLf & "DisplayName=Dora Lang" & vbLf &
             "HomeTelephoneNumber=+49 89 5550001" & vbLf & "[AddressEntry]" & vbLf & "EntryID=E2" & vbLf & "DisplayName=Emil Roth" & vbLf)
         Dim ini() As String = {"Phonebook=OL", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Contacts",
-            "Phonebook=GAL", "_Active=yes", "_SourceType=3", "_SynchAtStartup=yes", "_OutlookFolderName=Global Address List"}
+            "Phonebook=GAL", "_Active=yes", "_SourceType=3", "_SynchAtStartup=yes", "_OutlookFolderName=Global Address List",
+            "Phonebook=Gone", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Gone"}
         StartWithBooks(ini)
         Synchronise()
         Assert.Equal({"Anna Miller/+49 89 1234567"}, Rows(Books.colPhonebooks(2)))
         Assert.Equal({"Dora Lang/+49 89 5550001"}, Rows(Books.colPhonebooks(3)))
+        Assert.Empty(Rows(Books.colPhonebooks(4)))
 
         File.AppendAllText(officeDir & "Outlook.txt", "MobileTelephoneNumber=0171 7654321" & vbLf)
         File.AppendAllText(officeDir & "MAPI.txt", "MobileTelephoneNumber=0172 1112223" & vbLf)

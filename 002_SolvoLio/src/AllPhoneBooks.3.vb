@@ -92,6 +92,8 @@ Partial Public Class AllPhoneBooks
                                 If Not StartUp Or (StartUp And Phonebook.SynchAtStartup And Phonebook.Active) Then
                                     OutlookConnect(True, enumOLIntegration.ALL)
 
+                                    ' An earlier book's folder must not stay set when this book's ID can't be resolved.
+                                    gobjOutlookFolder = Nothing
                                     Try
                                         gobjOutlookFolder = gobjNameSpace.GetFolderFromID(Phonebook.OutlookFolderID)
 

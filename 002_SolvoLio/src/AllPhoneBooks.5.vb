@@ -214,7 +214,7 @@ Partial Public Class AllPhoneBooks
                         prefix = "<a href=""callto://SHORT"">PHONE" & "<a/>"
                         ' in prefix callto means clicked phone number will be dialed in callto()
                         strTMP = strReturn.Substring(ValueB, value)
-                        strTMP = prepare_number_WebBook(strTMP, getCountryCodeFromDomain(Doc.Url.ToString))
+                        strTMP = prepare_number_WebBook(strTMP, getCountryCodeFromDomain(If(Doc Is Nothing, "", Doc.Url.ToString)))
                         prefix = prefix.Replace("SHORT", HTMLgetPhoneClean(strTMP))       ' get search phr
                         prefix = prefix.Replace("PHONE", strTMP)
                         ' test if replace is wanted

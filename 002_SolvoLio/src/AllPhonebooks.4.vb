@@ -218,7 +218,6 @@ Partial Public Class AllPhoneBooks
                             If analysis = enumAnalysis.Number Or analysis = enumAnalysis.NumberWithAnalysis Then
                                 strUrl = objPhonebook.URLSearch
                                 strUrl = strUrl.Replace("CALLER", PhoneData.Number)
-                                strUrl = strUrl.Replace("NAME", "")
                                 If Comm IsNot Nothing Then
                                     strUrl = strUrl.Replace("AREACODE", Comm.CallData.CTI_CallerAreaCode)
                                     strUrl = strUrl.Replace("AREASTRAIGHT", Comm.CallData.CTI_CallerAreaCodeStraight)
@@ -226,11 +225,12 @@ Partial Public Class AllPhoneBooks
                                     strUrl = strUrl.Replace("LOCALNUMBER", Comm.CallData.CTI_CallerLocalNumber)
                                     strUrl = strUrl.Replace("CUSTOMERID", Comm.CallData.CTI_CustomerID)
                                 End If
+                                ' After AREANAME, which holds NAME.
+                                strUrl = strUrl.Replace("NAME", "")
                             End If
                             If analysis = enumAnalysis.NameNumber Then
                                 strUrl = objPhonebook.URLSearch
                                 strUrl = strUrl.Replace("CALLER", PhoneData.Number)
-                                strUrl = strUrl.Replace("NAME", PhoneData.Name)
                                 If Comm IsNot Nothing Then
                                     strUrl = strUrl.Replace("AREACODE", Comm.CallData.CTI_CallerAreaCode)
                                     strUrl = strUrl.Replace("AREASTRAIGHT", Comm.CallData.CTI_CallerAreaCodeStraight)
@@ -238,6 +238,8 @@ Partial Public Class AllPhoneBooks
                                     strUrl = strUrl.Replace("LOCALNUMBER", Comm.CallData.CTI_CallerLocalNumber)
                                     strUrl = strUrl.Replace("CUSTOMERID", Comm.CallData.CTI_CustomerID)
                                 End If
+                                ' After AREANAME, which holds NAME.
+                                strUrl = strUrl.Replace("NAME", PhoneData.Name)
                             End If
 
                             ' An empty URL leaves the whole loop, so Web phonebooks later in the

@@ -147,6 +147,7 @@ Public Class BuddyCommunicationForm
     End Sub
 
     Private Sub BuddyCommunicationForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         ' Cancel Close
         e.Cancel = True
         SmoothVisibility.ChangeVisibilty(Me, clsSmoothVisibility.enumVisibility.Hidden, clsSmoothVisibility.enumHiddenMode.DoNothing)

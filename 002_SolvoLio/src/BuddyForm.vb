@@ -490,9 +490,10 @@ Public Class BuddyForm
 			lblBuddyHelp.MaximumSize = New Size(Me.Width - lblBuddyHelp.Left / 2 - 20, 0) 'Abstand ermitteln
 			lblBuddyHelp.Invalidate()
 			lblBuddyHelp.Top = MainWindow.BuddyTreeView.Height - lblBuddyHelp.Height - 7
-			' And binds tighter than Or. The hint shows when the tree has at most one node, or
-			' when ShowForced is set and the last node ends above the label.
-			If MainWindow.BuddyTreeView.GetNodeCount(True) <= 1 Or LastNode.Bounds.Bottom <= lblBuddyHelp.Top And ShowForced Then 'KontakteRunterladen Hint
+			' AndAlso binds tighter than OrElse. The hint shows when the tree has at most one node
+			' (an empty tree has no last node), or when ShowForced is set and the last node ends
+			' above the label.
+			If MainWindow.BuddyTreeView.GetNodeCount(True) <= 1 OrElse LastNode.Bounds.Bottom <= lblBuddyHelp.Top AndAlso ShowForced Then 'KontakteRunterladen Hint
 				lblBuddyHelp.Visible = True
 			Else
 				lblBuddyHelp.Visible = False

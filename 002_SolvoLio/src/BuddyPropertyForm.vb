@@ -6,6 +6,7 @@ Public Class BuddyPropertyForm
     Friend SmoothVisibility As New clsSmoothVisibility
 
     Private Sub BuddyPropertyForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         ' Closing is cancelled and the form only fades to hidden, so Escape, OK and Cancel all
         ' keep this instance alive for reuse.
         e.Cancel = True

@@ -94,6 +94,8 @@ Public Class BuddyRemoveForm
             If GroupTreeNode.Nodes.Count > 0 Then
 
                 chkPhonebook.Visible = True
+                ' No list box is offered for a group, so nothing else enables this one.
+                chkPhonebook.Enabled = True
 
                 lblBuddy.Text = lblBuddy.Text & vbCrLf & vbCrLf & arrRes(SettingsBS.resvar, 1306)
 

@@ -10,8 +10,9 @@ Public Class CalendarForm
     End Sub
 
     Private Sub CalendarForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         Try
-            ' Every close is cancelled and handed to the fade, with Dispose as the hidden mode.
+            ' Every other close is cancelled and handed to the fade, with Dispose as the hidden mode.
             e.Cancel = True
             Me.SmoothVisibility.ChangeVisibilty(Me, clsSmoothVisibility.enumVisibility.Hidden, clsSmoothVisibility.enumHiddenMode.Dispose)
         Catch

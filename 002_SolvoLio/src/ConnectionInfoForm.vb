@@ -32,6 +32,7 @@ Public Class ConnectionInfoForm
     End Sub
 
     Private Sub ConnectionInfoForm_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         Try
             ' Closing is cancelled so SmoothVisibility can hide the form and dispose it itself. A
             ' direct close would skip that step.

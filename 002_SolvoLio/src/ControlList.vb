@@ -91,7 +91,8 @@ Public Class ControlList
                 Exit Sub
             End If
             currentNode = firstNode
-            If Index = 0 Then
+            ' The head is removed here only while it still holds index 0.
+            If Index = 0 And currentNode.MyIndex = 0 Then
                 firstNode = currentNode.NextNode
                 currentNode.Data.Parent.Controls.Remove(currentNode.Data)
                 currentNode = Nothing

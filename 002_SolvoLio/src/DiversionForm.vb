@@ -18,9 +18,11 @@ Friend Class DiversionForm
     End Sub
 
     ''' <summary>
-    ''' Closing is always cancelled; the form is kept for reuse and fades to hidden instead.
+    ''' Closing is cancelled, but for Windows' shut-down or the application's exit; the form is
+    ''' kept for reuse and fades to hidden instead.
     ''' </summary>
     Private Sub DiversionForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         gForwardPhoneData = Nothing
         e.Cancel = True
 

@@ -11,6 +11,7 @@ Public Class InfoForm
     End Sub
 
     Private Sub InfoForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         gInfoPhoneData = Nothing
         ' Cancelling keeps the form alive; it fades out instead of being destroyed.
         e.Cancel = True

@@ -142,6 +142,7 @@ Partial Public Class MainForm
 
         Catch ex As Exception
         End Try
+        Return l
     End Function
 
 #End Region

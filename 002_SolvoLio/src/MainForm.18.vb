@@ -994,7 +994,8 @@ Partial Public Class MainForm
                         If gOLPhonebookWork.LDAPPageSize > 0 Then .PageSize = gOLPhonebookWork.LDAPPageSize
 
                         .SearchScope = System.DirectoryServices.SearchScope.Subtree
-                        .SearchRoot.AuthenticationType = System.DirectoryServices.AuthenticationTypes.ServerBind
+                        ' ServerBind is added to the entry's own (Secure) type, so credentials never go in clear.
+                        .SearchRoot.AuthenticationType = .SearchRoot.AuthenticationType Or System.DirectoryServices.AuthenticationTypes.ServerBind
 
                         log_add("FILE", "LDAP SizeLimit=" & .SizeLimit & "   PageSize=" & .PageSize)
 

@@ -492,14 +492,16 @@ Partial Public Class MainForm
         If sender.name <> lblGrip.Name Then Exit Sub
         Try
 
-            dragging = False
-
             rect.Location = New Point(Left, Top)
             rect.Size = New Size(frmWidth, frmHeight)
             ControlPaint.DrawReversibleFrame(rect, Color.Empty, FrameStyle.Thick)
-            ' The new size is applied only on release. While dragging, only the frame shows it.
-            Width = frmWidth
-            Height = frmHeight
+            ' The new size is applied only on release, and only after a drag. While dragging, only
+            ' the frame shows it.
+            If dragging Then
+                Width = frmWidth
+                Height = frmHeight
+            End If
+            dragging = False
 
         Catch
         End Try

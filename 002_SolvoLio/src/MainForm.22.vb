@@ -212,7 +212,7 @@ Partial Public Class MainForm
                     PhoneRichTextTo_SetData(tbooks, Nothing, False)
                     SolvoLio.modApplication.SettingsBS.NewCommType = enumNewCommType.SMS
 
-                    If SolvoLio.modApplication.SettingsBS.NewCommType = enumNewCommType.InstantMessage Then
+                    If SolvoLio.modApplication.SettingsBS.NewCommType = enumNewCommType.SMS Then
                         Select_NewCommunicationType(enumNewCommType.SMS)
                     Else
                         Select_NewCommunicationType(enumNewCommType.InstantMessage)

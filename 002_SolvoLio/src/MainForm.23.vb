@@ -44,11 +44,11 @@ Partial Public Class MainForm
       End Try
     End If
     Try
-      ' objBuddy is set for FIELD, LIST and NULL. tvGroupBuddy is assigned only in the NULL branch,
-      ' and only for a top-level node.
+      ' objBuddy is set for FIELD, LIST and NULL. tvGroupBuddy is assigned only for a group's node.
       Select Case Me.BuddyContextcomefrom
         Case BuddyRemoveForm.enmuComeFrom.LIST, BuddyRemoveForm.enmuComeFrom.FIELD
           objBuddy = Me.BuddyContextBuddy
+          If Me.BuddyContextisagroup Then tvGroupBuddy = Me.BuddyTreeNode
         Case BuddyRemoveForm.enmuComeFrom.NULL
           If (Me.BuddyTreeNode Is Nothing) Then
             Select Case e.ClickedItem.Name

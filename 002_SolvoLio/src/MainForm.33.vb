@@ -579,7 +579,7 @@ Partial Public Class MainForm
 
         End Sub
 
-        Private Sub Renderer_StatusConnect_RenderSeparator(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs) Handles Me.RenderSeparator
+        Protected Overrides Sub OnRenderSeparator(ByVal e As System.Windows.Forms.ToolStripSeparatorRenderEventArgs)
             MyBase.OnRenderSeparator(e)
         End Sub
 

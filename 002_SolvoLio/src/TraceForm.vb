@@ -65,6 +65,7 @@ Public Class TraceForm
     End Sub
 
     Private Sub TraceForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         Try
             e.Cancel = True
             Me.Hide()

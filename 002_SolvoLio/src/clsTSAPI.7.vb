@@ -122,9 +122,10 @@ Partial Public Class clsTSAPI
 
             Try
                 ' Only the first 400 characters of each buffer are logged as hex. Logging errors
-                ' never stop the parsing.
+                ' never stop the parsing. Private type 115 (byte 7 is 115 + 14) carries the mailbox
+                ' PIN, which is logged only masked further down.
                 log_add("TSAPI", "Buffer:        " & clsGeneral.string2hex(Left$(strBuffer, 400)))
-                log_add("TSAPI", "PrivateBuffer: " & clsGeneral.string2hex(Left$(strBufferPrivate, 400)))
+                If Len(strBufferPrivate) < 7 OrElse Asc(Mid$(strBufferPrivate, 7, 1)) - 14 <> 115 Then log_add("TSAPI", "PrivateBuffer: " & clsGeneral.string2hex(Left$(strBufferPrivate, 400)))
             Catch
             End Try
 

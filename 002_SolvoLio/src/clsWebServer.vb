@@ -8,12 +8,13 @@ Public Class clsWebServer
     Dim serverThread As System.Threading.Thread
 
     ''' <summary>
-    ''' Listens on SettingsBS.WebServerPort; HTTPSession.ProcessThread serves the connections on a
-    ''' background thread until Kill.
+    ''' Listens on SettingsBS.WebServerPort of this machine's loopback address alone, as its requests
+    ''' dial, send and record without any log-on; HTTPSession.ProcessThread serves the connections
+    ''' on a background thread until Kill.
     ''' </summary>
     Public Sub Main()
         Try
-            tcpListener = New TcpListener(Net.IPAddress.Any, SettingsBS.WebServerPort)
+            tcpListener = New TcpListener(Net.IPAddress.Loopback, SettingsBS.WebServerPort)
             tcpListener.Start()
             httpSession = New HTTPSession(tcpListener)
             serverThread = New Thread(AddressOf httpSession.ProcessThread)

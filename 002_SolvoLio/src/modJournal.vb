@@ -2048,7 +2048,7 @@ Module modJournal
                             ' ______________________________
                             If MyCookie Is Nothing Then
                                 Try
-                                    strURLall = "http://" & SettingsBS.SUMServernamevar & "/cgi/com/authModule?Method=Login&user=" & gDevice.Device & "&passwd=" & SettingsBS.strMailboxPassword
+                                    strURLall = "http://" & SettingsBS.SUMServernamevar & "/cgi/com/authModule?Method=Login&user=" & gDevice.Device & "&passwd=" & clsGeneral.URLEncode(SettingsBS.strMailboxPassword, False)
 
                                     MyHttpWebRequest = CType(System.Net.WebRequest.Create(strURLall), System.Net.HttpWebRequest)
                                     MyHttpWebRequest.Timeout = 5000
