@@ -59,6 +59,7 @@ Public Class CommunicationsAndBooksTests
         Assert.Null(Communications.GetAlertingCommunication())
         comm.CallData.ConnectionState = AllCommunications.enumConnectionState.Alerting
         Assert.Same(comm, Communications.GetAlertingCommunication())
+        Assert.True(PumpUntil(Function() NotifyIconMainState <> 0), "the tray icon rings")
 
         ' A producer writes Held, a consumer asks for Hold.
         comm.CallData.ConnectionState = AllCommunications.enumConnectionState.Held

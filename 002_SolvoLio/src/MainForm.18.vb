@@ -994,7 +994,7 @@ Partial Public Class MainForm
                         If gOLPhonebookWork.LDAPPageSize > 0 Then .PageSize = gOLPhonebookWork.LDAPPageSize
 
                         .SearchScope = System.DirectoryServices.SearchScope.Subtree
-                        ' ServerBind is added to the entry's own (Secure) type, so credentials never go in clear.
+                        ' ServerBind is added to the entry's own type (Secure by default), so the bind stays secure.
                         .SearchRoot.AuthenticationType = .SearchRoot.AuthenticationType Or System.DirectoryServices.AuthenticationTypes.ServerBind
 
                         log_add("FILE", "LDAP SizeLimit=" & .SizeLimit & "   PageSize=" & .PageSize)
