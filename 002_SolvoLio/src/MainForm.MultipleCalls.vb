@@ -343,7 +343,7 @@ Partial Public Class MainForm
                                     journalData.StatusID = enumJournalStatus.Sent
                                     journalData.ID = -1
                                     journalData.Prev_ID = -1
-                                    journalData.DateOrder = Format(Now, "yyyymmddhhmmss")
+                                    journalData.DateOrder = Format(Now, "yyyyMMddHHmmss")
                                     JournalTag.JournalData = journalData
 
                                     JournalTag.PhoneData = Phonedatatmp

@@ -289,15 +289,16 @@ Partial Public Class MainForm
                     End If
 
 
-                    ' Dialing opens a new communication. This loop waits, at most 5 seconds, for
-                    ' the collection to grow, pumping messages so the new entry can appear. It
-                    ' then clears the newest entry, ending the dial call.
+                    ' Dialing opens a new communication. This loop waits, at most 5 seconds (or
+                    ' until midnight, where Timer starts again at 0), for the collection to grow,
+                    ' pumping messages so the new entry can appear. It then clears the newest
+                    ' entry, ending the dial call.
                     Try
                         Dim semtimer As Double = DateAndTime.Timer
                         While Communications.colCommunications.Count = cmax
                             Thread.Sleep(10)
                             Application.DoEvents()
-                            If (DateAndTime.Timer - semtimer) > 5 Then Exit While
+                            If (DateAndTime.Timer - semtimer) > 5 Or DateAndTime.Timer < semtimer Then Exit While
                         End While
                         Phone_Command("CLEAR", Communications.colCommunications.Item(Communications.colCommunications.Count), "", "", Nothing)
 
@@ -312,7 +313,9 @@ Partial Public Class MainForm
             Else
 
 
-                If forwardexternflag = True Then
+                ' The line access code goes in front of an external target once, on the first
+                ' step; later steps reuse the prefixed target.
+                If forwardexternflag = True And forwardcounter = 0 Then
 
 
                     forwardtarget = SettingsBS.strLineAccess & forwardtarget

@@ -188,11 +188,14 @@ Public Class PhonebookConsistencyForm
                                     Dim buddy As AllBuddies.strucBuddy = CType(n2.Tag, AllBuddies.strucBuddy)
                                     phone = Nothing
                                     ' Buddy data is looked up again by ID through Books rather
-                                    ' than taken from the tree node's tag.
+                                    ' than taken from the tree node's tag. A change is saved in the
+                                    ' books that hold the entry and handed to the buddy.
                                     phone = Books.GetData(buddy.PhonebookData.ID)
                                     server = phone.Server.Trim.ToUpper
                                     If server = serveroriginal Then
                                         phone.Server = sTSAPI
+                                        Books.ReplaceData(phone, True)
+                                        Buddies.ReplacePhonedataInBuddy(phone)
                                         dlgshow = True
                                     End If
                                 Catch

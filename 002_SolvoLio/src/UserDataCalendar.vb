@@ -290,10 +290,10 @@ Public Class UserDataCalendar
                             oldLviTime.SubItems.Add(pstrSubject)
                             oldLviTime.Tag = textAppointment
 
-                            ' Hashtable.Add throws on a key already present. So a second
-                            ' appointment starting in the same slot ends the loop through the
-                            ' outer Catch.
-                            arrAppt.Add(textAppointment, oAppt)
+                            ' A slot opens the first appointment that starts in it. A later one
+                            ' in the same slot leaves that entry, so its row is added back below
+                            ' and the loop goes on.
+                            If Not arrAppt.ContainsKey(textAppointment) Then arrAppt.Add(textAppointment, oAppt)
 
                             ListView1.Items.Add(oldLviTime)
                             ListView1.Sort()

@@ -24,8 +24,8 @@ Partial Public Class UserDataDisplay
             cboServer.Text = ""
             cmdAttribute.Image = Nothing
             PictureBox1.Image = Nothing
-            ' Tag holds the picture path only after a successful load; GetViewedPhoneData reads
-            ' the saved picture path from Tag, not from PhoneData.
+            ' Tag holds the entry's picture path, also when the picture can't be loaded now;
+            ' GetViewedPhoneData reads the saved picture path from Tag, not from PhoneData.
             PictureBox1.Tag = ""
 
             If gotPhoneData Is Nothing Then
@@ -45,6 +45,7 @@ Partial Public Class UserDataDisplay
         ' shows the default icon instead.
         Try
             Dim URL As String = PhoneData.PicturePathName
+            PictureBox1.Tag = PhoneData.PicturePathName
 
             Dim Request As System.Net.WebRequest
 
@@ -54,7 +55,6 @@ Partial Public Class UserDataDisplay
             ' to finish.
             PictureBox1.Image = System.Drawing.Image.FromStream(Request.GetResponse().GetResponseStream)
             PictureBoxDefaultIcon.Image = Nothing
-            PictureBox1.Tag = PhoneData.PicturePathName
         Catch
             PictureBoxDefaultIcon.Image = modApplication.MainWindow.ImageListGeneral48.Images.Item("MAN")
         End Try

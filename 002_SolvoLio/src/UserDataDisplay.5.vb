@@ -136,10 +136,11 @@ Partial Public Class UserDataDisplay
                     End Try
                 End If
 
-                objUserData.picFlag.Image = Image.FromFile(strFilePath & strFile)
+                ' The flag, like the tooltip below, is set on the control's thread.
+                objUserData.Invoke(New MethodInvoker(Sub() objUserData.picFlag.Image = Image.FromFile(strFilePath & strFile)))
 
                 'Save the name
-                objUserData.FlagToolTip.RemoveAll()
+                objUserData.Invoke(New MethodInvoker(AddressOf objUserData.FlagToolTip.RemoveAll))
                 ' The tooltip text is the matched plan's Name. It is handed to the control
                 ' through Invoke so it is set on the control's thread.
                 objUserData.Invoke(objUserData.objFlagTooltip_Delegate, oNumberPlan.Name)

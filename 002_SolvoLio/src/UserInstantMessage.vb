@@ -243,10 +243,10 @@ Public Class UserInstantMessage
 
     Private Sub ToolStripButtonForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonForeColor.Click
         Try
-            ' One ColorDialog serves both colours. It is seeded from the button, and the result of
-            ' ShowDialog is not read, so a cancel applies the seeded colour again.
+            ' One ColorDialog serves both colours. It is seeded from the button; a cancel changes
+            ' nothing.
             ColorDialogForeColor.Color = ToolStripButtonForeColor.ForeColor
-            ColorDialogForeColor.ShowDialog()
+            If ColorDialogForeColor.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
             ToolStripButtonForeColor.ForeColor = ColorDialogForeColor.Color
             RTFMessageSend.SelectionColor = ToolStripButtonForeColor.ForeColor
         Catch
@@ -257,7 +257,7 @@ Public Class UserInstantMessage
     Private Sub ToolStripButtonBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonBackColor.Click
         Try
             ColorDialogForeColor.Color = ToolStripButtonBackColor.BackColor
-            ColorDialogForeColor.ShowDialog()
+            If ColorDialogForeColor.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
             ToolStripButtonBackColor.BackColor = ColorDialogForeColor.Color
             RTFMessageSend.SelectionBackColor = ToolStripButtonBackColor.BackColor
         Catch
@@ -267,9 +267,8 @@ Public Class UserInstantMessage
 
     Private Sub ToolStripButtonFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonFont.Click
         Try
-            ' If the dialog is cancelled, FontDialog1.Font keeps its previous value and that value
-            ' is applied.
-            FontDialog1.ShowDialog()
+            ' A cancel leaves the selection and the button as they are.
+            If FontDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
             RTFMessageSend.SelectionFont = FontDialog1.Font
             ToolStripButtonFont.Font = FontDialog1.Font
             ToolStripButtonFont.Text = FontDialog1.Font.Name

@@ -66,7 +66,7 @@ Public Class VolumeControlForm
                 Case MainWindow.StatusVolumeSelect.DropDownItems(0).Tag 'Speaker
                     ' TrackBar.Value throws outside 0 to 65535; the Catch then leaves the previous
                     ' value.
-                    VolumeTrackBar.Value = goSIP.SIPWindow.DM.getAudioOutputVolume(clsGeneral.FindPosInArrayList(SettingsBS.SIPAudioCaptureTerminalvar, goSIP.AudioDeviceCaptureList, False))
+                    VolumeTrackBar.Value = goSIP.SIPWindow.DM.getAudioOutputVolume(clsGeneral.FindPosInArrayList(SettingsBS.SIPAudioRenderTerminalvar, goSIP.AudioDeviceRenderList, False))
                 Case MainWindow.StatusVolumeSelect.DropDownItems(1).Tag 'Microphone
                     VolumeTrackBar.Value = goSIP.SIPWindow.DM.getAudioInputVolume(clsGeneral.FindPosInArrayList(SettingsBS.SIPAudioCaptureTerminalvar, goSIP.AudioDeviceCaptureList, False))
             End Select

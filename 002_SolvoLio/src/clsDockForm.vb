@@ -126,7 +126,7 @@ Public Class clsDockForm
 
                 Case enumDockPosition.LEFT
                     CurrentPosition = Cursor.Position
-                    ' Shows only when the cursor is at the edge now and LastPosition was not.
+                    ' Shows only when the cursor is at the edge now and was not on the last tick.
                     ' Resting on the edge does not trigger again while a slide is under way,
                     ' because WindowShow ignores STARTING and SHOW.
                     If (CurrentPosition.X <= 0 And LastPosition.X > 0) Then
@@ -148,6 +148,7 @@ Public Class clsDockForm
                         WindowShow()
                     End If
             End Select
+            LastPosition = CurrentPosition
 
             ' Next timer tick
             If (Not isMouseOnScreen() And MouseWasOnScreen) Then

@@ -572,7 +572,7 @@ Public Class clsNavigate
                                 II = II + CurrentDelimiter.Length
                                 Contact.NameFirst = strAllContacts.Substring(II, posNextDelimiter - II)
                                 II = posNextDelimiter
-                                CurrentDelimiter = "class=""given-name"">"
+                                CurrentDelimiter = "class=""family-name"">"
                                 II = strAllContacts.IndexOf(CurrentDelimiter, II, StringComparison.OrdinalIgnoreCase)
                                 posNextDelimiter = strAllContacts.IndexOf("<", II + CurrentDelimiter.Length, StringComparison.OrdinalIgnoreCase)
                                 II = II + CurrentDelimiter.Length

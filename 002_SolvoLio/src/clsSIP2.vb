@@ -256,18 +256,15 @@ Public Class clsSIP2
                     If protocolvar = enumProtocol.SIP And SettingsBS.strPBX = "BP" Then
                     End If
 
-                    If SettingsBS.WAP Then
-                        SIPWindow.SIP.modifyHeaderValue("User-Agent", "Ericsson DBC422_02 HWVer-R2F ApplicRev-R6H BootRev-R3K")
-                        ' The header uses WAPServerUsed as it stands before the lines below
-                        ' refresh it. It carries the value left by Initialize or by an earlier
-                        ' call.
-                        SIPWindow.SIP.addExtensionHeader("Call-Info", "<wap://" & WAPServerUsed & ":" & SettingsBS.WAPPortLocal & ">;purpose=essp;ui=3")
-                    End If
-
                     WAPServerUsed = SettingsBS.SIPRegistrar
 
                     ' WAPServer, when set, overrides the registrar as the WAP host.
                     If SettingsBS.WAPServer.Length > 0 Then WAPServerUsed = SettingsBS.WAPServer
+
+                    If SettingsBS.WAP Then
+                        SIPWindow.SIP.modifyHeaderValue("User-Agent", "Ericsson DBC422_02 HWVer-R2F ApplicRev-R6H BootRev-R3K")
+                        SIPWindow.SIP.addExtensionHeader("Call-Info", "<wap://" & WAPServerUsed & ":" & SettingsBS.WAPPortLocal & ">;purpose=essp;ui=3")
+                    End If
             End Select
         Catch
         End Try

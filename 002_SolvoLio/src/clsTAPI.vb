@@ -98,6 +98,8 @@ Public Class clsTAPI
     Private Sub RegisterForReceiveCall()
         On Error Resume Next
         isTAPICallInProgress = False
+        ' initializeTAPI3 makes a new TAPI object; an earlier registration belongs to this one.
+        Dim objTapiRegistered As TAPI3Lib.TAPI = Me.gobjTapi
         If Me.initializeTAPI3 = 0 Then
             ConnectInfo.H323connected = False
             Exit Sub
@@ -118,13 +120,14 @@ Public Class clsTAPI
         Dim bOwner As Boolean
         Dim lApps As Long
         Dim lCallPriviledge As Long
-        ' An earlier registration is dropped before registering again. The loop then keeps pumping
-        ' messages for about one second. Timer counts seconds since midnight.
+        ' An earlier registration is dropped, on the TAPI object that made it, before registering
+        ' again. The loop then keeps pumping messages for about one second. Timer counts seconds
+        ' since midnight, so the loop also ends when it passes midnight.
         If (Me.glRegistrationToken <> 0) Then
-            gobjTapi.UnregisterNotifications(CInt(Me.glRegistrationToken))
+            objTapiRegistered.UnregisterNotifications(CInt(Me.glRegistrationToken))
             Me.glRegistrationToken = 0
             Dim dblCurrentTime As Double = Microsoft.VisualBasic.DateAndTime.Timer
-            Do While Microsoft.VisualBasic.DateAndTime.Timer - dblCurrentTime <= 1
+            Do While Microsoft.VisualBasic.DateAndTime.Timer - dblCurrentTime <= 1 And Microsoft.VisualBasic.DateAndTime.Timer >= dblCurrentTime
                 System.Windows.Forms.Application.DoEvents()
             Loop
         End If

@@ -25,11 +25,11 @@ Partial Public Class clsTSAPI
             Next
             ' wait for res_id
             If iRet = -1 Then
-                ' Timer counts seconds, so this spins about one second on the calling thread to
-                ' give hold confirmations time to arrive. It runs only when at least one hold was
-                ' sent.
+                ' Timer counts seconds since midnight, so this spins about one second on the
+                ' calling thread to give hold confirmations time to arrive, or until midnight. It
+                ' runs only when at least one hold was sent.
                 WaitTime = DateAndTime.Timer
-                Do While DateAndTime.Timer - WaitTime < 1
+                Do While DateAndTime.Timer - WaitTime < 1 And DateAndTime.Timer >= WaitTime
                 Loop
             End If
 

@@ -27,8 +27,8 @@ Partial Public Class clsTSAPI
 
             ' The ID is cut down to a prefix for matching. Type 1 keeps the first three
             ' slash-separated parts and HEARD, STORED or SENTBACK keep two, so "a/b/c/d" gives
-            ' "a/b/c" or "a/b". Any other message uses the whole ID. With fewer parts the
-            ' index fails, the error is swallowed and JournalUMID stays empty.
+            ' "a/b/c" or "a/b". Any other message uses the whole ID, and so does an ID with
+            ' fewer parts, where the index fails.
             If NewJournalData.UMintMessType = 1 Then
                 UMID = Split(NewJournalData.UMID, "/")
                 JournalUMID = UMID(0) & "/" & UMID(1) & "/" & UMID(2)
@@ -40,7 +40,7 @@ Partial Public Class clsTSAPI
             End If
 
         Catch ex As Exception
-
+            JournalUMID = NewJournalData.UMID
         End Try
 
         Try

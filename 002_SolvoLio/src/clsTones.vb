@@ -408,10 +408,11 @@ Public Class clsTones
             iStart = 0
 
             If oTone.Tones(1).LengthSec > 0 Then
-                ' The bounds are inclusive, so a segment writes LengthSec*SRATE + 1 samples. The
-                ' sine uses the absolute index i, so a frequency carried into the next segment
-                ' continues without a phase jump.
-                For i = iStart To oTone.Tones(1).LengthSec * SRATE + iStart
+                ' The bounds are inclusive, so a segment writes LengthSec*SRATE + 1 samples,
+                ' rounded down so that the segments stay within sbuf. The sine uses the absolute
+                ' index i, so a frequency carried into the next segment continues without a phase
+                ' jump.
+                For i = iStart To Int(oTone.Tones(1).LengthSec * SRATE) + iStart
                     ' Sinus-Funktion in die Buffer-Daten schreiben
                     ' make silence if frequency = 0
                     If oTone.Tones(1).Frequency = 0 Then
@@ -433,7 +434,7 @@ Public Class clsTones
                 ' Next), so adjacent segments share one sample. With 1000 and 4000 ms that is
                 ' 0..44100, then 44100..220500, ending exactly at the upper bound of sbuf.
                 iStart = i - 1
-                For i = iStart To oTone.Tones(2).LengthSec * SRATE + iStart
+                For i = iStart To Int(oTone.Tones(2).LengthSec * SRATE) + iStart
                     ' Sinus-Funktion in die Buffer-Daten schreiben
                     ' make silence if frequency = 0
                     If oTone.Tones(2).Frequency = 0 Then
@@ -449,7 +450,7 @@ Public Class clsTones
                 ' Segments 3 and 4 have no silence branch. With both frequencies at 0 both sines
                 ' are 0 anyway, but a Frequency of 0 with Frequency2 set still sounds Frequency2
                 ' here, while segments 1 and 2 stay silent.
-                For i = iStart To oTone.Tones(3).LengthSec * SRATE + iStart
+                For i = iStart To Int(oTone.Tones(3).LengthSec * SRATE) + iStart
                     ' Sinus-Funktion in die Buffer-Daten schreiben
                     BUF1.sbuf(i) = 10 ^ (oTone.Tones(3).Level / 10) * 10000 * (Math.Sin(2 * PI * oTone.Tones(3).Frequency * i / SRATE) + Math.Sin(2 * PI * oTone.Tones(3).Frequency2 * i / SRATE))
                 Next
@@ -457,7 +458,7 @@ Public Class clsTones
 
             If oTone.Tones(4).LengthSec > 0 Then
                 iStart = i - 1
-                For i = iStart To oTone.Tones(4).LengthSec * SRATE + iStart
+                For i = iStart To Int(oTone.Tones(4).LengthSec * SRATE) + iStart
                     ' Sinus-Funktion in die Buffer-Daten schreiben
                     BUF1.sbuf(i) = 10 ^ (oTone.Tones(4).Level / 10) * 10000 * (Math.Sin(2 * PI * oTone.Tones(4).Frequency * i / SRATE) + Math.Sin(2 * PI * oTone.Tones(4).Frequency2 * i / SRATE))
                 Next

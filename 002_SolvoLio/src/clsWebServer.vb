@@ -73,13 +73,16 @@ Public Class HTTPSession
     Public Sub ProcessThread()
         While True
             Try
+                ' Only a socket accepted in this pass is closed on a failure; an earlier one
+                ' belongs to its clsWebClient.
+                clientSocket = Nothing
                 clientSocket = tcpListener.AcceptSocket
                 Dim wbClient As New clsWebClient
                 wbClient.clientSocket = clientSocket
                 wbClient.StartProcess()
 
             Catch ex As Exception
-                ' Kill aborts this thread while AcceptSocket waits, before any connection came.
+                ' Kill aborts this thread while AcceptSocket waits, when no socket is accepted.
                 If Not clientSocket Is Nothing AndAlso clientSocket.Connected Then clientSocket.Close()
             End Try
 

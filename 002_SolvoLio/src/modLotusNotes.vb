@@ -211,13 +211,13 @@ Module modLotusNotes
     ''' The String buffers are passed ByVal as fixed-size buffers that the driver manager writes
     ''' into. Their length must match the cbDSNMax and cbDescriptionMax values passed.
     ''' </summary>
-    Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As Integer, ByVal fDirection As Integer, ByVal szDSN As String, ByVal cbDSNMax As Integer, ByRef pcbDSN As Integer, ByVal szDescription As String, ByVal cbDescriptionMax As Integer, ByRef pcbDescription As Short) As Long
-    Private Declare Function SQLSetEnvAttr Lib "ODBC32.DLL" (ByVal EnvironmentHandle As Long, ByVal dwAttribute As Long, ByVal ValuePtr As Long, ByVal StringLen As Long) As Long
-    Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As Integer) As Short
+    Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Integer, ByVal szDSN As String, ByVal cbDSNMax As Integer, ByRef pcbDSN As Integer, ByVal szDescription As String, ByVal cbDescriptionMax As Integer, ByRef pcbDescription As Short) As Short
+    Private Declare Function SQLSetEnvAttr Lib "ODBC32.DLL" (ByVal EnvironmentHandle As IntPtr, ByVal dwAttribute As Integer, ByVal ValuePtr As IntPtr, ByVal StringLen As Integer) As Short
+    Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
 #End Region
 
     Public Function ODBCGetList(Optional shouldSortList As Boolean = True) As ArrayList
-        Dim env As Integer ' handle
+        Dim env As IntPtr ' handle
         Dim strDSN As String
         Dim lngLength As Integer
         Dim strDescription As String
@@ -236,7 +236,7 @@ Module modLotusNotes
             If env <> SQL_NULL_HANDLE Then
 
                 ' set the environment to odbc version 3
-                If SQLSetEnvAttr(env, SQL_ATTR_ODBC_VERSION, SQL_OV_ODBC3, SQL_IS_INTEGER) <> SQL_SUCCESS Then
+                If SQLSetEnvAttr(env, SQL_ATTR_ODBC_VERSION, SQL_OV_ODBC3, SQL_IS_INTEGER) = SQL_SUCCESS Then
 
                     ' initialize the output buffers
                     strDSN = New String(" "c, SQL_MAX_DSN_LENGTH)

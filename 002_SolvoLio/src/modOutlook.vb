@@ -1254,10 +1254,11 @@ Module modOutlook
                             End If
                         End If
 
-                        ' Profile names are kept as "MSOutlook <subject> <entry ID>". A renamed
-                        ' appointment renames its profile and forces a rebuild.
-                        If objProfile.Name.ToUpper <> ("MSOUTLOOK " & Format(item.Subject, "") & " " & OLID).ToUpper Then
-                            objProfile.Name = "MSOutlook " & item.Subject & " " & OLID
+                        ' Profile names are kept as "MSOutlook <subject> <entry ID>", commas turned
+                        ' into semicolons as in the list above. A renamed appointment renames its
+                        ' profile and forces a rebuild.
+                        If objProfile.Name.ToUpper <> ("MSOUTLOOK " & Replace(Format(item.Subject, ""), ",", ";") & " " & OLID).ToUpper Then
+                            objProfile.Name = "MSOutlook " & Replace(item.Subject, ",", ";") & " " & OLID
                             Rebuild = -1
                         End If
 

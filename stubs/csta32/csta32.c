@@ -247,7 +247,7 @@ int cstaDeflectCall(int h, int invokeID, const unsigned char *callID, const char
 int cstaPickupCall(int h, int invokeID, const unsigned char *callID, const char *device, const char *privateData)
 { char c[DEVLEN + 16]; return request(h, "PickupCall", "|%s|%s", conn(callID, c), str(device)); }
 
-int cstaQueryForwarding(int h, int invokeID, const char *device, long long privateData)
+int cstaQueryForwarding(int h, int invokeID, const char *device, int privateData)
 { return request(h, "QueryForwarding", "|%s", str(device)); }
 
 int cstaSetForwarding(int h, int invokeID, const char *device, int type, unsigned char on, const char *destination, const char *privateData)
