@@ -159,6 +159,51 @@ Public Class CommunicationsAndBooksTests
         Assert.Same(Books.GetResultBook.TabPage, MainWindow.PhonebookTabPages.CurrentPage)
     End Sub
 
+    ' An entry opened in its book's editor and saved keeps its picture's path, also while the picture can't be loaded.
+    <Fact>
+    Public Sub EditedEntryKeepsItsPicturePath()
+        File.WriteAllText(dataDir & "Team.csv", "Anna Miller,0891234567,id1,anna@example.org,2,http://127.0.0.1:9/anna.jpg" & vbCrLf, Text.Encoding.Unicode)
+        File.WriteAllText(dataDir & "SolvoLio.ini", String.Join(vbCrLf, "Phonebook=Team", "_Active=yes", "_SourceType=1", "_FileName=Team.csv"))
+        read_ini_BS("SolvoLio.ini", False, False)
+        Start_LoadAllPhonebooks()
+        Books.OpenEditDialogbyDataGUID("id1")
+        MainWindow.UserDataEdit.txtEmail.Text = "anna.miller@example.org"
+        PerformItemClick(MainWindow.PhonebookEditButtonSaveClose)
+        Dim saved As String = File.ReadAllText(dataDir & "Team.csv")
+        Assert.Contains("anna.miller@example.org", saved)
+        Assert.Contains("http://127.0.0.1:9/anna.jpg", saved)
+    End Sub
+
+    ' A server that the books name and the telephone system doesn't know is mapped at start (the consistency
+    ' dialog) to the one it has: a buddy's entry on that server, not internal, moves too, in its book's file.
+    <Fact>
+    Public Sub MissingServerMappedAtStartMovesTheBuddysEntry()
+        Dim savedDevices As ArrayList = DeviceList
+        DeviceList = New ArrayList From {New clsstrucDeviceList With {.Device = "201", .Computer = "PBX1"}}
+        Try
+            File.WriteAllText(dataDir & "Team.csv", "Eve Stone,201,id1,,5,,OLDPBX" & vbCrLf & "Carl Berg,0897654321,id2,,2,,OLDPBX" & vbCrLf, Text.Encoding.Unicode)
+            File.WriteAllText(dataDir & "SolvoLio.ini", String.Join(vbCrLf, "Phonebook=Team", "_Active=yes", "_SourceType=1", "_FileName=Team.csv"))
+            read_ini_BS("SolvoLio.ini", False, False)
+            Start_LoadAllPhonebooks()
+            Dim carl As New AllBuddies.strucBuddy With {.BuddyName = "Carl Berg", .PhonebookData = Books.GetData("id2")}
+            Dim group As New TreeNode("Team")
+            group.Nodes.Add(New TreeNode("Carl Berg") With {.Tag = carl})
+            MainWindow.BuddyTreeView.Nodes.Add(group)
+            Dim dialog As New PhonebookConsistencyForm
+            Dim ok As New Timer With {.Interval = 100}
+            AddHandler ok.Tick, Sub()
+                                    If dialog.Visible Then ok.Stop() : dialog.OK_Button.PerformClick()
+                                End Sub
+            ok.Start()
+            dialog.CheckAllPhoneEntriesForValidServer()
+            ok.Stop()
+            Assert.Contains("Carl Berg,0897654321,id2,,2,,PBX1", File.ReadAllText(dataDir & "Team.csv"))
+            Assert.Equal("PBX1", carl.PhonebookData.Server)
+        Finally
+            DeviceList = savedDevices
+        End Try
+    End Sub
+
     ' An SMS through the BS server (SMSLocalServervar = 1): its tab's panel, shown as the main window
     ' shows it, shows the SMS row under the grid's column headers; the row turns to sent with the server's SMSRESPONSE.
     <Fact>

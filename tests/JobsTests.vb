@@ -113,7 +113,8 @@ Public Class JobsTests
 
     ' The web server as start-up starts it (Start_WebServer with WebServer on and a port): a phone-book
     ' search and the journal page come back as HTML; switched off again (Start_WebServer with the
-    ' setting off, which kills the running one) the port is closed.
+    ' setting off, which kills the running one) the port is closed, while a connection it took before
+    ' is still answered.
     <Fact>
     Public Sub WebServerServesSearchAndJournalUntilSwitchedOff()
         LoadTeamBook()
@@ -124,6 +125,7 @@ Public Class JobsTests
         SettingsBS.WebServer = True
         SettingsBS.WebServerPort = port
         Start_WebServer()
+        Dim held As TcpClient = Nothing
         Try
             Dim page As String = HttpGet("http://127.0.0.1:" & port & "/?Command=Phonebook?Search=anna")
             Assert.Contains("Anna Miller", page)
@@ -137,12 +139,29 @@ Public Class JobsTests
                     Select(Function(u) u.Address).Where(Function(a) a.AddressFamily = AddressFamily.InterNetwork AndAlso Not IPAddress.IsLoopback(a))
                 Assert.Throws(Of SocketException)(Sub() Call New TcpClient(other.ToString, port).Close())
             Next
+            held = New TcpClient("127.0.0.1", port)
+            Thread.Sleep(500) ' accepted, its request not sent yet
         Finally
             SettingsBS.WebServer = False
             Start_WebServer()
         End Try
         Assert.Null(WebServer)
         Assert.Throws(Of SocketException)(Sub() Call New TcpClient("127.0.0.1", port).Close())
+        ' A connection accepted before the switch-off still gets its answer.
+        Dim answer As String = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Dim request() As Byte = Encoding.ASCII.GetBytes("GET /?Command=Journal HTTP/1.0" & vbCrLf & vbCrLf)
+                                    held.GetStream.Write(request, 0, request.Length)
+                                    answer = New StreamReader(held.GetStream).ReadToEnd
+                                Catch ex As Exception
+                                    answer = "ERROR " & ex.Message
+                                End Try
+                            End Sub)
+        t.Start()
+        PumpUntil(Function() Not t.IsAlive)
+        held.Close()
+        Assert.Contains("<td>Carl Berg</td>", answer)
     End Sub
 
     ' Buddy presence: the program logs on to the BS server stand-in, which sends the settings with a buddy

@@ -192,6 +192,45 @@ Public Class MainWindowTests
         Assert.True(VideoWindow.Width >= VideoWindow.Video_SIPPanel.Right, "video window " & VideoWindow.Width)
     End Sub
 
+    ' The instant message's font button: a font dialog that is cancelled leaves the selected text's font.
+    <Fact>
+    Public Sub InstantMessageFont_CancelLeavesTheSelection()
+        Shown(Sub()
+                  Dim im As UserInstantMessage = MainWindow.PhoneInstantMessage
+                  im.RTFMessageSend.Text = "Hello"
+                  im.RTFMessageSend.SelectAll()
+                  Dim size As Single = im.RTFMessageSend.SelectionFont.Size
+                  im.FontDialog1.Font = New Drawing.Font(Drawing.FontFamily.GenericMonospace, size + 10)
+                  Dim cancel As New Timer With {.Interval = 300}
+                  AddHandler cancel.Tick, Sub()
+                                              For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                                  If f.Modal Then cancel.Stop() : f.Close()
+                                              Next
+                                          End Sub
+                  cancel.Start()
+                  im.ToolStripButtonFont.PerformClick()
+                  cancel.Stop()
+                  Assert.Equal(size, im.RTFMessageSend.SelectionFont.Size)
+              End Sub)
+    End Sub
+
+    ' The buddy window docked to the left edge (Preferences' dock style) slides in when the pointer comes to the
+    ' edge, also when the pointer rested on that edge as the docking began.
+    <Fact>
+    Public Sub DockedBuddyWindow_ShowsWhenThePointerComesToTheEdge()
+        Cursor.Position = New Drawing.Point(0, 300)
+        BuddyDock(clsDockForm.enumDockPosition.LEFT)
+        Try
+            Cursor.Position = New Drawing.Point(400, 300)
+            PumpUntil(Function() False, 1)
+            Assert.False(BuddyWindow.Visible)
+            Cursor.Position = New Drawing.Point(0, 300)
+            Assert.True(PumpUntil(Function() BuddyWindow.Visible, 3))
+        Finally
+            BuddyDock(0)
+        End Try
+    End Sub
+
     ' SIP: the mouse resting on the left part of the volume item starts the ruler timer (the ruler window
     ' opens on its tick). The item gets the move as Mono's strip hands it on, relative to the strip.
     <Fact>

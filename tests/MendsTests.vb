@@ -191,7 +191,8 @@ Public Class MendsTests
         End Try
     End Sub
 
-    ' Web locator: a name with a comma, as a directory lists it, comes back as it is.
+    ' Web locator: a name with a comma, as a directory lists it, comes back as it is; a directory that
+    ' gives first and family name apart gives each record's own.
     <Fact>
     Public Sub WebLocator_KeepsCommasInsideFields()
         Dim page As String = "<html><body><!-- Treffer Eintraege --><table><tr><td class=""col1""><a title=""Mustermann, Erika"">E</a></td>" &
@@ -225,6 +226,12 @@ Public Class MendsTests
             Dim contacts As ArrayList = GetContactMain("0301234567", "")
             Assert.True(contacts.Count = 1, requests & " request(s), " & contacts.Count & " contact(s)")
             Assert.Equal("Mustermann, Erika", CType(contacts(0), clsNavigate.clsContact).NameTotal)
+            ' A Danish directory's records: each gives its own family and first name.
+            page = "<html><body>" & String.Concat({"Erika|Mustermann|33123456", "Max|Muster|33654321"}.Select(Function(r) String.Format(
+                "<div class=""section-left""><span class=""given-name"">{0}</span> <span class=""family-name"">{1}</span><a href=""callto:{2}"">{2}</a>" &
+                "<span class=""street-address"">Vej 1</span><span class=""postal-code"">1000</span><span class=""locality"">Kobenhavn</span></div>", r.Split("|"c)))) & "</body></html>"
+            contacts = GetContactMain("33123456", "DK")
+            Assert.Equal({"Mustermann Erika", "Muster Max"}, contacts.Cast(Of clsNavigate.clsContact).Select(Function(c) c.NameTotal))
         Finally
             WebRequest.DefaultWebProxy = savedProxy
             listener.Stop()
@@ -232,7 +239,8 @@ Public Class MendsTests
     End Sub
 
     ' An LDAP and an ODBC book that sync at start both load: the next book starts only when the worker is
-    ' done, also when a load outlasts the three seconds that the start of the next one waits.
+    ' done, also when a load outlasts the three seconds that the start of the next one waits. The ODBC
+    ' data source is listed for the book's settings.
     <Fact>
     Public Sub SyncedBooks_LdapAndOdbc_BothLoad()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath, appPathData, SettingsBS, colPhonebooksToBeInitialize, gStartUp, Environment.GetEnvironmentVariable("ODBCINI")}
@@ -266,6 +274,8 @@ Public Class MendsTests
                     End Using
                 Next
             End Using
+            ' The data sources that the Preferences' ODBC box drops down.
+            Assert.Contains("MendsContacts", modLotusNotes.ODBCGetList(True).Cast(Of String))
 
             appPathData = dir
             SettingsBS = New clsStructINISettings
@@ -307,6 +317,29 @@ Public Class MendsTests
             PropertiesWindow = Nothing
             MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
             gBuddy = saved(5) : appPath = saved(6) : SettingsBS = saved(7)
+        End Try
+    End Sub
+
+    ' Preferences, tones: the test button plays the selected busy tone, also one of two 375 ms parts (Australia).
+    <Fact>
+    Public Sub Preferences_ToneTest_PlaysTheBusyTone()
+        Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath, SettingsBS, goTones}
+        Dim tones As PropertiesTonesForm = Nothing
+        Try
+            SettingsBS = New clsStructINISettings With {.resvar = 0, .strCountryCode = "61"}
+            CreateProgramObjects()
+            goTones = New clsTones
+            goTones.InitiateTonesVariable()
+            tones = New PropertiesTonesForm
+            tones.Show()
+            tones.cboTones.SelectedIndex = 1
+            tones.cmdTest.PerformClick()
+            Assert.True(goTones.isPlaying)
+        Finally
+            goTones.StopPlay()
+            If tones IsNot Nothing Then tones.Dispose()
+            MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)
+            gBuddy = saved(5) : appPath = saved(6) : SettingsBS = saved(7) : goTones = saved(8)
         End Try
     End Sub
 

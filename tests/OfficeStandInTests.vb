@@ -219,23 +219,28 @@ Public Class OfficeStandInTests
     End Sub
 
     ' The calendar check: a profile made from an appointment ("MSOutlook <subject> <ID>") takes the
-    ' appointment's new times, one whose appointment is gone is removed, and the profiles are saved.
+    ' appointment's new times, one whose appointment is gone is removed, one whose subject has a comma
+    ' stays, and the profiles are saved.
     <Fact>
     Public Sub CalendarAppointmentMovesItsProfile()
         Dim today As String = Format(Now, "yyyy-MM-dd")
         File.WriteAllText(officeDir & "Outlook.txt", "[Appointment]" & vbLf & "EntryID=A1" & vbLf & "Subject=Team meeting" & vbLf &
-            "Start=" & today & " 10:00:00" & vbLf & "End=" & today & " 11:30:00" & vbLf)
+            "Start=" & today & " 10:00:00" & vbLf & "End=" & today & " 11:30:00" & vbLf & "[Appointment]" & vbLf & "EntryID=C3" & vbLf &
+            "Subject=Review, final" & vbLf & "Start=" & today & " 14:00:00" & vbLf & "End=" & today & " 15:00:00" & vbLf)
         Dim moved As New clsStrucProfile With {.Name = "MSOutlook Team meeting A1", .Active = "1", .StartDate = "20200101",
             .StartTime = "0800", .EndDate = "20200101", .EndTime = "0900"}
         colProfiles.Add(moved)
         colProfiles.Add(New clsStrucProfile With {.Name = "MSOutlook Lunch B2", .Active = "1"})
+        colProfiles.Add(New clsStrucProfile With {.Name = "MSOutlook Review; final C3", .Active = "1", .StartDate = Format(Now, "yyyyMMdd"),
+            .StartTime = "1400", .EndDate = Format(Now, "yyyyMMdd"), .EndTime = "1500"})
 
         OutlookCalendarCheck_Timer.Interval = 100
         OutlookCalendarCheck_Timer.Start()
-        Assert.True(PumpUntil(Function() colProfiles.Count = 1 AndAlso moved.StartTime = "1000", 10))
+        Assert.True(PumpUntil(Function() colProfiles.Count = 2 AndAlso moved.StartTime = "1000", 10))
         OutlookCalendarCheck_Timer.Stop()
         Assert.Equal({Format(Now, "yyyyMMdd"), "1000", Format(Now, "yyyyMMdd"), "1130"}, {moved.StartDate, moved.StartTime, moved.EndDate, moved.EndTime})
         Assert.Same(moved, colProfiles(1))
+        Assert.Equal("MSOutlook Review; final C3", CType(colProfiles(2), clsStrucProfile).Name)
         Assert.True(PumpUntil(Function() File.Exists(dataDir & "CALLPROFILE.TXT") AndAlso File.ReadAllText(dataDir & "CALLPROFILE.TXT").Contains("1130"), 5))
     End Sub
 

@@ -54,7 +54,7 @@ Public Class ServerJobsTests
     ' to 201 runs the five REQFORWARD steps of a BP server (types 3-6 off, then type 0 on with the target),
     ' each confirmed by its invoke ID, then queries again; the stand-in's answer checks the box, fills the
     ' target and marks the status-bar button. Eve's program, which monitors 100, is told; a later session
-    ' (a restart) is answered the same.
+    ' (a restart) is answered the same. On an MDE server an external target's steps carry the line access code once.
     <Fact>
     Public Sub DiversionIsSetAndTheAnswerShown()
         Using eve As New BSServerLineClient(program.Server, "201", "PBX1")
@@ -97,6 +97,19 @@ Public Class ServerJobsTests
             Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,0,0,$", Sent("REQFORWARD")(9))
             Assert.True(PumpUntil(Function() Not gBuddy.DiversionSet))
             Assert.False(CType(.StatusForward.Tag, strucButtonTag).Checked2)
+
+            ' A mobile target on an MDE server, busy and no answer: each step sends it with the line access code once.
+            SettingsBS.strPBX = "MDE"
+            SettingsBS.strLineAccess = "0"
+            .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "01711234567", .Server = "PBX1",
+                .Attribute = AllPhoneBooks.enumAttribute.Mobile}, True)
+            .Diversion_chkDirect.Checked = False
+            .Diversion_chkBusyExtern.Checked = True
+            .Diversion_chkNoAnswerIntern.Checked = True
+            PerformItemClick(.FeatureDiversionEditButtonApply)
+            Assert.True(PumpUntil(Function() Sent("REQFORWARD").Count = 12, 20))
+            Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,1,255,001711234567$", Sent("REQFORWARD")(10))
+            Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,2,255,001711234567$", Sent("REQFORWARD")(11))
         End With
     End Sub
 

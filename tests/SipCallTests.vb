@@ -59,9 +59,25 @@ Public Class SipCallTests
             End Sub)
     End Sub
 
+    ' WAP on (the DBC phone's features): the REGISTER that the stack sends at its start names the WAP host, here the
+    ' registrar, in its Call-Info.
+    <Fact>
+    Public Sub Sip_Wap_RegisterNamesTheWapHost()
+        Using registrar As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            RunWithSipStack(CType(registrar.Client.LocalEndPoint, IPEndPoint).Port,
+                Sub(localPort)
+                    Dim received As Threading.Tasks.Task(Of UdpReceiveResult) = registrar.ReceiveAsync()
+                    Assert.True(PumpUntil(Function() received.IsCompleted))
+                    Dim register As String = System.Text.Encoding.UTF8.GetString(received.Result.Buffer)
+                    Assert.StartsWith("REGISTER ", register)
+                    Assert.Contains("Call-Info: <wap://127.0.0.1:" & modApplication.SettingsBS.WAPPortLocal & ">", register)
+                End Sub, Sub(s) s.WAP = True)
+        End Using
+    End Sub
+
     ' Starts the SIP stack as the Connect button does (protocol SIP, registrar 127.0.0.1:registrarPort), runs
     ' body with the program's local SIP port, then disconnects and puts the globals back.
-    Friend Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer))
+    Friend Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer), Optional ByVal settings As Action(Of clsStructINISettings) = Nothing)
         Dim oldContext As SynchronizationContext = SynchronizationContext.Current
         Dim oldSettings As clsStructINISettings = modApplication.SettingsBS
         Dim oldProtocol As Integer = modApplication.protocolvar
@@ -92,6 +108,7 @@ Public Class SipCallTests
             modApplication.MainWindow = mainForm
             ' The BS server session is done (InitializeCommunications connects only after it).
             modApplication.ConnectInfo = New strucConnectInfo With {.BSServerconnected = True}
+            If settings IsNot Nothing Then settings(modApplication.SettingsBS)
 
             modApplication.MainWindow.InitializeCommunications(MainForm.enumConnectCommand.CONNECT_FORCED)
             Assert.NotNull(modApplication.goSIP)

@@ -212,6 +212,22 @@ Public Class TsapiCallTests
         Assert.Equal(modJournal.enumJournalStatus.Missed, [in].StatusID)
     End Sub
 
+    ' A text message to another phone (Send UM, Text): it goes to the telephone system and lands in the journal as
+    ' sent, ordered by the time it was sent.
+    <Fact>
+    Public Sub TextMessageLandsInTheJournal()
+        Connect("201")
+        Journal_GridCreate()
+        MainWindow.PhoneRichtTextTo.Text = "202"
+        MainWindow.NewUMradText.Checked = True
+        MainWindow.NewUMText.Text = "Call me"
+        MainWindow.PhoneControlToolStrip_SendUM.PerformClick()
+        Dim sent As modJournal.clsJournalData = MainWindow.JournalGridView.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CType(r.Tag, modJournal.clsJournalTag).JournalData).
+            Single(Function(j) j.TypFine = modJournal.enumJournalTypFine.TextSent)
+        Assert.Equal("202", sent.Number)
+        Assert.InRange(Date.ParseExact(sent.DateOrder, "yyyyMMddHHmmss", Nothing), Now.AddMinutes(-1), Now)
+    End Sub
+
     ' Settings as a user's SolvoLio.ini gives them (device, TSAPI server, protocol TSAPI, no BS server, the
     ' pop-up for ringing calls), a phone book that knows 201, then Connect as the program's connect does.
     Private Sub Connect(ByVal device As String)
