@@ -126,9 +126,9 @@ Public Class clsDockForm
 
                 Case enumDockPosition.LEFT
                     CurrentPosition = Cursor.Position
-                    ' Shows only when the cursor is at the edge now and was not on the last tick.
-                    ' Resting on the edge does not trigger again while a slide is under way,
-                    ' because WindowShow ignores STARTING and SHOW.
+                    ' Shows only when the cursor is at the edge now and was not on the last tick,
+                    ' so resting on the edge does not trigger again. WindowShow also ignores
+                    ' STARTING and SHOW, so a slide under way is not restarted.
                     If (CurrentPosition.X <= 0 And LastPosition.X > 0) Then
                         WindowShow()
                     End If
