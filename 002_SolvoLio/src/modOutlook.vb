@@ -1255,9 +1255,9 @@ Module modOutlook
                         End If
 
                         ' Profile names are kept as "MSOutlook <subject> <entry ID>", commas turned
-                        ' into semicolons as in the list above. A renamed appointment renames its
-                        ' profile and forces a rebuild.
-                        If objProfile.Name.ToUpper <> ("MSOUTLOOK " & Replace(Format(item.Subject, ""), ",", ";") & " " & OLID).ToUpper Then
+                        ' into semicolons. A name that differs from this item's slot, which the
+                        ' removal pass matches, is renamed and forces a rebuild.
+                        If UCase(objProfile.Name) <> "MSOUTLOOK " & arrOLEntryIDs(iPos) Then
                             objProfile.Name = "MSOutlook " & Replace(item.Subject, ",", ";") & " " & OLID
                             Rebuild = -1
                         End If
