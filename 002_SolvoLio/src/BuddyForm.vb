@@ -376,10 +376,12 @@ Public Class BuddyForm
 	End Sub
 
 	Private Sub lblGrip_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblGrip.MouseUp
-		dragging = False
 		rect.Location = New Point(Me.Left, Me.Top)
 		rect.Size = New Size(frmWidth, frmHeight)
 		ControlPaint.DrawReversibleFrame(rect, Color.Empty, FrameStyle.Thick)
+		' The size is applied only after a drag.
+		If Not dragging Then Exit Sub
+		dragging = False
 		Me.SuspendLayout()
 		' Minimum size is 120 x 120. The splitter is pulled up if it would leave less than 20
 		' pixels below it. For example, height 200 with split 190 gives split 170.

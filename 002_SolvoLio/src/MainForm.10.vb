@@ -128,7 +128,7 @@ Partial Public Class MainForm
                                     If Splash.Visible Then
                                         Splash.SendToBack()
                                     End If
-                                    ConnectInfo.ReasonText = ConnectInfo.ReasonText & vbCrLf & arrRes(SettingsBS.resvar, 57).Replace("xx1", SettingsBS.BSServerNamevar).Replace("xx2", SettingsBS.devicevar)
+                                    ConnectInfo.ReasonText = ConnectInfo.ReasonText & vbCrLf & arrRes(iLanguageIndex, 57).Replace("xx1", SettingsBS.BSServerNamevar).Replace("xx2", SettingsBS.devicevar)
                                     BSServerNotAllowed = True
                                 End If
                                 Try

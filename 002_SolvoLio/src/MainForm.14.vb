@@ -232,6 +232,11 @@ Partial Public Class MainForm
 
         CellPanelList.RemoveAllControls()
         CellPicCallState.RemoveAllControls()
+        CellPicDiversion.RemoveAllControls()
+        CellPicInfo.RemoveAllControls()
+        CellPicCalendar.RemoveAllControls()
+        CellCheckACD.RemoveAllControls()
+        CellPicLogged.RemoveAllControls()
 
         Dim CellToolTip As ToolTip
 

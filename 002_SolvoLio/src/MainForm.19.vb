@@ -227,10 +227,14 @@ Partial Public Class MainForm
                             ' after it are not dialed.
                             Exit Sub
                         Case 1
-                            ' The single hit is read at index 1. With two or more hits, Number
-                            ' keeps the value it had before this address.
+                            ' The single hit is read at index 1.
                             PB = PHBK.Data(1)
                             Number = PB.Number
+                        Case Else
+                            ' With two or more hits, the unique phonebook string is tried, and
+                            ' failing that the typed text is dialed, as the dial button does.
+                            PB = Books.UniqueStringFrom(Address)
+                            If PB.Number.Length > 0 Then Number = PB.Number Else Number = Address
                     End Select
 
                 End If

@@ -237,7 +237,13 @@ Partial Public Class MainForm
                 ' is appended to it before another try.
                 xLine.LoadXml(rspfilter)
             Catch
-                Exit Sub
+                ' A record that never parses would hold back every later one, so a chunk that
+                ' parses on its own is taken without the buffer.
+                Try
+                    xLine.LoadXml("<Document>" & strData & "</Document>")
+                Catch
+                    Exit Sub
+                End Try
             End Try
 
             ' The buffer is cleared only after a successful parse, so no partial record is lost.

@@ -85,6 +85,7 @@ Partial Public Class MainForm
                                 Data = Books.GetData(Buddy.PhonebookData.ID)
 
                                 intNewVal = False
+                                intTimeLast = 0
                                 blnresolved = False
 
                                 If Not Data Is Nothing Then

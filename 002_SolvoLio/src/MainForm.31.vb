@@ -206,6 +206,11 @@ Partial Public Class MainForm
                                 ' Data is read from index 1 here, so the single hit is at position
                                 ' 1.
                                 newphonebookrecord = CType(newbookitem.Data(1), SolvoLio.AllPhoneBooks.strucPhonebookData)
+                            Case Else
+                                ' With two or more hits, the number of the unique phonebook
+                                ' string is taken, as the SMS send does; without one the name is
+                                ' skipped.
+                                newphonebookrecord = Books.UniqueStringFrom(szNumber)
                         End Select
                     End If
 

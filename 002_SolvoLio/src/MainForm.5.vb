@@ -217,6 +217,10 @@ Partial Public Class MainForm
             'READ WHAT'S NOW ON SCREEN.
             getColorFromPoint = b.GetPixel(x, y)
         Catch
+        Finally
+            gfxDrawZone.Dispose()
+            gfxScreenshot.Dispose()
+            b.Dispose()
         End Try
     End Function
 

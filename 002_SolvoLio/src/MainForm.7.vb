@@ -464,7 +464,7 @@ Partial Public Class MainForm
                                 Try
                                     goTSAPI.CallDataAnalyse(1, CLASSTAPINewCommVar, gDevice)
                                 Catch oException As Exception
-                                    MsgBox(oException.Message & " " & oException.InnerException.Message)
+                                    MsgBox(oException.Message & " " & If(oException.InnerException IsNot Nothing, oException.InnerException.Message, ""))
                                 End Try
                                 Exit While
 
@@ -506,7 +506,7 @@ Partial Public Class MainForm
                                 Try
                                     goTSAPI.CallDataAnalyse(1, CLASSTAPINewCommVar, gDevice)
                                 Catch oException As Exception
-                                    log_add("TAPI", oException.Message & " " & oException.InnerException.Message)
+                                    log_add("TAPI", oException.Message & " " & If(oException.InnerException IsNot Nothing, oException.InnerException.Message, ""))
                                 End Try
                                 Exit While
 
@@ -516,7 +516,7 @@ Partial Public Class MainForm
                                 Try
                                     goTSAPI.CallDataAnalyse(1, CLASSTAPINewCommVar, gDevice)
                                 Catch oException As Exception
-                                    log_add("TAPI", oException.Message & " " & oException.InnerException.Message)
+                                    log_add("TAPI", oException.Message & " " & If(oException.InnerException IsNot Nothing, oException.InnerException.Message, ""))
                                 End Try
                                 Try
 

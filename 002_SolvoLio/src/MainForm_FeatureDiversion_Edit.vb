@@ -273,6 +273,7 @@ Partial Public Class MainForm
                         gBuddy.DiversionTarget = ""
                         gBuddy.DiversionServer = gDevice.TSAPIComputer
                         MainWindow.Make_Buddy_States(pcomm, gDevice, gBuddy)
+                        cmax = Communications.colCommunications.Count
 
 
                         If forwardexternflag = True Then
@@ -292,7 +293,7 @@ Partial Public Class MainForm
                     ' Dialing opens a new communication. This loop waits, at most 5 seconds (or
                     ' until midnight, where Timer starts again at 0), for the collection to grow,
                     ' pumping messages so the new entry can appear. It then clears the newest
-                    ' entry, ending the dial call.
+                    ' entry, ending the dial call; without a new entry nothing is cleared.
                     Try
                         Dim semtimer As Double = DateAndTime.Timer
                         While Communications.colCommunications.Count = cmax
@@ -300,7 +301,7 @@ Partial Public Class MainForm
                             Application.DoEvents()
                             If (DateAndTime.Timer - semtimer) > 5 Or DateAndTime.Timer < semtimer Then Exit While
                         End While
-                        Phone_Command("CLEAR", Communications.colCommunications.Item(Communications.colCommunications.Count), "", "", Nothing)
+                        If Communications.colCommunications.Count > cmax Then Phone_Command("CLEAR", Communications.colCommunications.Item(Communications.colCommunications.Count), "", "", Nothing)
 
                     Catch
 

@@ -373,7 +373,7 @@ Partial Public Class PropertiesForm
         Dim itemBuddyListView As New ListViewItem
         Dim blnFound As Boolean
         For Each itemBuddyListView In Buddy_lstviewColor.Items
-            If itemBuddyListView.Text = Buddy_cboState.SelectedItem.ToString Then
+            If itemBuddyListView.Text = Buddy_cboState.Text Then
                 blnFound = True
                 Exit For
             End If

@@ -65,7 +65,7 @@ Partial Public Class PropertiesForm
         Try
             itemToBeDragged(0) = CType(e.Item, ListViewItem)
             ' The allowed effect chosen here decides whether DragDrop clones or moves the item.
-            If Phonebook_CtrlPressed = True Then
+            If Profile_CtrlPressed = True Then
                 sender.DoDragDrop(itemToBeDragged(0), DragDropEffects.Copy)
             Else
                 sender.DoDragDrop(itemToBeDragged(0), DragDropEffects.Move)
@@ -77,7 +77,7 @@ Partial Public Class PropertiesForm
         Try
             Dim keyValue As Integer = e.KeyCode
             Select Case keyValue
-                Case Keys.Control
+                Case Keys.ControlKey
                     Profile_CtrlPressed = True
                 Case Else
                     Profile_CtrlPressed = False

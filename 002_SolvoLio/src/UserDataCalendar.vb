@@ -264,6 +264,7 @@ Public Class UserDataCalendar
 
                         Dim viewItem As New ListViewItem
                         Dim oldLviTime As New ListViewItem
+                        lviExists = False
 
                         For Each viewItem In ListView1.Items
                             ' Rows are matched by tag, so an appointment is listed only if its

@@ -250,6 +250,8 @@ Public Class clsDockForm
                             ' Starts one pixel below the working area. The first tick moves it up
                             ' by 60.
                             frmDockWindow.Top = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height + 1
+                            SetWindowsParam()
+
                             SizingTimer.Start()
                     End Select
 

@@ -465,7 +465,8 @@ Public Class clsNavigate
                     posNextDelimiter = strAllContacts.IndexOf("</body", I + CurrentDelimiter.Length, StringComparison.OrdinalIgnoreCase)
                     strAllContacts = strAllContacts.Substring(I, posNextDelimiter - I)
 
-                    II = I + CurrentDelimiter.Length
+                    ' The body now starts at 0, so the search goes on right after its tag.
+                    II = CurrentDelimiter.Length
                     I = -1
 
                     While (True)

@@ -910,10 +910,9 @@ Public Class clsSIP2
                             If MAX_LINES = 1 Then
                                 Line = 1
                             Else
-                                ' Clears the highest-numbered line that has a session id, which is
-                                ' not necessarily the line of CurComm.
+                                ' Clears the line of CurComm, found by its call id as HOLD does.
                                 For Line = MAX_LINES To LINE_BASE Step -1
-                                    If goSIP.CallSessions(Line).GetSessionId <> 0 Then
+                                    If goSIP.CallSessions(Line).GetSessionId = CurComm.CallData.CTI_CallID Then
                                         JiP = True
                                         Exit For
                                     End If

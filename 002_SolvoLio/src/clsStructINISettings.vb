@@ -413,7 +413,7 @@ Public Class clsStructINISettings
     ''' </summary>
     Public SIPDiversionSet As String = "*21*TARGET#"
     Public SIPDiversionReset As String = "#21#"
-    Public SIPDiversionSetExtern As String = "*22#TARGET#"
+    Public SIPDiversionSetExtern As String = "*22*TARGET#"
     Public SIPDiversionResetExtern As String = "#22#"
     Public DiversionExtern As String = ""
     Public NewCommType As Integer = 1

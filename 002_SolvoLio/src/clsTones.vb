@@ -340,8 +340,8 @@ Public Class clsTones
         Try
             ' play the tone
             Dim nn = DSEnum.GetCount
-            ' using right device
-            For i = DSEnum.GetCount To 1 Step -1
+            ' using right device; a description that names none ends at 1, the primary driver
+            For i = DSEnum.GetCount To 2 Step -1
                 If DSEnum.GetDescription(i).ToUpper = oTone.AudioDeviceDescription.ToUpper Then
                     Exit For
                 End If

@@ -17,10 +17,11 @@ Public Class clsToolStripEx
             If m.Msg = &H21 AndAlso Me.CanFocus AndAlso Not Me.Focused Then
                 Me.Focus()
             End If
-            ' Every message is still passed on, whether or not focus was taken.
-            MyBase.WndProc(m)
         Catch
         End Try
+        ' Every message is still passed on, whether or not focus was taken. It runs outside the
+        ' Try, so an error of an item's handler is reported as on any other tool strip.
+        MyBase.WndProc(m)
     End Sub
 
 

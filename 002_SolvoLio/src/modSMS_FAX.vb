@@ -101,8 +101,8 @@ Module modSMS_FAX
         ' adds the row only after a part was sent, and the server's result updates it later.
         If SettingsBS.SMSLocalServervar = 2 Then
 
-            ' Opens the port and sets baudOK. When no baud rate answered, sending is skipped for
-            ' every part below.
+            ' Opens the port and sets baudOK for the first part. When no baud rate answered, that
+            ' part is skipped.
             SMSAutoBaud()
             rownum = SMSComm.SMSGrid.Rows.Add(1)
             SMSComm.SMSGrid.Rows(rownum).Cells(2).Value = PhoneData.Name
@@ -145,6 +145,8 @@ Module modSMS_FAX
 
             Try
                 If SettingsBS.SMSLocalServervar = 2 Then
+                    ' SMSSendLocal closes the port after each part, so it is opened again for the next.
+                    If SMScount > 1 Then SMSAutoBaud()
                     If baudOK Then
                         SMSstatus = SMSSendLocal(strSendPhone, putpart)
                         Select Case SMSstatus

@@ -120,10 +120,13 @@ Public XMLSum As String = ""
                         System.Threading.Thread.Sleep(200)
                         Dim ReadBytes As Integer = reader.Read(TestChar, 0, 4096)
                         data = New String(TestChar)
-                        If data.Length > 0 Then
+                        If ReadBytes > 0 Then
                             ' Read returns how many chars it filled, at most 4096. Only that
                             ' prefix of the buffer is passed on.
                             RaiseEvent Data_Received(data.Substring(0, ReadBytes))
+                        Else
+                            ' 0: the server closed the response, which is reported as its end below.
+                            Exit While
                         End If
                     Catch ex As Exception
                         ' The Try keeps an exception thrown by a handler from escaping the
