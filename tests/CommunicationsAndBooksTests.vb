@@ -274,6 +274,11 @@ Public Class CommunicationsAndBooksTests
         Assert.Null(MainWindow.CellPanelList.Item(6))
         Assert.Equal(-1, far.Row)
         Assert.Equal(-1, far.CellListIndex)
+        ' Built again (Preferences' new rows or columns): each cell's indicators are its own.
+        MainWindow.Initiate_BuddyField()
+        For Each list As ControlList In {MainWindow.CellPicDiversion, MainWindow.CellPicInfo, MainWindow.CellPicCalendar, MainWindow.CellCheckACD, MainWindow.CellPicLogged}
+            Assert.Same(MainWindow.CellPanelList.Item(4), list.Item(4).Parent)
+        Next
     End Sub
 
 End Class

@@ -262,6 +262,56 @@ Public Class JobsTests
         End Try
     End Sub
 
+    ' The fax monitor (Fax_Start: the SUM server's MONITOR stream on port 9902): a record that doesn't parse is
+    ' passed over and the next one lands in the fax journal; when the server closes the stream, the monitor
+    ' reports its end and connects again.
+    <Fact>
+    Public Sub FaxMonitorSkipsABadRecordAndConnectsAgainWhenTheStreamEnds()
+        colFaxData.Clear()
+        Dim handle As IntPtr = MainWindow.Handle ' the stream's end reaches the form through Invoke
+        gDevice.Device = "201"
+        SettingsBS.SUMServerFaxnamevar = "127.0.0.1"
+        Dim listener As New TcpListener(IPAddress.Loopback, 9902)
+        Dim connections As Integer = 0
+        listener.Start()
+        Dim server As New Thread(Sub()
+                                     Try
+                                         Do
+                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                                                 Dim reader As New StreamReader(stream)
+                                                 Do While reader.ReadLine() <> ""
+                                                 Loop
+                                                 connections += 1
+                                                 For Each part As String In {"HTTP/1.0 200 OK" & vbCrLf & vbCrLf,
+                                                     "<UID1><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID2>",
+                                                     "<UID3><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID3>"}
+                                                     Dim bytes() As Byte = Encoding.ASCII.GetBytes(part)
+                                                     stream.Write(bytes, 0, bytes.Length)
+                                                     Thread.Sleep(600)
+                                                 Next
+                                             End Using
+                                         Loop
+                                     Catch
+                                         ' The listener was stopped.
+                                     End Try
+                                 End Sub) With {.IsBackground = True}
+        server.Start()
+        Dim savedProxy As IWebProxy = WebRequest.DefaultWebProxy
+        Try
+            WebRequest.DefaultWebProxy = New WebProxy()
+            Fax_Start()
+            Assert.True(PumpUntil(Function() colFaxData.Count = 1, 5))
+            Assert.Equal("UID3", CType(colFaxData(1), strucFaxJournal).ID)
+            Assert.True(PumpUntil(Function() connections = 2, 10), connections & " connection(s)")
+        Finally
+            MainWindow.myWebRequest.StopRequest()
+            PumpUntil(Function() False, 1)
+            CType(GetType(MainForm).GetProperty("FaxStartTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainWindow), System.Windows.Forms.Timer).Stop()
+            WebRequest.DefaultWebProxy = savedProxy
+            listener.Stop()
+        End Try
+    End Sub
+
     ' ---- plumbing ----
 
     Private Shared Function FreeTcpPort() As Integer

@@ -157,6 +157,12 @@ Public Class MainWindowTests
                       GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainWindow.lblGrip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
                   Next
                   Assert.Equal(size, MainWindow.Size)
+                  ' The buddy window's grip: the same click keeps its size too.
+                  size = BuddyWindow.Size
+                  For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                      GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(BuddyWindow.lblGrip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
+                  Next
+                  Assert.Equal(size, BuddyWindow.Size)
               End Sub)
     End Sub
 
@@ -226,6 +232,13 @@ Public Class MainWindowTests
             Assert.False(BuddyWindow.Visible)
             Cursor.Position = New Drawing.Point(0, 300)
             Assert.True(PumpUntil(Function() BuddyWindow.Visible, 3))
+            ' Docked at the bottom and minimized: the pointer at the bottom edge shows it again.
+            BuddyDock(clsDockForm.enumDockPosition.BOTTOM)
+            Cursor.Position = New Drawing.Point(400, 300)
+            PumpUntil(Function() False, 1)
+            BuddyWindow.WindowState = FormWindowState.Minimized
+            Cursor.Position = New Drawing.Point(400, Screen.PrimaryScreen.WorkingArea.Height - 1)
+            Assert.True(PumpUntil(Function() BuddyWindow.WindowState = FormWindowState.Normal, 3))
         Finally
             BuddyDock(0)
         End Try

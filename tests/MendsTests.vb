@@ -232,6 +232,11 @@ Public Class MendsTests
                 "<span class=""street-address"">Vej 1</span><span class=""postal-code"">1000</span><span class=""locality"">Kobenhavn</span></div>", r.Split("|"c)))) & "</body></html>"
             contacts = GetContactMain("33123456", "DK")
             Assert.Equal({"Mustermann Erika", "Muster Max"}, contacts.Cast(Of clsNavigate.clsContact).Select(Function(c) c.NameTotal))
+            ' A French directory's page with its head: the first record is found too.
+            page = "<html><head><title>118 218</title></head><body>" & String.Concat({"Dupont Jean|01 23 45 67 89", "Martin Anne|01 98 76 54 32"}.Select(Function(r) String.Format(
+                "<div class=""infosPermanentes""><p class=""phoneResultat"">{1}</p><a class=""nomResultat"">{0}</a><span class=""adresseResultat"">1 rue X</span></div>", r.Split("|"c)))) & "</body></html>"
+            contacts = GetContactMain("0123456789", "FR")
+            Assert.Equal({"Dupont Jean", "Martin Anne"}, contacts.Cast(Of clsNavigate.clsContact).Select(Function(c) c.NameTotal))
         Finally
             WebRequest.DefaultWebProxy = savedProxy
             listener.Stop()

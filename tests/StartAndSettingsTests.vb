@@ -155,6 +155,9 @@ Public Class StartAndSettingsTests
             PropertiesWindow.Buddy_cmdAllow.PerformClick()
             Assert.False(PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).ReadOnly)
             PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).Value = True
+            ' A typed text in the state box names no state: the icon box's tick redraws the sample all the same.
+            PropertiesWindow.Buddy_cboState.Text = "typed"
+            PropertiesWindow.Buddy_chkUseIcon.Checked = Not PropertiesWindow.Buddy_chkUseIcon.Checked
             ' Profile > add: the new profile's dates are today's, as the profile file holds them (issue 34).
             PropertiesWindow.SelectNodeWithTag("PROFILE")
             PropertiesWindow.AddNewProfileToolStripMenuItem.PerformClick()

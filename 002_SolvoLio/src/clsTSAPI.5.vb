@@ -545,11 +545,11 @@ Partial Public Class clsTSAPI
             If SettingsBS.strPBX <> "BP" Then
                 SettingsBS.strPBX = "BP"
                 write_ini(False)
-            End If
-        Else
-            If SettingsBS.strPBX <> "MDE" Then
-                SettingsBS.strPBX = "MDE"
-                write_ini(False)
+            Else
+                If SettingsBS.strPBX <> "MDE" Then
+                    SettingsBS.strPBX = "MDE"
+                    write_ini(False)
+                End If
             End If
         End If
 
