@@ -70,9 +70,9 @@ Namespace DxVBLibA
             Return Descriptions(index - 1)
         End Function
 
-        ''' <summary>An index that names no device is refused, as the enumeration's own is.</summary>
+        ''' <summary>An index that names no device gives the default device ("").</summary>
         Public Function GetGuid(ByVal index As Integer) As String
-            If index < 1 Or index > Guids.Length Then Throw New ArgumentException("Invalid enumeration index " & index)
+            If index < 1 Or index > Guids.Length Then Return ""
             Return Guids(index - 1)
         End Function
     End Class

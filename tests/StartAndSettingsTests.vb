@@ -155,8 +155,8 @@ Public Class StartAndSettingsTests
             PropertiesWindow.Buddy_cmdAllow.PerformClick()
             Assert.False(PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).ReadOnly)
             PropertiesWindow.Buddy_GridGeneral.Rows(1).Cells(0).Value = True
-            ' A typed text in the state box names no state: the icon box's tick redraws the sample all the same.
-            PropertiesWindow.Buddy_cboState.Text = "typed"
+            ' With no state chosen in the state box, the icon box's tick redraws the sample all the same.
+            PropertiesWindow.Buddy_cboState.SelectedIndex = -1
             PropertiesWindow.Buddy_chkUseIcon.Checked = Not PropertiesWindow.Buddy_chkUseIcon.Checked
             ' Profile > add: the new profile's dates are today's, as the profile file holds them (issue 34).
             PropertiesWindow.SelectNodeWithTag("PROFILE")
