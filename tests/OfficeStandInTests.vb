@@ -249,7 +249,7 @@ Public Class OfficeStandInTests
     Public Sub BuddyBusyTimeShowsOnTheBuddy()
         SettingsBS.BuddyIconMask = "11110000"
         SettingsBS.maxrow = 1 : SettingsBS.maxcol = 2
-        File.WriteAllText(officeDir & "Outlook.txt", "[Contact]" & vbLf & "FileAs=Carl Berg" & vbLf & "[Appointment]" & vbLf &
+        File.WriteAllText(officeDir & "Outlook.txt", "[Contact]" & vbLf & "FileAs=Carl Berg" & vbLf & "BusinessTelephoneNumber=0171 7654321" & vbLf & "[Appointment]" & vbLf &
             "Folder=Carl Berg/Calendar" & vbLf & "Start=" & Format(Now.AddHours(-1), "yyyy-MM-dd HH:mm:ss") & vbLf &
             "End=" & Format(Now.AddHours(1), "yyyy-MM-dd HH:mm:ss") & vbLf)
         Dim data As New AllPhoneBooks.strucPhonebookData With {.Name = "Carl Berg", .Number = "0171 7654321",
@@ -270,6 +270,27 @@ Public Class OfficeStandInTests
         Assert.Equal(2, carl.CalendarSet2)
         Assert.NotNull(CType(MainWindow.CellPicCalendar(carl.CellListIndex), PictureBox).Image)
         Assert.False(free.CalendarSet)
+
+        ' The worker that the start runs beside the timer: a buddy from a book that isn't Outlook's, checked after the
+        ' busy one, takes no calendar state from it.
+        File.WriteAllText(dataDir & "Team.csv", "Eve Stone,201,id1,,2" & vbCrLf, Encoding.Unicode)
+        StartWithBooks("Phonebook=OL", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Contacts",
+                       "Phonebook=Team", "_Active=yes", "_SourceType=1", "_FileName=Team.csv")
+        Synchronise()
+        carl.PhonebookData = Books.colPhonebooks(2).DataGrid.Rows(0).Tag
+        carl.CalendarSet2 = 0
+        Dim eve As New AllBuddies.strucBuddy With {.BuddyName = "Eve Stone", .PhonebookData = Books.colPhonebooks(3).DataGrid.Rows(0).Tag}
+        group.Nodes.Add(New TreeNode("Eve Stone") With {.Tag = eve})
+        Dim worker As New Threading.Thread(Sub() GetType(MainForm).GetMethod("OutlookCalendarVisibilityBackGroundWorker_DoWork",
+            Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainWindow, {Nothing, Nothing})) With {.IsBackground = True}
+        worker.Start()
+        Try
+            Assert.True(PumpUntil(Function() carl.CalendarSet2 = 2, 10))
+            PumpUntil(Function() False, 1)
+            Assert.Equal(0, eve.CalendarSet2)
+        Finally
+            worker.Abort()
+        End Try
     End Sub
 
 End Class

@@ -47,6 +47,17 @@ Public Class ServerJobsTests
             Dim balloon As clsBalloonInfo = .NotifyIconMain.Tag
             Assert.Equal(-10, CInt(balloon.ID))
             Assert.Contains("Eve Stone", balloon.UniqueName)
+            ' Her entry twice in the book: "Name (A number)", as a pick from the book puts it in the box, still names
+            ' her after another recipient.
+            Dim found As New AllPhoneBooks.strucPhonebook
+            Books._Search("Eve Stone", True, False, AllPhoneBooks.enumAnalysis.NameNumber, found)
+            Dim entry As AllPhoneBooks.strucPhonebookData = found.Data(1)
+            Books.GetBookByGUID(entry.PhoneBookGUID).AddPhoneData(entry)
+            .PhoneRichtTextTo.Text = "202; " & Books.UniqueStringTo(entry)
+            .PhoneInstantMessage.RTFMessageSend.Text = "Again"
+            .PhoneControlToolStrip_SendIM.PerformClick()
+            Assert.True(PumpUntil(Function() Sent("SENDINSTANTMESSAGE").Count = 4)) ' the third is her answer
+            Assert.StartsWith("SENDINSTANTMESSAGE," & strResponseKey & ",100,PBX1,,202$$PBX1||201$$PBX1||100$$PBX1,", Sent("SENDINSTANTMESSAGE")(3))
         End With
     End Sub
 

@@ -13,14 +13,15 @@ Public Class SipCallTests
     Private Shared mainForm As MainForm
 
     ' Placing a call: Phone_Command DIAL reaches a sipp UAS, the call shows connected in Communications,
-    ' Phone_Command CLEAR ends it with a BYE that sipp sees (sipp exits 0 only after BYE/200).
+    ' Phone_Command CLEAR ends it with a BYE that sipp sees (sipp exits 0 only after BYE/200). With a second call
+    ' on the next line, CLEAR ends the call that it is given.
     <Fact>
     Public Sub Sip_Dial_ConnectsToUas_AndClearSendsBye()
         Dim sippPort As Integer = FreeUdpPort(1)
         RunWithSipStack(sippPort,
             Sub(localPort)
                 ' sipp starts after the stack: a sipp UAS aborts on the REGISTER that the stack sends at its start.
-                Using sipp As New Sipp("-sn uas -m 1", sippPort)
+                Using sipp As New Sipp("-sn uas -m 2", sippPort)
                     modApplication.Phone_Command("DIAL", Nothing, "200")
                     Dim call1 As AllCommunications.clsCommunication = WaitForCall(AllCommunications.enumConnectionState.Connected)
                     Assert.NotNull(call1)
@@ -28,12 +29,53 @@ Public Class SipCallTests
                     Assert.Equal("200", call1.CallData.CTI_Caller)
                     Assert.Equal(AllCommunications.enumConnectionState.Connected, TabState(call1))
 
+                    modApplication.Phone_Command("DIAL", Nothing, "201")
+                    Dim call2 As AllCommunications.clsCommunication = Nothing
+                    Assert.True(PumpUntil(Function()
+                                              call2 = modApplication.Communications.colCommunications.Cast(Of AllCommunications.clsCommunication)().FirstOrDefault(Function(c) c IsNot call1 AndAlso c.CallData.ConnectionState = AllCommunications.enumConnectionState.Connected)
+                                              Return call2 IsNot Nothing
+                                          End Function))
                     modApplication.Phone_Command("CLEAR", call1)
                     Assert.Equal(AllCommunications.enumConnectionState.Idle, call1.CallData.ConnectionState)
+                    Assert.Equal(AllCommunications.enumConnectionState.Connected, call2.CallData.ConnectionState)
+                    modApplication.Phone_Command("CLEAR", call2)
                     Assert.Equal(0, sipp.WaitExit())
                     Assert.DoesNotContain(call1, modApplication.Communications.colCommunications.Cast(Of Object))
                 End Using
             End Sub)
+    End Sub
+
+    ' Call diversion by dialled codes (SIPDiversion): Apply with "direct" to a mobile number dials the external set
+    ' code with the target and clears that call; Apply unchecked dials the reset code while a call is connected,
+    ' and clears the code's call, not that one.
+    <Fact>
+    Public Sub Sip_Diversion_DialsTheCodesAndClearsOnlyTheirCalls()
+        Dim sippPort As Integer = FreeUdpPort(1)
+        Dim messages As String = IO.Path.Combine(TestHelpers.NewTempDir(), "messages.log")
+        Dim sippSaw As Func(Of String, Integer) = Function(text) If(IO.File.Exists(messages), Split(IO.File.ReadAllText(messages), text).Length - 1, 0)
+        RunWithSipStack(sippPort,
+            Sub(localPort)
+                Using sipp As New Sipp("-sn uas -m 3 -trace_msg -message_file " & messages, sippPort)
+                    With modApplication.MainWindow
+                        .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "01711234567",
+                            .Attribute = AllPhoneBooks.enumAttribute.Mobile}, True)
+                        .Diversion_chkDirect.Checked = True
+                        PerformItemClick(.FeatureDiversionEditButtonApply)
+                        Assert.True(PumpUntil(Function() sippSaw("BYE sip:") = 1))
+                        Assert.Matches("INVITE sip:\*22\*\d+#@", IO.File.ReadAllText(messages))
+
+                        modApplication.Phone_Command("DIAL", Nothing, "200")
+                        Dim call1 As AllCommunications.clsCommunication = WaitForCall(AllCommunications.enumConnectionState.Connected)
+                        .Diversion_chkDirect.Checked = False
+                        PerformItemClick(.FeatureDiversionEditButtonApply)
+                        Assert.True(PumpUntil(Function() sippSaw("BYE sip:") = 2))
+                        Assert.Contains("INVITE sip:#22#@", IO.File.ReadAllText(messages))
+                        Assert.Equal(AllCommunications.enumConnectionState.Connected, call1.CallData.ConnectionState)
+                        modApplication.Phone_Command("CLEAR", call1)
+                        Assert.Equal(0, sipp.WaitExit())
+                    End With
+                End Using
+            End Sub, Sub(s) s.SIPDiversion = True)
     End Sub
 
     ' An incoming call: sipp's INVITE shows an alerting call; Phone_Command ANSWER connects it (sipp's ACK),
