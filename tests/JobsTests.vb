@@ -273,29 +273,16 @@ Public Class JobsTests
         SettingsBS.SUMServerFaxnamevar = "127.0.0.1"
         Dim listener As New TcpListener(IPAddress.Loopback, 9902)
         Dim connections As Integer = 0
-        listener.Start()
-        Dim server As New Thread(Sub()
-                                     Try
-                                         Do
-                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
-                                                 Dim reader As New StreamReader(stream)
-                                                 Do While reader.ReadLine() <> ""
-                                                 Loop
-                                                 connections += 1
-                                                 For Each part As String In {"HTTP/1.0 200 OK" & vbCrLf & vbCrLf,
-                                                     "<UID1><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID2>",
-                                                     "<UID3><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID3>"}
-                                                     Dim bytes() As Byte = Encoding.ASCII.GetBytes(part)
-                                                     stream.Write(bytes, 0, bytes.Length)
-                                                     Thread.Sleep(600)
-                                                 Next
-                                             End Using
-                                         Loop
-                                     Catch
-                                         ' The listener was stopped.
-                                     End Try
-                                 End Sub) With {.IsBackground = True}
-        server.Start()
+        Serve(listener, Sub(stream)
+                            connections += 1
+                            For Each part As String In {"HTTP/1.0 200 OK" & vbCrLf & vbCrLf,
+                                "<UID1><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID2>",
+                                "<UID3><TYPE>FAX</TYPE><USER>201</USER><STATE>NEW</STATE></UID3>"}
+                                Dim bytes() As Byte = Encoding.ASCII.GetBytes(part)
+                                stream.Write(bytes, 0, bytes.Length)
+                                Thread.Sleep(600)
+                            Next
+                        End Sub)
         Dim savedProxy As IWebProxy = WebRequest.DefaultWebProxy
         Try
             WebRequest.DefaultWebProxy = New WebProxy()

@@ -199,27 +199,14 @@ Public Class MendsTests
             "<td class=""col2"">Hauptstr. 1</td><td class=""col3"">10115 Berlin</td><td class=""col4"">030 1234567</td></tr></table></body></html>"
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         Dim requests As Integer = 0
-        listener.Start()
         ' The directory behind a proxy on this machine: every request gets the page.
-        Dim server As New Thread(Sub()
-                                     Try
-                                         Do
-                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
-                                                 Dim reader As New StreamReader(stream)
-                                                 Do While reader.ReadLine() <> ""
-                                                 Loop
-                                                 requests += 1
-                                                 Dim body() As Byte = Text.Encoding.UTF8.GetBytes(page)
-                                                 Dim head() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/html" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
-                                                 stream.Write(head, 0, head.Length)
-                                                 stream.Write(body, 0, body.Length)
-                                             End Using
-                                         Loop
-                                     Catch
-                                         ' The listener was stopped.
-                                     End Try
-                                 End Sub) With {.IsBackground = True}
-        server.Start()
+        Serve(listener, Sub(stream)
+                            requests += 1
+                            Dim body() As Byte = Text.Encoding.UTF8.GetBytes(page)
+                            Dim head() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: text/html" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                            stream.Write(head, 0, head.Length)
+                            stream.Write(body, 0, body.Length)
+                        End Sub)
         Dim savedProxy As IWebProxy = WebRequest.DefaultWebProxy
         Try
             WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(listener.LocalEndpoint, IPEndPoint).Port)

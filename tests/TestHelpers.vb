@@ -23,6 +23,27 @@ Public Module TestHelpers
         Return d & Path.DirectorySeparatorChar
     End Function
 
+    ' A server on the listener, on a background thread: it reads each request's head and hands the connection to
+    ' answer, until the listener is stopped.
+    Public Sub Serve(ByVal listener As TcpListener, ByVal answer As Action(Of NetworkStream))
+        listener.Start()
+        Dim server As New Thread(Sub()
+                                     Try
+                                         Do
+                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                                                 Dim reader As New StreamReader(stream)
+                                                 Do While reader.ReadLine() <> ""
+                                                 Loop
+                                                 answer(stream)
+                                             End Using
+                                         Loop
+                                     Catch
+                                         ' The listener was stopped.
+                                     End Try
+                                 End Sub) With {.IsBackground = True}
+        server.Start()
+    End Sub
+
     Public Function StartProgram(exe As String, args As String, workDir As String) As Process
         Dim psi As New ProcessStartInfo()
         If Type.GetType("Mono.Runtime") IsNot Nothing Then
