@@ -152,17 +152,16 @@ Public Class MainWindowTests
     <Fact>
     Public Sub ResizeGrip_ClickWithoutDrag_KeepsTheSize()
         Shown(Sub()
-                  Dim size As Drawing.Size = MainWindow.Size
-                  For Each name As String In {"OnMouseDown", "OnMouseUp"}
-                      GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainWindow.lblGrip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
-                  Next
-                  Assert.Equal(size, MainWindow.Size)
-                  ' The buddy window's grip: the same click keeps its size too.
-                  size = BuddyWindow.Size
-                  For Each name As String In {"OnMouseDown", "OnMouseUp"}
-                      GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(BuddyWindow.lblGrip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
-                  Next
-                  Assert.Equal(size, BuddyWindow.Size)
+                  Dim clickKeepsTheSize As Action(Of Form, Control) = Sub(window, grip)
+                                                                          Dim size As Drawing.Size = window.Size
+                                                                          For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                                                                              GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grip, {New MouseEventArgs(MouseButtons.Left, 1, 4, 4, 0)})
+                                                                          Next
+                                                                          Assert.Equal(size, window.Size)
+                                                                      End Sub
+                  clickKeepsTheSize(MainWindow, MainWindow.lblGrip)
+                  ' The buddy window's grip likewise.
+                  clickKeepsTheSize(BuddyWindow, BuddyWindow.lblGrip)
               End Sub)
     End Sub
 
