@@ -351,6 +351,7 @@ Partial Public Class AllPhoneBooks
                     reader.Close()
                 Catch
                 End Try
+                Return True
             ' Other sources are not read, and the book data stays unchanged.
             Case Else
                 'more to read other sources

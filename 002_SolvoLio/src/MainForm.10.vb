@@ -214,7 +214,7 @@ Partial Public Class MainForm
                         'Write all values to SolvoLio.ini
                         If Len(strINIcontent) < 2 Then
                             log_add("TCP", "INI-data from Server are not available or corrupted. Use local SolvoLio.ini Settings.")
-                            MsgBox(arrRes(SettingsBS.resvar, 40), vbOKOnly, ProductName)
+                            MsgBox(arrRes(If(SettingsBS.resvar = 99, clsGeneral.LanguageDefault(), SettingsBS.resvar), 40), vbOKOnly, ProductName)
                             settingsreadfinished = True
                         Else
                             strINIcontent = clsGeneral.prepareFromSend(strINIcontent)

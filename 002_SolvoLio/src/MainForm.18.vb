@@ -794,14 +794,18 @@ Partial Public Class MainForm
                                         Catch
                                         End Try
 
-                                        varode.Attribute = enumAttribute.Business
+                                        ' A configured phone attribute is kept; an entry whose field has none becomes
+                                        ' Business, or Intern when the number is short enough.
+                                        If varode.Attribute = enumAttribute.Undefined Then
+                                            varode.Attribute = enumAttribute.Business
 
-                                        Try
-                                            If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                varode.Attribute = enumAttribute.Intern
-                                            End If
-                                        Catch
-                                        End Try
+                                            Try
+                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    varode.Attribute = enumAttribute.Intern
+                                                End If
+                                            Catch
+                                            End Try
+                                        End If
 
                                         ' Only the external kinds lose the trunk access code; an
                                         ' Intern number is left as read.
@@ -1272,14 +1276,18 @@ Partial Public Class MainForm
                                         Catch
                                         End Try
 
-                                        varode.Attribute = enumAttribute.Business
+                                        ' A configured phone attribute is kept; an entry whose field has none becomes
+                                        ' Business, or Intern when the number is short enough.
+                                        If varode.Attribute = enumAttribute.Undefined Then
+                                            varode.Attribute = enumAttribute.Business
 
-                                        Try
-                                            If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                varode.Attribute = enumAttribute.Intern
-                                            End If
-                                        Catch
-                                        End Try
+                                            Try
+                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    varode.Attribute = enumAttribute.Intern
+                                                End If
+                                            Catch
+                                            End Try
+                                        End If
 
                                         Select Case varode.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
@@ -1445,14 +1453,18 @@ Partial Public Class MainForm
                                         Catch
                                         End Try
 
-                                        varode.Attribute = enumAttribute.Business
+                                        ' A configured phone attribute is kept; an entry whose field has none becomes
+                                        ' Business, or Intern when the number is short enough.
+                                        If varode.Attribute = enumAttribute.Undefined Then
+                                            varode.Attribute = enumAttribute.Business
 
-                                        Try
-                                            If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                varode.Attribute = enumAttribute.Intern
-                                            End If
-                                        Catch
-                                        End Try
+                                            Try
+                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    varode.Attribute = enumAttribute.Intern
+                                                End If
+                                            Catch
+                                            End Try
+                                        End If
 
                                         Select Case varode.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
@@ -1638,14 +1650,18 @@ Partial Public Class MainForm
                                         Catch
                                         End Try
 
-                                        varode.Attribute = enumAttribute.Business
+                                        ' A configured phone attribute is kept; an entry whose field has none becomes
+                                        ' Business, or Intern when the number is short enough.
+                                        If varode.Attribute = enumAttribute.Undefined Then
+                                            varode.Attribute = enumAttribute.Business
 
-                                        Try
-                                            If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                varode.Attribute = enumAttribute.Intern
-                                            End If
-                                        Catch
-                                        End Try
+                                            Try
+                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    varode.Attribute = enumAttribute.Intern
+                                                End If
+                                            Catch
+                                            End Try
+                                        End If
 
                                         Select Case varode.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4

@@ -244,7 +244,10 @@ Partial Public Class MainForm
 
             strMessage = Join(colPhoneNumbers.ToArray, "||")
 
-        Catch : End Try
+        Catch
+            ' Without its whole recipient list the message isn't sent.
+            Exit Sub
+        End Try
 
         Try
             If PhoneInstantMessage.RTFMessageSend.Text.Length = 0 Then

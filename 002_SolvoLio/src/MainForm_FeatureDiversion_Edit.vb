@@ -181,7 +181,8 @@ Partial Public Class MainForm
 
 
         ' The timer is stopped at entry so a tick cannot start again while this one waits or pumps
-        ' messages. Only a sent request restarts it, so each step runs after the previous reply.
+        ' messages. A sent request restarts it after its reply, so each step runs after the previous
+        ' one's reply; a step that sent nothing restarts it at once.
         ForwardTimer.Stop()
 
         Try
@@ -632,6 +633,9 @@ Partial Public Class MainForm
                             End If
 
 
+                        Else
+                            ' A step that sent nothing still goes on to the next one.
+                            ForwardTimer.Start()
                         End If
 
                         forwardcounter = forwardcounter + 1

@@ -32,11 +32,14 @@ Partial Public Class MainForm
 					BuddyPanel = CType(CellPanelList(Index), CustomPanelControl.CustomPanel)
 					Buddy = CType(BuddyPanel.Tag, AllBuddies.strucBuddy)
 					' An empty path leaves the panel unchanged. Otherwise the photo is fetched
-					' with WebRequest on every hover, and the handler waits for the response. Any
-					' failure leaves BuddyImage as Nothing.
+					' with WebRequest on every hover, and the handler waits for the response. The
+					' panel gets a copy, so the response is closed at once. Any failure leaves
+					' BuddyImage as Nothing.
 					If Buddy.PhonebookData.PicturePathName.Length > 0 Then
 						Try
-							BuddyImage = System.Drawing.Image.FromStream(WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse().GetResponseStream())
+							Using Response As WebResponse = WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse(), Picture As System.Drawing.Image = System.Drawing.Image.FromStream(Response.GetResponseStream())
+								BuddyImage = New System.Drawing.Bitmap(Picture)
+							End Using
 						Catch ex As Exception
 
 						End Try

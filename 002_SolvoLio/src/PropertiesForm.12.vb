@@ -230,7 +230,7 @@ Partial Public Class PropertiesForm
                         If strName.Length > 24 Then strName = strName.Substring(0, 24)
                         strName = clsGeneral.URLEncode(strName, False)
 
-                        POSTstr = "Pname=" & strName & "&Pnumber=" & strNumber & "&Add_phb=Add+to+contacts"
+                        POSTstr = "Pname=" & strName & "&Pnumber=" & clsGeneral.URLEncode(strNumber, False) & "&Add_phb=Add+to+contacts"
 
                         '*****************************************************************************************
                         '*    SEND RECORD VIA POST                                                               *

@@ -250,7 +250,8 @@ Partial Public Class PropertiesForm
                         End Try
                     Next
                 Case 2 'InfoText
-                    Profile_cboType.Text = Profile_cboType.Items.Item(3).ToString
+                    ' The info text entry is item 3, or item 2 in the SIP list.
+                    Profile_cboType.Text = arrRes(SettingsBS.resvar, 948).Replace("&", "")
                     ' An empty DataList throws here. The outer Catch then logs the exception, and
                     ' the remaining editors are not loaded for this profile.
                     Profile_cboInfoText.Text = profile.DataList(0)

@@ -298,9 +298,13 @@ Public Class SolvoLioLocatorService
                     Catch
                     End Try
 
+                    Dim strSearchTerm As String = strCountryCodePrefernce
                     For Each Provider In arrProvider
 
                         arrURLs.Clear()
+                        ' Each provider encodes the search text from the one given, not from the
+                        ' previous provider's form of it.
+                        strCountryCodePrefernce = strSearchTerm
 
                         Select Case Provider
                             Case enumTelProvider.DASTELEFONBUCH
@@ -319,9 +323,7 @@ Public Class SolvoLioLocatorService
                                 arrURLs.Add(strURL)
 
                             Case enumTelProvider.DASSCHNELLE
-                                ' The encoded text is stored back into strCountryCodePrefernce;
-                                ' HEROLD, which runs next for AT only when this provider finds
-                                ' nothing, receives this already encoded value.
+                                ' HEROLD runs next for AT only when this provider finds nothing.
                                 strCountryCodePrefernce = HttpUtility.UrlEncode(strCountryCodePrefernce, System.Text.Encoding.UTF8)
                                 If bolIsNumber = False Then
                                     strURL = "http://www.dasschnelle.at/index.php?pc=tb&was=&telnummer=&brows=&suchmaske=_einfach&aktion=suchetb&loga=&selsort=&posi=posi_1&AktuelleSeite=0&blaettern=&karte=nichtanzeigen&wen=NAME&geowahl=ort&wo="

@@ -234,10 +234,10 @@ Public Class UserDataCalendar
                         ''*
                         ''** Determine the index for the start time of this appointment
                         ''*
-                        pstrCurrentTime = Format(oAppt.Start, "Short Time")
-                        ' This relies on a short time format of two-digit hour, separator and
-                        ' two-digit minutes. "09:45" gives "09" and "45", so the appointment lands
-                        ' on slot "T09:30". Other formats pick the wrong characters.
+                        pstrCurrentTime = Format(oAppt.Start, "HH:mm")
+                        ' Two-digit 24-hour hour, separator and two-digit minutes, whatever the
+                        ' culture. "09:45" gives "09" and "45", so the appointment lands on slot
+                        ' "T09:30".
                         pstrStartDate = pstrCurrentTime.Substring(0, 2)
                         pstrEndDate = pstrCurrentTime.Substring(3, 2)
                         If Val(pstrEndDate) >= 30 Then

@@ -118,8 +118,8 @@ Public Class clsSocketClient
         Try
             Dim permissionTries As Integer = 0
             Dim strm As NetworkStream = Nothing
-            ' Up to 21 failed attempts, 200 ms apart, so about 4.2 s before giving up
-            ' silently.
+            ' Up to 21 failed attempts, 200 ms apart, so about 4.2 s before giving up; the
+            ' message that isn't sent is logged.
             While (strm Is Nothing)
                 Dim excp As Exception = Nothing
                 Try : strm = mobjClient.GetStream
@@ -161,11 +161,13 @@ Public Class clsSocketClient
                 sw.Flush()
             Else
                 Try
+                    log_add("TCP", "Send failed: no stream")
                 Catch
                 End Try
             End If
         Catch ex As Exception
             Try
+                log_add("TCP", "Send failed: " & ex.Message)
             Catch
             End Try
         End Try

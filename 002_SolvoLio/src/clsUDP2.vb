@@ -45,14 +45,15 @@ Public Class clsUDP2
             Dim SendBytes() As Byte = Encoding.UTF8.GetBytes(Data)
 
             UDP_Client.Send(SendBytes, SendBytes.Length, fRemoteEndPoint)
-            ' The receive thread is started once, on the first send, so replies to this client's
-            ' port are read. A thread that has already started is left alone, because starting it
-            ' again would throw.
+            ' The receive thread is started on the first send, so replies to this client's port are
+            ' read. A running thread is left alone; one that has ended (after "CloseMe") is replaced,
+            ' because a thread can't be started again.
             If Not thdUdpClient Is Nothing Then
                 Select Case (thdUdpClient.ThreadState)
                     Case (System.Threading.ThreadState.Background), (System.Threading.ThreadState.Running)
                     Case (System.Threading.ThreadState.WaitSleepJoin), 0
                     Case Else
+                        thdUdpClient = New Thread(AddressOf GetUDPData)
                         thdUdpClient.Start()
                 End Select
             Else
@@ -100,6 +101,7 @@ Public Class clsUDP2
                     Case (System.Threading.ThreadState.Background), (System.Threading.ThreadState.Running)
                     Case (System.Threading.ThreadState.WaitSleepJoin), 0
                     Case Else
+                        thdUdpClient = New Thread(AddressOf GetUDPData)
                         thdUdpClient.Start()
                 End Select
             Else

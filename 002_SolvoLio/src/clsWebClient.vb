@@ -329,7 +329,7 @@ Public Class clsWebClient
             content = ""
             content = httpResponse
             bytesResponse = System.Text.Encoding.UTF8.GetBytes(content)
-            rawResponse = "HTTP/1.0 200 OK" & vbCrLf & "Server: WebServer 1.0" & vbCrLf & "Content-Length: " & bytesResponse.Length & vbCrLf & "Content-Type: " & getContentType(httpRequest) & "; ; charset=utf-8" & vbCrLf & vbCrLf
+            rawResponse = "HTTP/1.0 200 OK" & vbCrLf & "Server: WebServer 1.0" & vbCrLf & "Content-Length: " & bytesResponse.Length & vbCrLf & "Content-Type: " & If(content.StartsWith("<html>"), "text/html", getContentType(httpRequest)) & "; charset=utf-8" & vbCrLf & vbCrLf
             buffer = System.Text.Encoding.ASCII.GetBytes(rawResponse)
             clientSocket.Send(buffer, 0, buffer.Length, System.Net.Sockets.SocketFlags.None)
             clientSocket.Send(bytesResponse, 0, bytesResponse.Length, System.Net.Sockets.SocketFlags.None)

@@ -86,6 +86,8 @@ Module modLotusNotes
 
                     gdomDocument = gdomView.GetNextDocument(gdomDocument)
                 Catch
+                    ' A document whose items can't be read is passed over.
+                    gdomDocument = gdomView.GetNextDocument(gdomDocument)
                 End Try
             End While
         Catch

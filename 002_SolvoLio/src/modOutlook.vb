@@ -313,10 +313,10 @@ Module modOutlook
                 ' Outlook collections are 1-based.
                 For i = 1 To iCount
                     Try
-                        ' Only subfolders whose DefaultItemType is 9 are read for contacts. The
-                        ' recursion below still enters every subfolder that has children, whatever
-                        ' its type.
-                        If items(i).DefaultItemType = 9 Then
+                        ' Only contact subfolders (DefaultItemType 2) without children are read
+                        ' here. The recursion below reads and enters every subfolder that has
+                        ' children, whatever its type.
+                        If items(i).DefaultItemType = 2 And items(i).Folders.count = 0 Then
                             objFolder = items(i)
                             OL_stepThruContactsForSave(objFolder, OLPhonebookWork)
                         End If
@@ -1192,9 +1192,9 @@ Module modOutlook
                             If (intDayMask And olSaturday) Then strWeek = strWeek & "5"
                             If (intDayMask And olSunday) Then strWeek = strWeek & "6"
 
-                            If timeEnd = objProfile.EndTime And _
-                                timeStart = objProfile.StartTime Then
-                                'ok TIMES are still the same
+                            If dateEnd & timeEnd = (objProfile.EndDate & objProfile.EndTime) And _
+                                dateStart & timeStart = (objProfile.StartDate & objProfile.StartTime) Then
+                                'ok DATES and TIMES are still the same
 
                             Else
                                 objProfile.EndDate = dateEnd

@@ -267,7 +267,7 @@ Module modPowerDialer
                         Try
                             PowerDialerData = New clsPowerDialerData()
                             PowerDialerData.Phone = CType(arrData(0), String)
-                            If UBound(arrData) >= 1 Then PowerDialerData.Name = CType(arrData(1), String) Else PowerDialerData.Name = ""
+                            If UBound(arrData) >= 1 Then PowerDialerData.Name = CType(clsGeneral.prepareFromSend(arrData(1)), String) Else PowerDialerData.Name = ""
                             ' The state is read as a number with Val, matching the numeric value
                             ' write_powerdialer stores.
                             If UBound(arrData) >= 2 Then PowerDialerData.State = CType(Val(arrData(2)), enumPDState) Else PowerDialerData.State = enumPDState.UNUSED
@@ -360,7 +360,7 @@ Module modPowerDialer
             For Each dgvrRow As DataGridViewRow In MainWindow.PowerDialerGridView.Rows
                 Try
                     PowerDialerData.Phone = CType(dgvrRow.Cells(CInt(enumPDColumn.PHONE)).Value, String)
-                    PowerDialerData.Name = CType(dgvrRow.Cells(CInt(enumPDColumn.NAME)).Value, String)
+                    PowerDialerData.Name = clsGeneral.prepareToSend(CType(dgvrRow.Cells(CInt(enumPDColumn.NAME)).Value, String))
                     ' The state is turned back from its display text to a number, so the file
                     ' holds the value and not the localized text.
                     PowerDialerData.State = getPDStateValue(CStr(dgvrRow.Cells(CInt(enumPDColumn.STATE)).Value))

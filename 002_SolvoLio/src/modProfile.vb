@@ -960,8 +960,11 @@ Public Module modProfile
                                             ProfileActive = False
                                         End If
                                     Else
-                                        ' From Start till end
-                                        If TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
+                                        ' From Start till end; a start after the end runs over midnight
+                                        If itmProfile.StartTime > itmProfile.EndTime And (TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
+                                        Or TimeOfDay <= TimeSerial(CShort(Left(itmProfile.EndTime, 2)), CShort(Right(itmProfile.EndTime, 2)), CShort("00"))) Then
+                                            ' nothing to do - profile can be valid
+                                        ElseIf TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
                                         And TimeOfDay <= TimeSerial(CShort(Left(itmProfile.EndTime, 2)), CShort(Right(itmProfile.EndTime, 2)), CShort("00")) Then
                                             ' nothing to do - profile can be valid
                                         Else
@@ -1542,8 +1545,11 @@ Public Module modProfile
                                     ProfileActive = False
                                 End If
                             Else
-                                ' From Start till end
-                                If TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
+                                ' From Start till end; a start after the end runs over midnight
+                                If itmProfile.StartTime > itmProfile.EndTime And (TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
+                                Or TimeOfDay <= TimeSerial(CShort(Left(itmProfile.EndTime, 2)), CShort(Right(itmProfile.EndTime, 2)), CShort("00"))) Then
+                                    ' nothing to do - profile can be valid
+                                ElseIf TimeOfDay >= TimeSerial(CShort(Left(itmProfile.StartTime, 2)), CShort(Right(itmProfile.StartTime, 2)), CShort("00")) _
                                 And TimeOfDay <= TimeSerial(CShort(Left(itmProfile.EndTime, 2)), CShort(Right(itmProfile.EndTime, 2)), CShort("00")) Then
                                     ' nothing to do - profile can be valid
                                 Else

@@ -1884,6 +1884,9 @@ Module modSMS_FAX
         Catch
 
         End Try
+        ' Without a message of status 0 or 1 the placeholder slot is dropped, so nothing is deleted
+        ' or journalled.
+        If oldSMScount = -1 Then ReDim arrSMSReadMessage(-1)
         log_add("SMS", CStr(UBound(arrSMSReadMessage) + 1) & " message(s) received")
         For counta As Integer = 0 To UBound(arrSMSReadMessage)
             ' Messages are deleted from the phone before journalling, so after this the only copy

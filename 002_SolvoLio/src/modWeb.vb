@@ -61,7 +61,8 @@ Public XMLSum As String = ""
                         requestStream.Close()
                     End If
                 End Try
-            Catch
+            Catch ex As Exception
+                RaiseEvent Data_Error("HTTP-request failed: " & ex.Message)
             End Try
         End Sub
 
