@@ -279,6 +279,20 @@ Public Class CommunicationsAndBooksTests
         For Each list As ControlList In {MainWindow.CellPicDiversion, MainWindow.CellPicInfo, MainWindow.CellPicCalendar, MainWindow.CellCheckACD, MainWindow.CellPicLogged}
             Assert.Same(MainWindow.CellPanelList.Item(4), list.Item(4).Parent)
         Next
+        ' Photos on hover (behaviour 3): each hover over Eve's cell shows her photo and leaves no file open.
+        Dim photo As String = NewTempDir() & "eve.png"
+        Using picture As New Drawing.Bitmap(4, 4)
+            picture.Save(photo)
+        End Using
+        eve.PhonebookData = New AllPhoneBooks.strucPhonebookData With {.PicturePathName = photo}
+        SettingsBS.BuddyPhotoBehaviour = 3
+        cell = MainWindow.CellPanelList.Item(4)
+        Dim openFiles As Integer = Directory.GetFileSystemEntries("/proc/self/fd").Length
+        For i As Integer = 1 To 10
+            GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cell, {EventArgs.Empty})
+        Next
+        Assert.NotNull(cell.ForeGroundImage)
+        Assert.InRange(Directory.GetFileSystemEntries("/proc/self/fd").Length, 0, openFiles + 2)
     End Sub
 
 End Class

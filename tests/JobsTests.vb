@@ -162,6 +162,7 @@ Public Class JobsTests
         PumpUntil(Function() Not t.IsAlive)
         held.Close()
         Assert.Contains("<td>Carl Berg</td>", answer)
+        Assert.Contains("Content-Type: text/html; charset=utf-8" & vbCrLf, answer)
     End Sub
 
     ' Buddy presence: the program logs on to the BS server stand-in, which sends the settings with a buddy
@@ -264,7 +265,7 @@ Public Class JobsTests
 
     ' The fax monitor (Fax_Start: the SUM server's MONITOR stream on port 9902): a record that doesn't parse is
     ' passed over and the next one lands in the fax journal; when the server closes the stream, the monitor
-    ' reports its end and connects again.
+    ' reports its end and connects again, as it does when a fax can't be marked read.
     <Fact>
     Public Sub FaxMonitorSkipsABadRecordAndConnectsAgainWhenTheStreamEnds()
         colFaxData.Clear()
@@ -284,16 +285,25 @@ Public Class JobsTests
                             Next
                         End Sub)
         Dim savedProxy As IWebProxy = WebRequest.DefaultWebProxy
+        Dim restart As System.Windows.Forms.Timer = CType(GetType(MainForm).GetProperty("FaxStartTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainWindow), System.Windows.Forms.Timer)
         Try
             WebRequest.DefaultWebProxy = New WebProxy()
             Fax_Start()
             Assert.True(PumpUntil(Function() colFaxData.Count = 1, 5))
             Assert.Equal("UID3", CType(colFaxData(1), strucFaxJournal).ID)
             Assert.True(PumpUntil(Function() connections = 2, 10), connections & " connection(s)")
+            ' With the SUM server gone, marking the fax read fails: that is reported, and the monitor starts again.
+            listener.Stop()
+            MainWindow.myWebRequest.StopRequest()
+            PumpUntil(Function() False, 1)
+            restart.Stop()
+            MainWindow.myWebRequest = Nothing
+            Fax_SetToRead("UID3")
+            Assert.True(PumpUntil(Function() restart.Enabled, 2))
         Finally
             MainWindow.myWebRequest.StopRequest()
             PumpUntil(Function() False, 1)
-            CType(GetType(MainForm).GetProperty("FaxStartTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainWindow), System.Windows.Forms.Timer).Stop()
+            restart.Stop()
             WebRequest.DefaultWebProxy = savedProxy
             listener.Stop()
         End Try

@@ -224,6 +224,10 @@ Public Class MendsTests
                 "<div class=""infosPermanentes""><p class=""phoneResultat"">{1}</p><a class=""nomResultat"">{0}</a><span class=""adresseResultat"">1 rue X</span></div>", r.Split("|"c)))) & "</body></html>"
             contacts = GetContactMain("0123456789", "FR")
             Assert.Equal({"Dupont Jean", "Martin Anne"}, contacts.Cast(Of clsNavigate.clsContact).Select(Function(c) c.NameTotal))
+            ' An Austrian name that the first directory doesn't find: the second one gets it encoded once.
+            page = "<html><body></body></html>"
+            GetContactMain("Max Muster", "AT")
+            Assert.Contains("lastname=Max+Muster&", ServedRequestLine)
         Finally
             WebRequest.DefaultWebProxy = savedProxy
             listener.Stop()
@@ -232,7 +236,7 @@ Public Class MendsTests
 
     ' An LDAP and an ODBC book that sync at start both load: the next book starts only when the worker is
     ' done, also when a load outlasts the three seconds that the start of the next one waits. The ODBC
-    ' data source is listed for the book's settings.
+    ' data source is listed for the book's settings, and the kind set for its phone field is kept.
     <Fact>
     Public Sub SyncedBooks_LdapAndOdbc_BothLoad()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, appPath, appPathData, SettingsBS, colPhonebooksToBeInitialize, gStartUp, Environment.GetEnvironmentVariable("ODBCINI")}
@@ -275,7 +279,7 @@ Public Class MendsTests
             File.WriteAllText(dir & "SolvoLio.ini", String.Join(vbCrLf,
                 "Phonebook=Directory", "_Active=yes", "_SourceType=7", "_LDAPServerName=127.0.0.1", "_LDAPPort=" & ldapPort, "_LDAPDN=dc=example,dc=org",
                 "_LDAPUser=(EMPTY)", "_FieldName1=cn", "_FieldPhone=telephoneNumber",
-                "Phonebook=Staff", "_Active=yes", "_SourceType=14", "_ODBCName=MendsContacts", "_ODBCTable=staff", "_FieldName1=name", "_FieldPhone=phone"))
+                "Phonebook=Staff", "_Active=yes", "_SourceType=14", "_ODBCName=MendsContacts", "_ODBCTable=staff", "_FieldName1=name", "_FieldPhone=phone||3"))
             read_ini_BS("SolvoLio.ini", False, False)
             Start_LoadAllPhonebooks()
             Start_LoadAsychPhonebooks()
@@ -284,6 +288,7 @@ Public Class MendsTests
             Dim odbcBook As AllPhoneBooks.strucPhonebook = Books.colPhonebooks.Cast(Of AllPhoneBooks.strucPhonebook).First(Function(b) b.Name = "Staff")
             Assert.True(PumpUntil(Function() ldapBook.DataGrid.Rows.Count = 2 AndAlso odbcBook.DataGrid.Rows.Count = 2000 AndAlso Not MainWindow.OutlookAddressListBackGroundWorker.IsBusy, 60),
                         ldapBook.DataGrid.Rows.Count & " / " & odbcBook.DataGrid.Rows.Count)
+            Assert.Equal(AllPhoneBooks.enumAttribute.Mobile, CType(odbcBook.DataGrid.Rows(0).Tag, AllPhoneBooks.strucPhonebookData).Attribute)
         Finally
             If slapd IsNot Nothing Then EndProcess(slapd)
             MainWindow = saved(0) : Books = saved(1) : Buddies = saved(2) : Communications = saved(3) : gDevice = saved(4)

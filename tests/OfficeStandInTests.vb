@@ -93,7 +93,8 @@ Public Class OfficeStandInTests
 
     ' An Outlook contacts book (folder Contacts) and an address-list book fill their tabs from the
     ' stand-ins; a contact and an address entry without a number give no row. Each book is saved to
-    ' its cache, which the next start shows before it synchronises again and shows the new numbers.
+    ' its cache, which the next start shows before it synchronises again and shows the new numbers, and a
+    ' contact of a subfolder.
     ' A contacts book whose folder Outlook doesn't have stays empty.
     <Fact>
     Public Sub OutlookContactsAndAddressListBooksFillAndSyncAgain()
@@ -101,7 +102,7 @@ Public Class OfficeStandInTests
             "BusinessTelephoneNumber=+49 89 1234567" & vbLf & "[Contact]" & vbLf & "EntryID=C2" & vbLf & "FileAs=Bob Lee" & vbLf)
         File.WriteAllText(officeDir & "MAPI.txt", "[AddressEntry]" & vbLf & "EntryID=E1" & vbLf & "DisplayName=Dora Lang" & vbLf &
             "HomeTelephoneNumber=+49 89 5550001" & vbLf & "[AddressEntry]" & vbLf & "EntryID=E2" & vbLf & "DisplayName=Emil Roth" & vbLf)
-        Dim ini() As String = {"Phonebook=OL", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Contacts",
+        Dim ini() As String = {"outlooksubfoldervar=yes", "Phonebook=OL", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Contacts",
             "Phonebook=GAL", "_Active=yes", "_SourceType=3", "_SynchAtStartup=yes", "_OutlookFolderName=Global Address List",
             "Phonebook=Gone", "_Active=yes", "_SourceType=2", "_SynchAtStartup=yes", "_OutlookFolderID=Gone"}
         StartWithBooks(ini)
@@ -110,13 +111,14 @@ Public Class OfficeStandInTests
         Assert.Equal({"Dora Lang/+49 89 5550001"}, Rows(Books.colPhonebooks(3)))
         Assert.Empty(Rows(Books.colPhonebooks(4)))
 
-        File.AppendAllText(officeDir & "Outlook.txt", "MobileTelephoneNumber=0171 7654321" & vbLf)
+        File.AppendAllText(officeDir & "Outlook.txt", "MobileTelephoneNumber=0171 7654321" & vbLf & "[Contact]" & vbLf & "EntryID=C3" & vbLf &
+            "Folder=Contacts/Friends" & vbLf & "FileAs=Carl Berg" & vbLf & "BusinessTelephoneNumber=0171 9990000" & vbLf) ' a subfolder without children
         File.AppendAllText(officeDir & "MAPI.txt", "MobileTelephoneNumber=0172 1112223" & vbLf)
         Restart(ini)
         Assert.Equal({"Anna Miller/+49 89 1234567"}, Rows(Books.colPhonebooks(2)))
         Assert.Equal({"Dora Lang/+49 89 5550001"}, Rows(Books.colPhonebooks(3)))
         Synchronise()
-        Assert.Equal({"Anna Miller/+49 89 1234567", "Bob Lee/0171 7654321"}, Rows(Books.colPhonebooks(2)))
+        Assert.Equal({"Anna Miller/+49 89 1234567", "Bob Lee/0171 7654321", "Carl Berg/0171 9990000"}, Rows(Books.colPhonebooks(2)))
         Assert.Equal({"Dora Lang/+49 89 5550001", "Emil Roth/0172 1112223"}, Rows(Books.colPhonebooks(3)))
     End Sub
 
@@ -220,27 +222,33 @@ Public Class OfficeStandInTests
 
     ' The calendar check: a profile made from an appointment ("MSOutlook <subject> <ID>") takes the
     ' appointment's new times, one whose appointment is gone is removed, one whose subject has a comma
-    ' stays, and the profiles are saved.
+    ' stays, a recurring one takes its series' new end date, and the profiles are saved.
     <Fact>
     Public Sub CalendarAppointmentMovesItsProfile()
         Dim today As String = Format(Now, "yyyy-MM-dd")
         File.WriteAllText(officeDir & "Outlook.txt", "[Appointment]" & vbLf & "EntryID=A1" & vbLf & "Subject=Team meeting" & vbLf &
             "Start=" & today & " 10:00:00" & vbLf & "End=" & today & " 11:30:00" & vbLf & "[Appointment]" & vbLf & "EntryID=C3" & vbLf &
-            "Subject=Review, final" & vbLf & "Start=" & today & " 14:00:00" & vbLf & "End=" & today & " 15:00:00" & vbLf)
+            "Subject=Review, final" & vbLf & "Start=" & today & " 14:00:00" & vbLf & "End=" & today & " 15:00:00" & vbLf & "[Appointment]" & vbLf &
+            "EntryID=R4" & vbLf & "Subject=Standup" & vbLf & "Start=" & today & " 08:00:00" & vbLf & "End=" & today & " 08:15:00" & vbLf & "IsRecurring=True" & vbLf &
+            "DayOfWeekMask=127" & vbLf & "PatternStartDate=2020-01-01" & vbLf & "PatternEndDate=" & Format(Now.AddDays(30), "yyyy-MM-dd") & vbLf)
         Dim moved As New clsStrucProfile With {.Name = "MSOutlook Team meeting A1", .Active = "1", .StartDate = "20200101",
             .StartTime = "0800", .EndDate = "20200101", .EndTime = "0900"}
         colProfiles.Add(moved)
         colProfiles.Add(New clsStrucProfile With {.Name = "MSOutlook Lunch B2", .Active = "1"})
         colProfiles.Add(New clsStrucProfile With {.Name = "MSOutlook Review; final C3", .Active = "1", .StartDate = Format(Now, "yyyyMMdd"),
             .StartTime = "1400", .EndDate = Format(Now, "yyyyMMdd"), .EndTime = "1500"})
+        Dim extended As New clsStrucProfile With {.Name = "MSOutlook Standup R4", .Active = "1", .StartDate = "20200101", .StartTime = "0800",
+            .EndDate = Format(Now.AddDays(-1), "yyyyMMdd"), .EndTime = "0815", .WeekDay = "0123456"}
+        colProfiles.Add(extended)
 
         OutlookCalendarCheck_Timer.Interval = 100
         OutlookCalendarCheck_Timer.Start()
-        Assert.True(PumpUntil(Function() colProfiles.Count = 2 AndAlso moved.StartTime = "1000", 10))
+        Assert.True(PumpUntil(Function() colProfiles.Count = 3 AndAlso moved.StartTime = "1000", 10))
         OutlookCalendarCheck_Timer.Stop()
         Assert.Equal({Format(Now, "yyyyMMdd"), "1000", Format(Now, "yyyyMMdd"), "1130"}, {moved.StartDate, moved.StartTime, moved.EndDate, moved.EndTime})
         Assert.Same(moved, colProfiles(1))
         Assert.Equal("MSOutlook Review; final C3", CType(colProfiles(2), clsStrucProfile).Name)
+        Assert.Equal(Format(Now.AddDays(30), "yyyyMMdd"), extended.EndDate)
         Assert.True(PumpUntil(Function() File.Exists(dataDir & "CALLPROFILE.TXT") AndAlso File.ReadAllText(dataDir & "CALLPROFILE.TXT").Contains("1130"), 5))
     End Sub
 

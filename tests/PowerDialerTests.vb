@@ -85,6 +85,13 @@ Public Class PowerDialerTests
         Assert.Equal("0301234567,Bert Brown,4,2,P,call back", lines(3)) ' past the last row the marker wraps to the top
         Assert.Equal("0301234569,Dora Dial,4,1,,", lines(4))
         Assert.Equal("0891234567,Anna Miller,4,1,,", lines(5))
+        ' A name with a comma (surname first) keeps its row's fields when the list is saved and read again.
+        grid.Rows(2).Cells(enumPDColumn.NAME).Value = "Miller, Anna"
+        Dim stateAndAttempts() As Object = {grid.Rows(2).Cells(enumPDColumn.STATE).Value, grid.Rows(2).Cells(enumPDColumn.ATTEMPT).Value}
+        write_powerdialer()
+        read_powerdialer("POWERDIALER.TXT")
+        Assert.Equal("Miller, Anna", CStr(grid.Rows(2).Cells(enumPDColumn.NAME).Value))
+        Assert.Equal(stateAndAttempts, {grid.Rows(2).Cells(enumPDColumn.STATE).Value, grid.Rows(2).Cells(enumPDColumn.ATTEMPT).Value})
     End Sub
 
     ' The contact card (UserDataDisplay) offers the own books in its "add to phone book" menu; the

@@ -66,6 +66,7 @@ Public Class ServerJobsTests
     ' each confirmed by its invoke ID, then queries again; the stand-in's answer checks the box, fills the
     ' target and marks the status-bar button. Eve's program, which monitors 100, is told; a later session
     ' (a restart) is answered the same. On an MDE server an external target's steps carry the line access code once.
+    ' On a BP server a step that sends nothing doesn't stop the run before its closing query.
     <Fact>
     Public Sub DiversionIsSetAndTheAnswerShown()
         Using eve As New BSServerLineClient(program.Server, "201", "PBX1")
@@ -121,6 +122,16 @@ Public Class ServerJobsTests
             Assert.True(PumpUntil(Function() Sent("REQFORWARD").Count = 12, 20))
             Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,1,255,001711234567$", Sent("REQFORWARD")(10))
             Assert.Matches("^REQFORWARD," & strResponseKey & ",100,PBX1,\d+,2,255,001711234567$", Sent("REQFORWARD")(11))
+            Assert.True(PumpUntil(Function() Sent("REQFORWARDQUERY").Count = 5, 20))
+
+            ' A BP server, a target marked internal but longer than an internal number: type 0 goes out, the
+            ' busy and no-answer steps send nothing, and the query follows.
+            SettingsBS.strPBX = ""
+            .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "01711234567", .Server = "PBX1",
+                .Attribute = AllPhoneBooks.enumAttribute.Intern}, True)
+            PerformItemClick(.FeatureDiversionEditButtonApply)
+            Assert.True(PumpUntil(Function() Sent("REQFORWARDQUERY").Count = 6, 20))
+            Assert.Equal(14, Sent("REQFORWARD").Count)
         End With
     End Sub
 

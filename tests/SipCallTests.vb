@@ -117,6 +117,30 @@ Public Class SipCallTests
         End Using
     End Sub
 
+    ' The SIP helper's UDP client: when "CloseMe" has ended its receive thread, the next send starts a new one, so
+    ' the send reports no error and the answer to it is read.
+    <Fact>
+    Public Sub SipHelperUdp_SendAfterCloseMe_ReadsTheAnswer()
+        Dim udp As New clsUDP2
+        Dim errors As New List(Of String), received As New List(Of String)
+        AddHandler udp.Sock_Error, Sub(d) errors.Add(d)
+        AddHandler udp.DataArrival, Sub(d, a) received.Add(d)
+        Using peer As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            peer.Client.ReceiveTimeout = 5000
+            Dim port As Integer = CType(peer.Client.LocalEndPoint, IPEndPoint).Port
+            Dim from As New IPEndPoint(IPAddress.Any, 0)
+            For Each answer As String In {"CloseMe", "hello"}
+                udp.UDP_Send("127.0.0.1", port, "OPTIONS")
+                peer.Receive(from)
+                peer.Send(System.Text.Encoding.UTF8.GetBytes(answer), answer.Length, from)
+                Assert.True(PumpUntil(Function() received.Contains(answer), 5), answer)
+                Thread.Sleep(300) ' the thread ends after it has passed on "CloseMe"
+            Next
+            Assert.Empty(errors)
+        End Using
+        udp.CloseSock()
+    End Sub
+
     ' Starts the SIP stack as the Connect button does (protocol SIP, registrar 127.0.0.1:registrarPort), runs
     ' body with the program's local SIP port, then disconnects and puts the globals back.
     Friend Shared Sub RunWithSipStack(ByVal registrarPort As Integer, ByVal body As Action(Of Integer), Optional ByVal settings As Action(Of clsStructINISettings) = Nothing)

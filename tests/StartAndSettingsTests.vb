@@ -171,6 +171,13 @@ Public Class StartAndSettingsTests
                 .Profile_lviewProfiles.Items(0).Selected = True
                 Assert.Equal("Temp B", .Profile_txtProfileName.Text)
                 .Profile_txtProfileName.Text = "Temp B2"
+                ' With SIP the type box has three entries: an info-text profile still shows its text.
+                protocolvar = enumProtocol.SIP
+                .AddNewProfileToolStripMenuItem.PerformClick()
+                Dim info As clsStrucProfile = CType(.Profile_lviewProfiles.Items(0).Tag, clsStrucProfile)
+                info.DataType = "2" : info.DataList.Clear() : info.DataList.Add("Back soon")
+                .Profile_lviewProfiles.Items(0).Selected = True
+                Assert.Equal("Back soon", .Profile_cboInfoText.Text)
                 .OK_Button.PerformClick()
             End With
             Dim profiles As String = File.ReadAllText(data & "CALLPROFILE.TXT")

@@ -23,6 +23,9 @@ Public Module TestHelpers
         Return d & Path.DirectorySeparatorChar
     End Function
 
+    ' The first line of the last request that Serve read.
+    Public ServedRequestLine As String
+
     ' A server on the listener, on a background thread: it reads each request's head and hands the connection to
     ' answer, until the listener is stopped.
     Public Sub Serve(ByVal listener As TcpListener, ByVal answer As Action(Of NetworkStream))
@@ -32,6 +35,7 @@ Public Module TestHelpers
                                          Do
                                              Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
                                                  Dim reader As New StreamReader(stream)
+                                                 ServedRequestLine = reader.ReadLine()
                                                  Do While reader.ReadLine() <> ""
                                                  Loop
                                                  answer(stream)
