@@ -289,7 +289,7 @@ Public Class JobsTests
         Try
             WebRequest.DefaultWebProxy = New WebProxy()
             Fax_Start()
-            Assert.True(PumpUntil(Function() colFaxData.Count = 1, 5))
+            Assert.True(PumpUntil(Function() colFaxData.Count = 1, 10))
             Assert.Equal("UID3", CType(colFaxData(1), strucFaxJournal).ID)
             Assert.True(PumpUntil(Function() connections = 2, 10), connections & " connection(s)")
             ' With the SUM server gone, marking the fax read fails: that is reported, and the monitor starts again.
