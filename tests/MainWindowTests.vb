@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports SolvoLio
 Imports Xunit
 
-' Main window jobs that Mono broke (issue 18): the buddy field and the video window moved between the right
+' Main window jobs that Mono broke: the buddy field and the video window moved between the right
 ' panel and a window of their own, the volume ruler opened from the status strip, and the other copies of
 ' the program that a start finds. The globals are set up as MainApplication (modMain.vb) sets them, per test;
 ' Dispose puts the previous ones back. Needs xvfb-run under Mono.
@@ -53,7 +53,7 @@ Public Class MainWindowTests
               End Sub)
     End Sub
 
-    ' A new SMS (issue 26): once the type is SMS, the call buttons' strip is laid out again, so a click where Send SMS
+    ' A new SMS: once the type is SMS, the call buttons' strip is laid out again, so a click where Send SMS
     ' is drawn lands on it; F2 sends the SMS.
     <Fact>
     Public Sub NewSms_SendSmsTakesTheClick_F2SendsIt()
@@ -76,9 +76,8 @@ Public Class MainWindowTests
               End Sub)
     End Sub
 
-    ' A phone book opened in select mode from the Diversion page (issue 26): its Close brings the Diversion page back.
-    ' On its first opening the page shows the kinds' box whole, and with the target's fields open it scrolls to Apply
-    ' (issue 34).
+    ' A phone book opened in select mode from the Diversion page: its Close brings the Diversion page back.
+    ' On its first opening the page shows the kinds' box whole, and with the target's fields open it scrolls to Apply.
     <Fact>
     Public Sub PhonebookFromTheDiversionPage_CloseShowsTheDiversionPageAgain()
         Shown(Sub()
@@ -93,7 +92,7 @@ Public Class MainWindowTests
                       Application.DoEvents()
                       .FeatureDiversionPanel.ScrollControlIntoView(.FeatureDiversionEditToolStrip)
                       Assert.True(.FeatureDiversionPanel.ClientRectangle.Contains(.FeatureDiversionPanel.RectangleToClient(.FeatureDiversionEditToolStrip.RectangleToScreen(.FeatureDiversionEditToolStrip.ClientRectangle))))
-                      PerformItemClick(.Diversion_UserData.ToolStripButtonOpenPhonebook) ' clicked only while shown (issue 30)
+                      PerformItemClick(.Diversion_UserData.ToolStripButtonOpenPhonebook) ' clicked only while shown
                       Assert.False(.FeatureDiversionPanel.Visible)
                       Books.GetResultBook.Bottom_Close.PerformClick()
                       Assert.True(.FeatureDiversionPanel.Visible)

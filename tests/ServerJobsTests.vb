@@ -100,7 +100,7 @@ Public Class ServerJobsTests
             later.Send("REQFORWARDQUERY,key,100,PBX1,7")
             Assert.Equal("CNF_REQFORWARDQUERY,100$$PBX1,PBX1,7,x,1000000,201", later.WaitFor("CNF_REQFORWARDQUERY"))
         End Using
-        ' Direct again with no target, after that Apply: every kind is sent as off and the diversion is gone (issue 37).
+        ' Direct again with no target, after that Apply: every kind is sent as off and the diversion is gone.
         With MainWindow
             .Diversion_UserData.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "", .Server = "PBX1"}, True)
             .Diversion_chkDirect.Checked = True

@@ -113,7 +113,7 @@ Public Class StartAndSettingsTests
         End Try
     End Sub
 
-    ' Preferences (issue 11): a field on two pages changed, OK writes SolvoLio.ini (UTF-16); reading it as the
+    ' Preferences: a field on two pages changed, OK writes SolvoLio.ini (UTF-16); reading it as the
     ' next start does gives the values back, and the dialog opened again shows them.
     <Fact>
     Public Sub Preferences_OK_WritesTheIni_AndTheNextStartReadsItBack()
@@ -143,7 +143,7 @@ Public Class StartAndSettingsTests
             PropertiesWindow.Numberingplan_txtArea.Text = "30"
             PropertiesWindow.SelectNodeWithTag("PHONE")
             PropertiesWindow.Phone_txtEmail.Text = "x@example.invalid"
-            ' Buddies > allow: the superuser password, answered in the dialog, unlocks the options' ticks (issue 30).
+            ' Buddies > allow: the superuser password, answered in the dialog, unlocks the options' ticks.
             SettingsBS.blfmasterpasswordvar = "test"
             Dim answer As New Timer With {.Interval = 200, .Enabled = True}
             AddHandler answer.Tick, Sub()
@@ -158,10 +158,10 @@ Public Class StartAndSettingsTests
             ' With no state chosen in the state box, the icon box's tick redraws the sample all the same.
             PropertiesWindow.Buddy_cboState.SelectedIndex = -1
             PropertiesWindow.Buddy_chkUseIcon.Checked = Not PropertiesWindow.Buddy_chkUseIcon.Checked
-            ' Profile > add: the new profile's dates are today's, as the profile file holds them (issue 34).
+            ' Profile > add: the new profile's dates are today's, as the profile file holds them.
             PropertiesWindow.SelectNodeWithTag("PROFILE")
             PropertiesWindow.AddNewProfileToolStripMenuItem.PerformClick()
-            ' Remove: the profile that moves into the removed one's row shows, and keeps, its own data (issue 37).
+            ' Remove: the profile that moves into the removed one's row shows, and keeps, its own data.
             With PropertiesWindow
                 .Profile_txtProfileName.Text = "Temp A"
                 .AddNewProfileToolStripMenuItem.PerformClick()

@@ -160,7 +160,7 @@ Partial Public Class TsapiCallTests
     End Sub
 
     ' Buddy presence from the buddy's TSAPI monitor: 202 ringing, connected and idle as its call changes; the buddy's
-    ' Communications window shows the call's other party (issue 30).
+    ' Communications window shows the call's other party.
     <Fact>
     Public Sub BuddyFollowsItsDevicesCalls()
         Connect("201")
@@ -191,7 +191,7 @@ Partial Public Class TsapiCallTests
     End Sub
 
     ' Through the BS server (its own stand-in program here, with a TCP port of its own): the buddy 202, monitored
-    ' there while a call already rings at it, shows that call from the snapshot (issue 34) and follows it from the
+    ' there while a call already rings at it, shows that call from the snapshot and follows it from the
     ' EVSTATUPD lines; with ControlViaBSServer a dial goes out as CALLMAKECALL and the telephone system places it;
     ' Deflect (from) in the buddy menu sends REQDEFLECT, and the call ringing at 202 rings here.
     <Fact>
@@ -220,7 +220,7 @@ Partial Public Class TsapiCallTests
     ' Call diversion typed into the Diversion editor's number field (its steps go through the BS server to the
     ' telephone system) shows on the status bar's Forward button as checked, and the telephone system sends the
     ' calls for 201 on to the target at once. The editor's window holds its Apply/Close strip, and Close hides it.
-    ' Opened before or after the Diversion page (issue 40), the window holds the kinds' box whole and Apply/Close on the strip.
+    ' Opened before or after the Diversion page, the window holds the kinds' box whole and Apply/Close on the strip.
     <Fact>
     Public Sub DiversionFromTheEditor_ShownOnForward_CallsGoToTheTarget()
         WithBSServer(False, Sub(tsPort As Integer)

@@ -86,7 +86,7 @@ Public Class TsapiCallTests
         Assert.Equal(arrRes(0, 1031), MainWindow.StatusConnectWarning.Text)
     End Sub
 
-    ' Connect with no device, as a new user's logon with the device field empty (issue 27): the telephone system has
+    ' Connect with no device, as a new user's logon with the device field empty: the telephone system has
     ' no record of that device and refuses to monitor it; the program drops the stream and shows not connected.
     <Fact>
     Public Sub Connect_WithoutDevice_EndsNotConnected()
@@ -139,7 +139,7 @@ Public Class TsapiCallTests
         End Using
     End Sub
 
-    ' F2 (issue 26) clicks Answer/Dial only while it is shown and enabled: with SMS chosen it places no call; on a
+    ' F2 clicks Answer/Dial only while it is shown and enabled: with SMS chosen it places no call; on a
     ' ringing call it answers.
     <Fact>
     Public Sub F2_WithSmsChosenPlacesNoCall_OnARingingCallAnswers()

@@ -7,10 +7,10 @@ Imports System.Windows.Forms
 Imports SolvoLio
 Imports Xunit
 
-' Mends seen by use (issue 19): TAPI 3 connect, a missed SIP call, the incoming-call popup, the web locator,
+' Jobs seen by use: TAPI 3 connect, a missed SIP call, the incoming-call popup, the web locator,
 ' several synced books (ODBC through unixODBC's SQLite driver, LDAP through slapd, both on this machine),
 ' the Info page title and the language table.
-Public Class MendsTests
+Public Class CallsLookupsAndTextsTests
 
     ' TAPI 3 (CTI_TAPI): Connect creates and initializes goTAPI on the TAPI 3 address and the status counts as
     ' connected. A dial from the To field gets a call tab that shows the call in progress, then connected when
@@ -115,7 +115,7 @@ Public Class MendsTests
         "From: <sip:0301234567@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
         "Call-ID: [call_id]" & vbLf & "CSeq: 1 ACK" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send></scenario>"
 
-    ' SIP (issue 23): an incoming call that is answered keeps its number in the journal; the caller's ACK has no Contact.
+    ' SIP: an incoming call that is answered keeps its number in the journal; the caller's ACK has no Contact.
     <Fact>
     Public Sub Sip_AnsweredCall_IsJournaledWithItsNumber()
         CallFromSipp(SippAnswerScenario, Sub(ringing) Phone_Command("ANSWER", ringing), "1004", "2")
@@ -134,7 +134,7 @@ Public Class MendsTests
         "From: <sip:1004@[local_ip]:[local_port]>;tag=[call_number]" & vbLf & "To: <sip:[service]@[remote_ip]:[remote_port]>[peer_tag_param]" & vbLf &
         "Call-ID: [call_id]" & vbLf & "CSeq: 2 BYE" & vbLf & "Content-Length: 0" & vbLf & vbLf & "]]></send><recv response=""200""/></scenario>"
 
-    ' A missed call's status reads "missed" (issue 23) in the journal, its filter and its export.
+    ' A missed call's status reads "missed" in the journal, its filter and its export.
     <Fact>
     Public Sub Journal_MissedCallStatus_ReadsMissed()
         Dim saved() As Object = {SettingsBS, appPath}
@@ -259,9 +259,9 @@ Public Class MendsTests
             slapd = Process.Start(New ProcessStartInfo("slapd", "-d 0 -f " & dir & "slapd.conf -h ldap://127.0.0.1:" & ldapPort & "/") With {.UseShellExecute = False, .RedirectStandardError = True})
             slapd.BeginErrorReadLine()
             ' An SQLite database through unixODBC's SQLite3 driver, with 2000 rows: its load takes longer than 3 s.
-            File.WriteAllText(dir & "odbc.ini", "[MendsContacts]" & vbLf & "Driver=SQLite3" & vbLf & "Database=" & dir & "contacts.db" & vbLf)
+            File.WriteAllText(dir & "odbc.ini", "[SyncedContacts]" & vbLf & "Driver=SQLite3" & vbLf & "Database=" & dir & "contacts.db" & vbLf)
             Environment.SetEnvironmentVariable("ODBCINI", dir & "odbc.ini")
-            Using conn As New Data.Odbc.OdbcConnection("DSN=MendsContacts")
+            Using conn As New Data.Odbc.OdbcConnection("DSN=SyncedContacts")
                 conn.Open()
                 For Each sql As String In {"CREATE TABLE staff(name TEXT, phone TEXT)",
                                            "INSERT INTO staff WITH RECURSIVE c(x) AS (SELECT 1 UNION ALL SELECT x + 1 FROM c WHERE x < 2000) SELECT 'Staff ' || x, '0711' || x FROM c"}
@@ -271,7 +271,7 @@ Public Class MendsTests
                 Next
             End Using
             ' The data sources that the Preferences' ODBC box drops down.
-            Assert.Contains("MendsContacts", modLotusNotes.ODBCGetList(True).Cast(Of String))
+            Assert.Contains("SyncedContacts", modLotusNotes.ODBCGetList(True).Cast(Of String))
 
             appPathData = dir
             SettingsBS = New clsStructINISettings
@@ -279,7 +279,7 @@ Public Class MendsTests
             File.WriteAllText(dir & "SolvoLio.ini", String.Join(vbCrLf,
                 "Phonebook=Directory", "_Active=yes", "_SourceType=7", "_LDAPServerName=127.0.0.1", "_LDAPPort=" & ldapPort, "_LDAPDN=dc=example,dc=org",
                 "_LDAPUser=(EMPTY)", "_FieldName1=cn", "_FieldPhone=telephoneNumber",
-                "Phonebook=Staff", "_Active=yes", "_SourceType=14", "_ODBCName=MendsContacts", "_ODBCTable=staff", "_FieldName1=name", "_FieldPhone=phone||3"))
+                "Phonebook=Staff", "_Active=yes", "_SourceType=14", "_ODBCName=SyncedContacts", "_ODBCTable=staff", "_FieldName1=name", "_FieldPhone=phone||3"))
             read_ini_BS("SolvoLio.ini", False, False)
             Start_LoadAllPhonebooks()
             Start_LoadAsychPhonebooks()
@@ -341,17 +341,17 @@ Public Class MendsTests
     End Sub
 
     ' The language table shows the user no placeholder: no "Message NNN", no control or function name (such as "Help Trace",
-    ' "Bottom Close", issue 23).
+    ' "Bottom Close").
     <Fact>
     Public Sub LanguageTable_HasNoPlaceholders()
         Dim text As String = File.ReadAllText(Path.Combine(BuildDir, "SolvoLio.rc"))
         Assert.DoesNotMatch("""(Message \d+|Node|Text Label Corner|Journal Get Value Status|CMS Journal Export|Err Text|Str Name|Mod SMS FAX|Tab Pages|Columns|Text Col\d|[\w ]*(Tool Strip Menu Item|Label|Button Text)|(Help|View|Bottom|Comm Strip\d|Journal Get|Pstr|Balloon Tip|Phone|Buddylist|Tray|Status|Feature Edit) [A-Z][\w ]*)( xx\d)*""", text)
     End Sub
 
-    ' Texts on screen read once and as their use wants (issue 27): no ":", "..." or "IP " twice where the code adds its own,
+    ' Texts on screen read once and as their use wants: no ":", "..." or "IP " twice where the code adds its own,
     ' the close-key box's first choice "never", the no-answer boxes without "on busy", View > Functions' mailbox item named
-    ' as its button, a text for the call card's link when you are the caller; no German word, doubled word or "...:" (issue 31);
-    ' the To Phone page's tone labels "DTMF - Intern:" (issue 34).
+    ' as its button, a text for the call card's link when you are the caller; no German word, doubled word or "...:";
+    ' the To Phone page's tone labels "DTMF - Intern:".
     <Fact>
     Public Sub ScreenTexts_ReadOnceAndAsTheirUseWants()
         Dim saved() As Object = {MainWindow, Books, Buddies, Communications, gDevice, gBuddy, SettingsBS, appPath, oTCPConnection}
