@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ' Stands in for Tobit David's object API (COM "DVOBJAPILib.DvISEAPI") as the program reaches it through
-' CreateObject and late binding (modLotusNotes.vb, AllPhoneBooks.3.vb, MainForm.18.vb): the account's archives and
+' CreateObject and late binding (modLotusNotes.vb, AllPhoneBooks.FillDataGrid.vb, MainForm.AddressListWorker.vb): the account's archives and
 ' their address books. David is a host program that can't be had here: a plain stand-in, only the members the
 ' program calls. Its data file is David.txt (OfficeDataFile): one [Address] item per address-book entry, its archive
 ' in Archive= (none: the account's own address book, special archive 106).

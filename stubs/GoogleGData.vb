@@ -1,7 +1,7 @@
 ' Stands in for the Google Data API client library for contacts (Google.GData.Client, Google.GData.Extensions,
-' Google.GData.Contacts), used by the Google branch of the phone-book synchronisation (MainForm.18.vb). That is a
+' Google.GData.Contacts), used by the Google branch of the phone-book synchronisation (MainForm.AddressListWorker.vb). That is a
 ' sign-in service whose server can't be had here: a plain stand-in whose sign-in always fails (Query throws
-' InvalidCredentialsException), so the program's own error path runs. Only the members MainForm.18.vb uses.
+' InvalidCredentialsException), so the program's own error path runs. Only the members MainForm.AddressListWorker.vb uses.
 Namespace Google.GData.Client
 
     Public Class InvalidCredentialsException

@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ' Stands in for Lotus Notes' COM session (COM "Lotus.NotesSession") as the program reaches it through CreateObject
-' and late binding (modLotusNotes.vb, AllPhoneBooks.3.vb, MainForm.18.vb): a database's view and its documents'
+' and late binding (modLotusNotes.vb, AllPhoneBooks.FillDataGrid.vb, MainForm.AddressListWorker.vb): a database's view and its documents'
 ' items. Lotus Notes is a host program that can't be had here: a plain stand-in, only the members the program
 ' calls. Its data file is LotusNotes.txt (OfficeDataFile): one [Document] item per Notes document, its database in
 ' Database= (default names.nsf), the other fields its items (FirstName, LastName, OfficePhoneNumber ...). A view of

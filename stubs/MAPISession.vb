@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ' Stands in for Collaboration Data Objects (CDO 1.21, COM "MAPI.Session"), Outlook's MAPI session as the program
-' reaches it through CreateObject and late binding (modOutlook.vb, MainForm.18.vb): the address lists with their
+' reaches it through CreateObject and late binding (modOutlook.vb, MainForm.AddressListWorker.vb): the address lists with their
 ' entries' properties, and the out-of-office state and text. A part of the Outlook host program: a plain stand-in,
 ' only the members the program calls. Its data file is MAPI.txt (OfficeDataFile): [AddressEntry] items (their
 ' list in AddressList=, default "Global Address List") and one [OutOfOffice] item.

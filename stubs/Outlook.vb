@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ' Stands in for Microsoft Outlook as the program reaches it through CreateObject("Outlook.Application") and late
-' binding (modOutlook.vb, AllPhoneBooks.3.vb, MainForm.18.vb): the MAPI namespace with its folders, contacts,
+' binding (modOutlook.vb, AllPhoneBooks.FillDataGrid.vb, MainForm.AddressListWorker.vb): the MAPI namespace with its folders, contacts,
 ' journal items and appointments, a recipient's free/busy time and an item's window. Outlook is a host program
 ' that can't be had here: a plain stand-in, only the members the program calls. Its items live in the data file
 ' Outlook.txt (OfficeDataFile): [Contact], [Journal] and [Appointment] items, in the folders Contacts, Journal and

@@ -177,7 +177,7 @@ Public Class CallsLookupsAndTextsTests
             Communications.colCommunications.Add(ringing)
             popup = New PopupAlertingCallForm With {.AlertingCommunication = ringing}
             popup.UserDataDisplay1.FillWithData(New AllPhoneBooks.strucPhonebookData With {.Number = "0301234567"}, False)
-            ' Shown as the program shows it (clsTSAPI.12.vb).
+            ' Shown as the program shows it (clsTSAPI.CallDataAnalyse2.vb).
             popup.SmoothVisibility.ChangeVisibilty(popup, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.DoNothing)
             PumpUntil(Function() False, 1)
             Dim data As Drawing.Rectangle = popup.RectangleToClient(popup.UserDataDisplay1.RectangleToScreen(popup.UserDataDisplay1.ClientRectangle))

@@ -88,7 +88,7 @@ Public Class JobsTests
         comm.CallData.MessageType = "EVSTATUPD"
         Communications.AddCommunication(comm)
         For Each state As AllCommunications.enumConnectionState In states
-            ' The TSAPI stack keeps the state before the last one (clsTSAPI.7.vb): a call that ends from ringing is missed.
+            ' The TSAPI stack keeps the state before the last one (clsTSAPI.BufferAnalyse.vb): a call that ends from ringing is missed.
             If state = AllCommunications.enumConnectionState.Idle And states.Length = 2 Then comm.CallData.CTI_LastCallState = AllCommunications.enumCallStates.ctiCallBegin
             comm.CallData.ConnectionState = state
             goTSAPI.CallDataAnalyse(1, comm, gDevice)

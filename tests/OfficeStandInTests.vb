@@ -210,7 +210,7 @@ Public Class OfficeStandInTests
         Dim text As String = File.ReadAllText(officeDir & "MAPI.txt")
         Assert.Contains("State=True", text)
         Assert.Contains("Text=On holiday, back Monday", text)
-        ' The own info string as the BS server's answer to REQCALLERINFO sets it (MainForm.10.vb).
+        ' The own info string as the BS server's answer to REQCALLERINFO sets it (MainForm.DataReceivedFromServer.vb).
         gBuddy.InfoStringBS = SettingsBS.strCallerInfo
 
         SettingsBS.outlookoutofofficevar = "01"

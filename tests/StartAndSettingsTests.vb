@@ -199,7 +199,7 @@ Public Class StartAndSettingsTests
             Assert.Equal("30", PropertiesWindow.Numberingplan_txtArea.Text)
             Assert.Equal("x@example.invalid", PropertiesWindow.Phone_txtEmail.Text)
         Finally
-            ' The main window is left undisposed: its Disposed handler ends the process (MainForm.5.vb).
+            ' The main window is left undisposed: its Disposed handler ends the process (MainForm.ActivationAndTAPICallData.vb).
             If PropertiesWindow IsNot Nothing Then PropertiesWindow.Dispose()
             PropertiesWindow = Nothing
             MainWindow = Nothing

@@ -648,7 +648,7 @@ Partial Class PropertiesForm
         Me.SplitContainer1.Panel2.Controls.Add(Me.Panel_Update)
         Me.SplitContainer1.Size = New System.Drawing.Size(800, 560)
         Me.SplitContainer1.SplitterDistance = 220
-        ' Node tags are what TreeView1_AfterSelect and SelectNodeWithTag compare (PropertiesForm.3.vb).
+        ' Node tags are what TreeView1_AfterSelect and SelectNodeWithTag compare (PropertiesForm.CancelAndTree.vb).
         ' MAILBOX sits under PHONE (PropertiesForm_Load looks for it there), H323 and SIP under COMMUNICATION.
         ' PropertiesForm_Load removes the OTHERS node, so no page is put under it.
         'TreeView1
@@ -1403,7 +1403,7 @@ Partial Class PropertiesForm
         Me.Phonebook_TabControl.Size = New System.Drawing.Size(560, 400)
         Me.Phonebook_TabControl.Visible = False
         ' Phonebook_TabControl needs a first page besides FieldPage, which the type handler removes
-        ' and adds again (PropertiesForm.8.vb); it is not among the fields, so it is local.
+        ' and adds again (PropertiesForm.NewAndPhonebookType.vb); it is not among the fields, so it is local.
         'Phonebook_TabGeneral
         Phonebook_TabGeneral.Controls.Add(Me.Phonebook_lblPhonebookName)
         Phonebook_TabGeneral.Controls.Add(Me.Phonebook_txtPhonebookName)
@@ -2927,7 +2927,7 @@ Partial Class PropertiesForm
         Me.PresenceInfo_TabInfoBS.UseVisualStyleBackColor = True
         Me.PresenceInfo_TabInfoBS.Size = New System.Drawing.Size(520, 8)
         Me.PresenceInfo_TabInfoBS.Text = "Info"
-        ' The predefined info texts (grid) and the free text, PresenceInfo_FillGrid (PropertiesForm.6.vb).
+        ' The predefined info texts (grid) and the free text, PresenceInfo_FillGrid (PropertiesForm.PhonebooksAndProfiles.vb).
         'PresenceInfo_TabInfoBP
         Me.PresenceInfo_TabInfoBP.Controls.Add(Me.PresenceInfo_Grid)
         Me.PresenceInfo_TabInfoBP.Controls.Add(Me.PresenceInfo_lblFreeMessage)

@@ -248,7 +248,7 @@ Partial Public Class PropertiesForm
             ' leaves the designer states.
             Select Case protocolvar
                 ' OK_Button_Click writes TSAPI for TSAPI alone and TAPI for the TAPI modem
-                ' (PropertiesForm.2.vb), so those are the values read back here.
+                ' (PropertiesForm.OK.vb), so those are the values read back here.
                 Case enumProtocol.TSAPI
                     Protocol_chkTSAPI.Checked = True
                     Protocol_chkH323.Checked = False

@@ -110,7 +110,7 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Puts the phone-book and journal context-menu items and the phone-book edit card's strip
-    ''' (fields of MainForm.2.vb) into place. ContextMenuStripPhonebook_ItemClicked and
+    ''' (fields of MainForm.New.vb) into place. ContextMenuStripPhonebook_ItemClicked and
     ''' PhonebookEditToolStrip_ItemClicked tell their items apart by Name, so these get their field
     ''' names; the book items of the Copy and Move submenus (FillPhonebooksDropDownCopyMove) go to the
     ''' same handler. The journal menu itself is refilled on every opening; its Copy, Export and

@@ -207,7 +207,7 @@ Partial Public Class PropertiesForm
                 Case enumDataSource.GmailCOM
                     Phonebook_cboType.Text = Phonebook_cboType.Items(2).ToString
                 Case enumDataSource.SQLServerCE
-                    ' Position BPINTERN (998, PropertiesForm.13.vb) is not in the type list, so no
+                    ' Position BPINTERN (998, PropertiesForm.ApplicationTabsAndProtocol.vb) is not in the type list, so no
                     ' type is selected; saving then keeps the book's data source (.6.vb:89-104).
                     Phonebook_cboType.SelectedIndex = -1
                     Phonebook_chkCutTrunkAccessCode.Checked = phb.CutTrunkAccessCode
