@@ -2,7 +2,7 @@
 ' first commit and that no registry serves). CustomPanel is a Panel that paints what its members say: a two-colour
 ' gradient (BackColor -> BackColor2) with rounded corners (Curvature, CurveMode), a border (BorderStyle, BorderColor,
 ' BorderWidth), a foreground image and text, a queue bar (BarHeight), and hot/clicked colours under the mouse.
-' Written from the callers in 002_SolvoLio/src only.
+' Written from the callers in SolvoLio/src only.
 Imports System.Drawing.Drawing2D
 
 Namespace CustomPanelControl

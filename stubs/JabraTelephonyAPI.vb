@@ -1,7 +1,7 @@
 ' Stands in for the Jabra headset telephony SDK (JabraTelephonyAPI), the library through which the program's JabraForm
 ' finds and opens a Jabra USB headset. A headset is a device that this machine does not have: the stand-in lists no
 ' device and every open fails with a message, so JabraForm.Connect reports the error and the program logs it.
-' Written from the program's use in 002_SolvoLio/src (JabraForm, modStartUp.Start_Jabra).
+' Written from the program's use in SolvoLio/src (JabraForm, modStartUp.Start_Jabra).
 Namespace JabraTelephonyAPI
 
     Public Class TelephonyAPI

@@ -2,7 +2,7 @@
 ' raises HotkeyPressed when that key is pressed in any program). System-wide hot keys are the desktop's own service,
 ' which this machine does not offer: here the component keeps its key settings and raises HotkeyPressed when its key
 ' is pressed while a window of this program has the focus. Keys pressed in other programs are not seen.
-' Written from the callers in 002_SolvoLio/src only (modStartUp.Start_Hotkeys, MainForm Hotkey1..3).
+' Written from the callers in SolvoLio/src only (modStartUp.Start_Hotkeys, MainForm Hotkey1..3).
 Namespace MCLHotkey
 
     Public Class SystemWideHotkeyComponent

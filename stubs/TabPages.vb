@@ -2,7 +2,7 @@
 ' registry serves). PageCollection draws one tab per TabPage in a row, each with a close cross; a click selects the tab
 ' and raises CurrentPageChanged, the cross raises PageClosing and removes the page unless cancelled, and presses,
 ' releases and double-clicks on a tab raise PageMouseDown, PageMouseUp and PageDoubleClick. MainForm uses it for the
-' call tabs (CommTabPages) and the phone-book tabs (PhonebookTabPages). Written from the callers in 002_SolvoLio/src only.
+' call tabs (CommTabPages) and the phone-book tabs (PhonebookTabPages). Written from the callers in SolvoLio/src only.
 Namespace TabPages
 
     ''' <summary>Per-tab flags shared between a phone book and its tab; Checked draws the tab marked.</summary>
