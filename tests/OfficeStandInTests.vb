@@ -275,7 +275,7 @@ Public Class OfficeStandInTests
         OutlookCalendarCheck_Timer.Start()
         Assert.True(PumpUntil(Function() carl.CalendarSet, 10))
         OutlookCalendarCheck_Timer.Stop()
-        Assert.Equal(2, carl.CalendarSet2)
+        Assert.Equal(2, carl.CalendarBusyStatus)
         Assert.NotNull(CType(MainWindow.CellPicCalendar(carl.CellListIndex), PictureBox).Image)
         Assert.False(free.CalendarSet)
 
@@ -286,16 +286,16 @@ Public Class OfficeStandInTests
                        "Phonebook=Team", "_Active=yes", "_SourceType=1", "_FileName=Team.csv")
         Synchronise()
         carl.PhonebookData = Books.colPhonebooks(2).DataGrid.Rows(0).Tag
-        carl.CalendarSet2 = 0
+        carl.CalendarBusyStatus = 0
         Dim eve As New AllBuddies.strucBuddy With {.BuddyName = "Eve Stone", .PhonebookData = Books.colPhonebooks(3).DataGrid.Rows(0).Tag}
         group.Nodes.Add(New TreeNode("Eve Stone") With {.Tag = eve})
         Dim worker As New Threading.Thread(Sub() GetType(MainForm).GetMethod("OutlookCalendarVisibilityBackGroundWorker_DoWork",
             Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainWindow, {Nothing, Nothing})) With {.IsBackground = True}
         worker.Start()
         Try
-            Assert.True(PumpUntil(Function() carl.CalendarSet2 = 2, 10))
+            Assert.True(PumpUntil(Function() carl.CalendarBusyStatus = 2, 10))
             PumpUntil(Function() False, 1)
-            Assert.Equal(0, eve.CalendarSet2)
+            Assert.Equal(0, eve.CalendarBusyStatus)
         Finally
             worker.Abort()
         End Try

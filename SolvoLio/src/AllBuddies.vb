@@ -69,7 +69,7 @@ Public Class AllBuddies
 
         Public ClientLoggedSet As Boolean = False
         Public CalendarSet As Boolean = False
-        Public CalendarSet2 As Integer = 0
+        Public CalendarBusyStatus As Integer = 0
         Public CalendarToolTip As System.Windows.Forms.ToolTip = Nothing
         Public ACDSet As Boolean = False 'indicates if an ACD is set up by this buddy
         Private Sub BuddyFieldPanel_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)

@@ -80,7 +80,7 @@ Partial Public Class MainForm
                     OutlookAddressListBackGroundWorker.ReportProgress(-1, gOLPhonebookWork)
 
                     Try
-                        modOutlook.WalkAlltemsMakeBackup(gobjOutlookFolder, 1, gOLPhonebookWork)
+                        modOutlook.WalkContactFolders(gobjOutlookFolder, 1, gOLPhonebookWork)
                     Catch ex As Exception
                     End Try
                 End If
@@ -135,8 +135,8 @@ Partial Public Class MainForm
                                                 intRetVal = intRetVal + 1
 
                                                 Try
-                                                    Dim varode As strucPhonebookData
-                                                    varode = New strucPhonebookData
+                                                    Dim objNewEntry As strucPhonebookData
+                                                    objNewEntry = New strucPhonebookData
                                                     strTemp1 = "Part 3"
 
                                                     ' Each property is read in its own Try, so one
@@ -191,20 +191,20 @@ Partial Public Class MainForm
                                                             strCDOPhone = objCDOProperty.Value
 
                                                             If strCDOPhone <> "" Then
-                                                                varode = New strucPhonebookData
-                                                                varode.Name = strCDOName
-                                                                varode.Number = strCDOPhone.Replace(",", " ")
-                                                                varode.Email = strCDOEmail
-                                                                varode.Attribute = Home
+                                                                objNewEntry = New strucPhonebookData
+                                                                objNewEntry.Name = strCDOName
+                                                                objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                                objNewEntry.Email = strCDOEmail
+                                                                objNewEntry.Attribute = Home
                                                                 Try
                                                                     ' A number no longer than intMaxDigitInternalNumber
                                                                     ' counts as internal. With a limit of 4, "2345"
                                                                     ' becomes Intern and gets the default server name,
                                                                     ' while "12345678" stays Home. The same test follows
                                                                     ' every number kind below and in the other branches.
-                                                                    If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                                        varode.Attribute = Intern
-                                                                        varode.Server = modApplication.SettingsBS.servernamevar
+                                                                    If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                                        objNewEntry.Attribute = Intern
+                                                                        objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                                     End If
                                                                 Catch ex As Exception
                                                                 End Try
@@ -212,11 +212,11 @@ Partial Public Class MainForm
                                                                 ' entry apart: an entry whose ID is X yields XH, XB
                                                                 ' and XM. The suffix doesn't follow the Intern test,
                                                                 ' so an internal home number still ends in H.
-                                                                varode.ID = strCDOID & "H"
-                                                                varode.DataSource = OutlookAdressList
-                                                                varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                                objNewEntry.ID = strCDOID & "H"
+                                                                objNewEntry.DataSource = OutlookAdressList
+                                                                objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                                gOLPhonebookWork.Data.Add(varode)
+                                                                gOLPhonebookWork.Data.Add(objNewEntry)
                                                             End If
                                                         End If
 
@@ -231,23 +231,23 @@ Partial Public Class MainForm
                                                             strCDOPhone = objCDOProperty.Value
 
                                                             If strCDOPhone <> "" Then
-                                                                varode = New strucPhonebookData
-                                                                varode.Name = strCDOName
-                                                                varode.Number = strCDOPhone.Replace(",", " ")
-                                                                varode.Email = strCDOEmail
-                                                                varode.Attribute = Business
+                                                                objNewEntry = New strucPhonebookData
+                                                                objNewEntry.Name = strCDOName
+                                                                objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                                objNewEntry.Email = strCDOEmail
+                                                                objNewEntry.Attribute = Business
                                                                 Try
-                                                                    If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                                        varode.Attribute = Intern
-                                                                        varode.Server = modApplication.SettingsBS.servernamevar
+                                                                    If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                                        objNewEntry.Attribute = Intern
+                                                                        objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                                     End If
                                                                 Catch ex As Exception
                                                                 End Try
-                                                                varode.ID = strCDOID & "B"
-                                                                varode.DataSource = OutlookAdressList
-                                                                varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                                objNewEntry.ID = strCDOID & "B"
+                                                                objNewEntry.DataSource = OutlookAdressList
+                                                                objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                                gOLPhonebookWork.Data.Add(varode)
+                                                                gOLPhonebookWork.Data.Add(objNewEntry)
                                                             End If
                                                         End If
 
@@ -262,23 +262,23 @@ Partial Public Class MainForm
                                                             strCDOPhone = objCDOProperty.Value
 
                                                             If strCDOPhone <> "" Then
-                                                                varode = New strucPhonebookData
-                                                                varode.Name = strCDOName
-                                                                varode.Number = strCDOPhone.Replace(",", " ")
-                                                                varode.Email = strCDOEmail
-                                                                varode.Attribute = Mobile
+                                                                objNewEntry = New strucPhonebookData
+                                                                objNewEntry.Name = strCDOName
+                                                                objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                                objNewEntry.Email = strCDOEmail
+                                                                objNewEntry.Attribute = Mobile
                                                                 Try
-                                                                    If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                                        varode.Attribute = Intern
-                                                                        varode.Server = modApplication.SettingsBS.servernamevar
+                                                                    If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                                        objNewEntry.Attribute = Intern
+                                                                        objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                                     End If
                                                                 Catch ex As Exception
                                                                 End Try
-                                                                varode.ID = strCDOID & "M"
-                                                                varode.DataSource = OutlookAdressList
-                                                                varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                                objNewEntry.ID = strCDOID & "M"
+                                                                objNewEntry.DataSource = OutlookAdressList
+                                                                objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                                gOLPhonebookWork.Data.Add(varode)
+                                                                gOLPhonebookWork.Data.Add(objNewEntry)
                                                             End If
                                                         End If
                                                     Catch ex As Exception
@@ -371,7 +371,7 @@ Partial Public Class MainForm
                 End If
 
             Case AllPhoneBooks.enumDataSource.LotusNotesContacts
-                Dim varode As strucPhonebookData
+                Dim objNewEntry As strucPhonebookData
 
                 If Not gdomSession Is Nothing Then
                     OutlookAddressListBackGroundWorker.ReportProgress(-1, gOLPhonebookWork)
@@ -425,22 +425,22 @@ Partial Public Class MainForm
                                         strCDOPhone = gdomDocument.GETITEMVALUE("PhoneNumber")(0)
 
                                         If strCDOPhone <> "" Then
-                                            varode = New strucPhonebookData
-                                            varode.Name = strCDOName
-                                            varode.Number = strCDOPhone.Replace(",", " ")
-                                            varode.Email = strCDOEmail
-                                            varode.Attribute = Home
+                                            objNewEntry = New strucPhonebookData
+                                            objNewEntry.Name = strCDOName
+                                            objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                            objNewEntry.Email = strCDOEmail
+                                            objNewEntry.Attribute = Home
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = Intern
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = Intern
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                 End If
                                             Catch ex As Exception
                                             End Try
-                                            varode.ID = strCDOID & "H"
-                                            varode.DataSource = LotusNotesContacts
+                                            objNewEntry.ID = strCDOID & "H"
+                                            objNewEntry.DataSource = LotusNotesContacts
 
-                                            gOLPhonebookWork.Data.Add(varode)
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
 
                                     Catch ex As Exception
@@ -451,22 +451,22 @@ Partial Public Class MainForm
                                         strCDOPhone = gdomDocument.GETITEMVALUE("OfficePhoneNumber")(0)
 
                                         If strCDOPhone <> "" Then
-                                            varode = New strucPhonebookData
-                                            varode.Name = strCDOName
-                                            varode.Number = strCDOPhone.Replace(",", " ")
-                                            varode.Email = strCDOEmail
-                                            varode.Attribute = Business
+                                            objNewEntry = New strucPhonebookData
+                                            objNewEntry.Name = strCDOName
+                                            objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                            objNewEntry.Email = strCDOEmail
+                                            objNewEntry.Attribute = Business
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = Intern
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = Intern
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                 End If
                                             Catch ex As Exception
                                             End Try
-                                            varode.ID = strCDOID & "B"
-                                            varode.DataSource = LotusNotesContacts
+                                            objNewEntry.ID = strCDOID & "B"
+                                            objNewEntry.DataSource = LotusNotesContacts
 
-                                            gOLPhonebookWork.Data.Add(varode)
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
 
                                     Catch ex As Exception
@@ -477,22 +477,22 @@ Partial Public Class MainForm
                                         strCDOPhone = gdomDocument.GETITEMVALUE("CellPhoneNumber")(0)
 
                                         If strCDOPhone <> "" Then
-                                            varode = New strucPhonebookData
-                                            varode.Name = strCDOName
-                                            varode.Number = strCDOPhone.Replace(",", " ")
-                                            varode.Email = strCDOEmail
-                                            varode.Attribute = Mobile
+                                            objNewEntry = New strucPhonebookData
+                                            objNewEntry.Name = strCDOName
+                                            objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                            objNewEntry.Email = strCDOEmail
+                                            objNewEntry.Attribute = Mobile
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = Intern
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = Intern
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                 End If
                                             Catch ex As Exception
                                             End Try
-                                            varode.ID = strCDOID & "M"
-                                            varode.DataSource = LotusNotesContacts
+                                            objNewEntry.ID = strCDOID & "M"
+                                            objNewEntry.DataSource = LotusNotesContacts
 
-                                            gOLPhonebookWork.Data.Add(varode)
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
 
                                     Catch ex As Exception
@@ -544,8 +544,8 @@ Partial Public Class MainForm
                                 intRetVal = intRetVal + 1
 
                                 Try
-                                    Dim varode As strucPhonebookData
-                                    varode = Nothing
+                                    Dim objNewEntry As strucPhonebookData
+                                    objNewEntry = Nothing
 
                                     Try
                                         strCDOName = objOutlookContact.DisplayName
@@ -566,23 +566,23 @@ Partial Public Class MainForm
                                             Try
                                                 strCDOPhone = objOutlookContact.AddressItem.PhonePrivate
                                                 If strCDOPhone <> "" Then
-                                                    varode = New strucPhonebookData
-                                                    varode.Name = strCDOName
-                                                    varode.Number = strCDOPhone.Replace(",", " ")
-                                                    varode.Email = strCDOEmail
-                                                    varode.Attribute = Home
+                                                    objNewEntry = New strucPhonebookData
+                                                    objNewEntry.Name = strCDOName
+                                                    objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                    objNewEntry.Email = strCDOEmail
+                                                    objNewEntry.Attribute = Home
                                                     Try
-                                                        If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                            varode.Attribute = Intern
-                                                            varode.Server = modApplication.SettingsBS.servernamevar
+                                                        If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                            objNewEntry.Attribute = Intern
+                                                            objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                         End If
                                                     Catch ex As Exception
                                                     End Try
-                                                    varode.ID = strCDOID & "H"
-                                                    varode.DataSource = OutlookAdressList
-                                                    varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                    objNewEntry.ID = strCDOID & "H"
+                                                    objNewEntry.DataSource = OutlookAdressList
+                                                    objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                    gOLPhonebookWork.Data.Add(varode)
+                                                    gOLPhonebookWork.Data.Add(objNewEntry)
                                                 End If
                                             Catch ex As Exception
                                             End Try
@@ -591,23 +591,23 @@ Partial Public Class MainForm
                                             Try
                                                 strCDOPhone = objOutlookContact.AddressItem.PhoneOffice
                                                 If strCDOPhone <> "" Then
-                                                    varode = New strucPhonebookData
-                                                    varode.Name = strCDOName
-                                                    varode.Number = strCDOPhone.Replace(",", " ")
-                                                    varode.Email = strCDOEmail
-                                                    varode.Attribute = Business
+                                                    objNewEntry = New strucPhonebookData
+                                                    objNewEntry.Name = strCDOName
+                                                    objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                    objNewEntry.Email = strCDOEmail
+                                                    objNewEntry.Attribute = Business
                                                     Try
-                                                        If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                            varode.Attribute = Intern
-                                                            varode.Server = modApplication.SettingsBS.servernamevar
+                                                        If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                            objNewEntry.Attribute = Intern
+                                                            objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                         End If
                                                     Catch ex As Exception
                                                     End Try
-                                                    varode.ID = strCDOID & "B"
-                                                    varode.DataSource = OutlookAdressList
-                                                    varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                    objNewEntry.ID = strCDOID & "B"
+                                                    objNewEntry.DataSource = OutlookAdressList
+                                                    objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                    gOLPhonebookWork.Data.Add(varode)
+                                                    gOLPhonebookWork.Data.Add(objNewEntry)
                                                 End If
                                             Catch ex As Exception
                                             End Try
@@ -616,23 +616,23 @@ Partial Public Class MainForm
                                             Try
                                                 strCDOPhone = objOutlookContact.AddressItem.PhoneMobile
                                                 If strCDOPhone <> "" Then
-                                                    varode = New strucPhonebookData
-                                                    varode.Name = strCDOName
-                                                    varode.Number = strCDOPhone.Replace(",", " ")
-                                                    varode.Email = strCDOEmail
-                                                    varode.Attribute = Mobile
+                                                    objNewEntry = New strucPhonebookData
+                                                    objNewEntry.Name = strCDOName
+                                                    objNewEntry.Number = strCDOPhone.Replace(",", " ")
+                                                    objNewEntry.Email = strCDOEmail
+                                                    objNewEntry.Attribute = Mobile
                                                     Try
-                                                        If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                            varode.Attribute = Intern
-                                                            varode.Server = modApplication.SettingsBS.servernamevar
+                                                        If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                            objNewEntry.Attribute = Intern
+                                                            objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                         End If
                                                     Catch ex As Exception
                                                     End Try
-                                                    varode.ID = strCDOID & "M"
-                                                    varode.DataSource = OutlookAdressList
-                                                    varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                                    objNewEntry.ID = strCDOID & "M"
+                                                    objNewEntry.DataSource = OutlookAdressList
+                                                    objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                                    gOLPhonebookWork.Data.Add(varode)
+                                                    gOLPhonebookWork.Data.Add(objNewEntry)
                                                 End If
                                             Catch ex As Exception
                                             End Try
@@ -740,44 +740,44 @@ Partial Public Class MainForm
                                 ' three fields in arrFieldPhoneList, a row yields up to three
                                 ' entries that share name, address, e-mail and server.
                                 For intArrayIndex = 0 To gOLPhonebookWork.arrFieldPhoneList.Count - 1
-                                    Dim varode As strucPhonebookData
-                                    varode = New strucPhonebookData
+                                    Dim objNewEntry As strucPhonebookData
+                                    objNewEntry = New strucPhonebookData
                                     Try
                                         Try
-                                            If gOLPhonebookWork.FieldName1.Length > 0 Then varode.Name = Trim(dataread.Item(gOLPhonebookWork.FieldName1))
+                                            If gOLPhonebookWork.FieldName1.Length > 0 Then objNewEntry.Name = Trim(dataread.Item(gOLPhonebookWork.FieldName1))
                                             ' Name parts are joined with single spaces. All three
                                             ' parts share one Try, so a column that can't be read
                                             ' also skips the parts after it.
-                                            If gOLPhonebookWork.FieldName2.Length > 0 Then varode.Name = varode.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName2))
-                                            If gOLPhonebookWork.FieldName3.Length > 0 Then varode.Name = varode.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName3))
+                                            If gOLPhonebookWork.FieldName2.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName2))
+                                            If gOLPhonebookWork.FieldName3.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName3))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then varode.Address = Trim(dataread.Item(gOLPhonebookWork.FieldAddress1))
+                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then objNewEntry.Address = Trim(dataread.Item(gOLPhonebookWork.FieldAddress1))
                                             ' Address parts are joined with CR LF. As with the
                                             ' name, one unreadable column skips the rest of the
                                             ' address.
-                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress2))
-                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress3))
-                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress4))
+                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress2))
+                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress3))
+                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress4))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then varode.Email = Trim(dataread.Item(gOLPhonebookWork.FieldEmail))
+                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then objNewEntry.Email = Trim(dataread.Item(gOLPhonebookWork.FieldEmail))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then varode.Server = Trim(dataread.Item(gOLPhonebookWork.FieldTSAPIServer))
+                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then objNewEntry.Server = Trim(dataread.Item(gOLPhonebookWork.FieldTSAPIServer))
                                         Catch
                                         End Try
 
                                         Try
-                                            varode.Name = varode.Name.Replace(",", " ")
-                                            varode.Email = varode.Email.Replace(",", " ")
-                                            varode.Server = varode.Server.Replace(",", " ")
+                                            objNewEntry.Name = objNewEntry.Name.Replace(",", " ")
+                                            objNewEntry.Email = objNewEntry.Email.Replace(",", " ")
+                                            objNewEntry.Server = objNewEntry.Server.Replace(",", " ")
 
                                         Catch ex As Exception
                                         End Try
@@ -787,21 +787,21 @@ Partial Public Class MainForm
                                             objDBPhoneField = Nothing
                                             objDBPhoneField = gOLPhonebookWork.arrFieldPhoneList(intArrayIndex)
                                             If objDBPhoneField.FieldName.Length > 0 Then
-                                                varode.Number = Trim(dataread.Item(objDBPhoneField.FieldName))
-                                                varode.Attribute = objDBPhoneField.Attribute
+                                                objNewEntry.Number = Trim(dataread.Item(objDBPhoneField.FieldName))
+                                                objNewEntry.Attribute = objDBPhoneField.Attribute
                                             End If
-                                            varode.Number = varode.Number.Replace(",", " ")
+                                            objNewEntry.Number = objNewEntry.Number.Replace(",", " ")
                                         Catch
                                         End Try
 
                                         ' A configured phone attribute is kept; an entry whose field has none becomes
                                         ' Business, or Intern when the number is short enough.
-                                        If varode.Attribute = enumAttribute.Undefined Then
-                                            varode.Attribute = enumAttribute.Business
+                                        If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                            objNewEntry.Attribute = enumAttribute.Business
 
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = enumAttribute.Intern
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = enumAttribute.Intern
                                                 End If
                                             Catch
                                             End Try
@@ -809,45 +809,45 @@ Partial Public Class MainForm
 
                                         ' Only the external kinds lose the trunk access code; an
                                         ' Intern number is left as read.
-                                        Select Case varode.Attribute
+                                        Select Case objNewEntry.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
                                                 If gOLPhonebookWork.CutTrunkAccessCode = True Then
-                                                    varode.Number = prepare_cutaccesscode(varode.Number, False, "")
+                                                    objNewEntry.Number = prepare_cutaccesscode(objNewEntry.Number, False, "")
                                                 End If
                                         End Select
 
                                         ' DELOGIN and IP_Phone entries without a server value fall
                                         ' back to the default server name. Other kinds keep an
                                         ' empty server.
-                                        If varode.Server.Length = 0 Then
-                                            Select Case varode.Attribute
+                                        If objNewEntry.Server.Length = 0 Then
+                                            Select Case objNewEntry.Attribute
                                                 Case enumAttribute.DELOGIN, enumAttribute.IP_Phone
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                             End Select
                                         End If
 
                                         If gOLPhonebookWork.FieldID.Length > 0 Then
-                                            varode.ID = Trim(dataread.Item(gOLPhonebookWork.FieldID))
+                                            objNewEntry.ID = Trim(dataread.Item(gOLPhonebookWork.FieldID))
                                         Else
-                                            varode.ID = varode.Name
+                                            objNewEntry.ID = objNewEntry.Name
                                         End If
 
                                         ' The ID is FieldID, or else the name, followed by the
                                         ' final attribute's character. Two phone fields of one row
                                         ' that end with the same attribute therefore get the same
                                         ' ID.
-                                        varode.ID = varode.ID & varode.AttributeChar
-                                        varode.DataSource = SQL
-                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                        objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
+                                        objNewEntry.DataSource = SQL
+                                        objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
                                     Catch
                                     End Try
 
                                     ' An entry needs a non-blank name. With NoEntryIfNoNumber set
                                     ' it also needs a number; otherwise name-only entries are
                                     ' kept.
-                                    If varode.Name.Trim.Length > 0 Then
-                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                            gOLPhonebookWork.Data.Add(varode)
+                                    If objNewEntry.Name.Trim.Length > 0 Then
+                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
                                     End If
                                 Next
@@ -1025,60 +1025,60 @@ Partial Public Class MainForm
 
                                     ' Read all the properties and add to property object
                                     For intArrayIndex = 0 To gOLPhonebookWork.arrFieldPhoneList.Count - 1
-                                        Dim varode As strucPhonebookData
-                                        varode = New strucPhonebookData
+                                        Dim objNewEntry As strucPhonebookData
+                                        objNewEntry = New strucPhonebookData
                                         Try
                                             Try
                                                 ' Each attribute is read in its own Try, and (0)
                                                 ' takes only the first value of a multi-valued
                                                 ' attribute. A missing attribute makes only that
                                                 ' piece fail; the others are still read.
-                                                If gOLPhonebookWork.FieldName1.Length > 0 Then varode.Name = Trim(res.Properties(gOLPhonebookWork.FieldName1)(0))
+                                                If gOLPhonebookWork.FieldName1.Length > 0 Then objNewEntry.Name = Trim(res.Properties(gOLPhonebookWork.FieldName1)(0))
                                             Catch
                                             End Try
                                             Try
-                                                If gOLPhonebookWork.FieldName2.Length > 0 Then varode.Name = varode.Name & " " & Trim(res.Properties(gOLPhonebookWork.FieldName2)(0))
+                                                If gOLPhonebookWork.FieldName2.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(res.Properties(gOLPhonebookWork.FieldName2)(0))
                                             Catch
                                             End Try
                                             Try
-                                                If gOLPhonebookWork.FieldName3.Length > 0 Then varode.Name = varode.Name & " " & Trim(res.Properties(gOLPhonebookWork.FieldName3)(0))
-                                            Catch
-                                            End Try
-
-                                            Try
-                                                If gOLPhonebookWork.FieldAddress1.Length > 0 Then varode.Address = Trim(res.Properties(gOLPhonebookWork.FieldAddress1)(0))
-                                            Catch
-                                            End Try
-                                            Try
-                                                If gOLPhonebookWork.FieldAddress2.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress2)(0))
-                                            Catch
-                                            End Try
-                                            Try
-                                                If gOLPhonebookWork.FieldAddress3.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress3)(0))
-                                            Catch
-                                            End Try
-                                            Try
-                                                If gOLPhonebookWork.FieldAddress4.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress4)(0))
+                                                If gOLPhonebookWork.FieldName3.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(res.Properties(gOLPhonebookWork.FieldName3)(0))
                                             Catch
                                             End Try
 
-
                                             Try
-                                                If gOLPhonebookWork.FieldEmail.Length > 0 Then varode.Email = Trim(res.Properties(gOLPhonebookWork.FieldEmail)(0))
+                                                If gOLPhonebookWork.FieldAddress1.Length > 0 Then objNewEntry.Address = Trim(res.Properties(gOLPhonebookWork.FieldAddress1)(0))
+                                            Catch
+                                            End Try
+                                            Try
+                                                If gOLPhonebookWork.FieldAddress2.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress2)(0))
+                                            Catch
+                                            End Try
+                                            Try
+                                                If gOLPhonebookWork.FieldAddress3.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress3)(0))
+                                            Catch
+                                            End Try
+                                            Try
+                                                If gOLPhonebookWork.FieldAddress4.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(res.Properties(gOLPhonebookWork.FieldAddress4)(0))
                                             Catch
                                             End Try
 
 
                                             Try
-                                                If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then varode.Server = Trim(res.Properties(gOLPhonebookWork.FieldTSAPIServer)(0))
+                                                If gOLPhonebookWork.FieldEmail.Length > 0 Then objNewEntry.Email = Trim(res.Properties(gOLPhonebookWork.FieldEmail)(0))
                                             Catch
                                             End Try
 
 
-                                            varode.Name = varode.Name.Replace(",", " ")
-                                            varode.Address = varode.Address.Replace(",", " ")
-                                            varode.Email = varode.Email.Replace(",", " ")
-                                            varode.Server = varode.Server.Replace(",", " ")
+                                            Try
+                                                If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then objNewEntry.Server = Trim(res.Properties(gOLPhonebookWork.FieldTSAPIServer)(0))
+                                            Catch
+                                            End Try
+
+
+                                            objNewEntry.Name = objNewEntry.Name.Replace(",", " ")
+                                            objNewEntry.Address = objNewEntry.Address.Replace(",", " ")
+                                            objNewEntry.Email = objNewEntry.Email.Replace(",", " ")
+                                            objNewEntry.Server = objNewEntry.Server.Replace(",", " ")
 
                                             Try
                                                 Dim objDBPhoneField As clsFieldPhoneData
@@ -1086,54 +1086,54 @@ Partial Public Class MainForm
                                                 objDBPhoneField = gOLPhonebookWork.arrFieldPhoneList(intArrayIndex)
                                                 If objDBPhoneField.FieldName.Length > 0 Then
                                                     Try
-                                                        varode.Number = Trim(res.Properties(objDBPhoneField.FieldName)(0))
+                                                        objNewEntry.Number = Trim(res.Properties(objDBPhoneField.FieldName)(0))
                                                     Catch
                                                     End Try
-                                                    varode.Attribute = objDBPhoneField.Attribute
+                                                    objNewEntry.Attribute = objDBPhoneField.Attribute
                                                 End If
-                                                varode.Number = varode.Number.Replace(",", " ")
+                                                objNewEntry.Number = objNewEntry.Number.Replace(",", " ")
                                             Catch
                                             End Try
                                             ' A configured phone attribute is kept as it is. Only
                                             ' an entry whose field has no attribute becomes
                                             ' Business, or Intern when the number is short enough.
                                             ' Trunk access codes are not cut in this branch.
-                                            If varode.Attribute = enumAttribute.Undefined Then
-                                                varode.Attribute = enumAttribute.Business
+                                            If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                                objNewEntry.Attribute = enumAttribute.Business
                                                 Try
-                                                    If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                        varode.Attribute = enumAttribute.Intern
+                                                    If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                        objNewEntry.Attribute = enumAttribute.Intern
                                                     End If
                                                 Catch
                                                 End Try
                                             End If
 
-                                            If varode.Server.Length = 0 Then
-                                                Select Case varode.Attribute
+                                            If objNewEntry.Server.Length = 0 Then
+                                                Select Case objNewEntry.Attribute
                                                     Case enumAttribute.DELOGIN, enumAttribute.IP_Phone
-                                                        varode.Server = modApplication.SettingsBS.servernamevar
+                                                        objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                                 End Select
                                             End If
 
                                             Try
                                                 If gOLPhonebookWork.FieldID.Length > 0 Then
-                                                    varode.ID = Trim(res.Properties(gOLPhonebookWork.FieldID)(0))
+                                                    objNewEntry.ID = Trim(res.Properties(gOLPhonebookWork.FieldID)(0))
                                                 Else
-                                                    varode.ID = varode.Name
+                                                    objNewEntry.ID = objNewEntry.Name
                                                 End If
                                             Catch ex As Exception
-                                                varode.ID = varode.Name
+                                                objNewEntry.ID = objNewEntry.Name
                                             End Try
 
-                                            varode.ID = varode.ID & varode.AttributeChar
-                                            varode.DataSource = LDAP
-                                            varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                            objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
+                                            objNewEntry.DataSource = LDAP
+                                            objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
                                         Catch
                                         End Try
-                                        If varode.Name.Length > 0 Then
-                                            If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                                gOLPhonebookWork.Data.Add(varode)
+                                        If objNewEntry.Name.Length > 0 Then
+                                            If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                                gOLPhonebookWork.Data.Add(objNewEntry)
                                             End If
                                         End If
                                     Next
@@ -1215,109 +1215,109 @@ Partial Public Class MainForm
                         For i = 0 To intMaxRec - 1
                             Try
                                 For intArrayIndex = 0 To gOLPhonebookWork.arrFieldPhoneList.Count - 1
-                                    Dim varode As strucPhonebookData
-                                    varode = New strucPhonebookData
+                                    Dim objNewEntry As strucPhonebookData
+                                    objNewEntry = New strucPhonebookData
                                     Try
                                         Try
                                             ' Cell values are used as they are, without Trim; only
                                             ' the name test below trims.
-                                            If gOLPhonebookWork.FieldName1.Length > 0 Then varode.Name = myTable.Rows(i).Item(gOLPhonebookWork.FieldName1)
+                                            If gOLPhonebookWork.FieldName1.Length > 0 Then objNewEntry.Name = myTable.Rows(i).Item(gOLPhonebookWork.FieldName1)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldName2.Length > 0 Then varode.Name = varode.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName2)
+                                            If gOLPhonebookWork.FieldName2.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName2)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldName3.Length > 0 Then varode.Name = varode.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName3)
+                                            If gOLPhonebookWork.FieldName3.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName3)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then varode.Address = myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress1)
+                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then objNewEntry.Address = myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress1)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress2)
+                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress2)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress3)
+                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress3)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress4)
+                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress4)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then varode.Email = myTable.Rows(i).Item(gOLPhonebookWork.FieldEmail)
+                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then objNewEntry.Email = myTable.Rows(i).Item(gOLPhonebookWork.FieldEmail)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then varode.Server = myTable.Rows(i).Item(gOLPhonebookWork.FieldTSAPIServer)
+                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then objNewEntry.Server = myTable.Rows(i).Item(gOLPhonebookWork.FieldTSAPIServer)
                                         Catch
                                         End Try
 
-                                        varode.Name = varode.Name.Replace(",", " ")
-                                        varode.Email = varode.Email.Replace(",", " ")
-                                        varode.Server = varode.Server.Replace(",", " ")
+                                        objNewEntry.Name = objNewEntry.Name.Replace(",", " ")
+                                        objNewEntry.Email = objNewEntry.Email.Replace(",", " ")
+                                        objNewEntry.Server = objNewEntry.Server.Replace(",", " ")
 
                                         Try
                                             Dim objDBPhoneField As clsFieldPhoneData
                                             objDBPhoneField = Nothing
                                             objDBPhoneField = gOLPhonebookWork.arrFieldPhoneList(intArrayIndex)
                                             If objDBPhoneField.FieldName.Length > 0 Then
-                                                varode.Number = myTable.Rows(i).Item(objDBPhoneField.FieldName)
-                                                varode.Attribute = objDBPhoneField.Attribute
+                                                objNewEntry.Number = myTable.Rows(i).Item(objDBPhoneField.FieldName)
+                                                objNewEntry.Attribute = objDBPhoneField.Attribute
                                             End If
-                                            varode.Number = varode.Number.Replace(",", " ")
+                                            objNewEntry.Number = objNewEntry.Number.Replace(",", " ")
                                         Catch
                                         End Try
 
                                         ' A configured phone attribute is kept; an entry whose field has none becomes
                                         ' Business, or Intern when the number is short enough.
-                                        If varode.Attribute = enumAttribute.Undefined Then
-                                            varode.Attribute = enumAttribute.Business
+                                        If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                            objNewEntry.Attribute = enumAttribute.Business
 
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = enumAttribute.Intern
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = enumAttribute.Intern
                                                 End If
                                             Catch
                                             End Try
                                         End If
 
-                                        Select Case varode.Attribute
+                                        Select Case objNewEntry.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
                                                 If gOLPhonebookWork.CutTrunkAccessCode = True Then
-                                                    varode.Number = prepare_cutaccesscode(varode.Number, False, "")
+                                                    objNewEntry.Number = prepare_cutaccesscode(objNewEntry.Number, False, "")
                                                 End If
                                         End Select
 
-                                        If varode.Server.Length = 0 Then
-                                            Select Case varode.Attribute
+                                        If objNewEntry.Server.Length = 0 Then
+                                            Select Case objNewEntry.Attribute
                                                 Case enumAttribute.DELOGIN, enumAttribute.IP_Phone
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                             End Select
                                         End If
 
                                         If gOLPhonebookWork.FieldID.Length > 0 Then
-                                            varode.ID = myTable.Rows(i).Item(gOLPhonebookWork.FieldID)
+                                            objNewEntry.ID = myTable.Rows(i).Item(gOLPhonebookWork.FieldID)
                                         Else
-                                            varode.ID = varode.Name
+                                            objNewEntry.ID = objNewEntry.Name
                                         End If
 
-                                        varode.ID = varode.ID & varode.AttributeChar
-                                        varode.DataSource = Excel
-                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                        objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
+                                        objNewEntry.DataSource = Excel
+                                        objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
                                     Catch
                                     End Try
 
-                                    If varode.Name.Trim.Length > 0 Then
-                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                            gOLPhonebookWork.Data.Add(varode)
+                                    If objNewEntry.Name.Trim.Length > 0 Then
+                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
                                     End If
                                 Next
@@ -1394,108 +1394,108 @@ Partial Public Class MainForm
                         For i = 0 To intMaxRec - 1
                             Try
                                 For intArrayIndex = 0 To gOLPhonebookWork.arrFieldPhoneList.Count - 1
-                                    Dim varode As strucPhonebookData
-                                    varode = New strucPhonebookData
+                                    Dim objNewEntry As strucPhonebookData
+                                    objNewEntry = New strucPhonebookData
                                     Try
                                         Try
-                                            If gOLPhonebookWork.FieldName1.Length > 0 Then varode.Name = myTable.Rows(i).Item(gOLPhonebookWork.FieldName1)
+                                            If gOLPhonebookWork.FieldName1.Length > 0 Then objNewEntry.Name = myTable.Rows(i).Item(gOLPhonebookWork.FieldName1)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldName2.Length > 0 Then varode.Name = varode.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName2)
+                                            If gOLPhonebookWork.FieldName2.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName2)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldName3.Length > 0 Then varode.Name = varode.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName3)
+                                            If gOLPhonebookWork.FieldName3.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & myTable.Rows(i).Item(gOLPhonebookWork.FieldName3)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then varode.Address = myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress1)
+                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then objNewEntry.Address = myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress1)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress2)
+                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress2)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress3)
+                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress3)
                                         Catch
                                         End Try
                                         Try
-                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then varode.Address = varode.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress4)
+                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & myTable.Rows(i).Item(gOLPhonebookWork.FieldAddress4)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then varode.Email = myTable.Rows(i).Item(gOLPhonebookWork.FieldEmail)
+                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then objNewEntry.Email = myTable.Rows(i).Item(gOLPhonebookWork.FieldEmail)
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then varode.Server = myTable.Rows(i).Item(gOLPhonebookWork.FieldTSAPIServer)
+                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then objNewEntry.Server = myTable.Rows(i).Item(gOLPhonebookWork.FieldTSAPIServer)
                                         Catch
                                         End Try
 
-                                        varode.Name = varode.Name.Replace(",", " ")
-                                        varode.Email = varode.Email.Replace(",", " ")
-                                        varode.Server = varode.Server.Replace(",", " ")
+                                        objNewEntry.Name = objNewEntry.Name.Replace(",", " ")
+                                        objNewEntry.Email = objNewEntry.Email.Replace(",", " ")
+                                        objNewEntry.Server = objNewEntry.Server.Replace(",", " ")
 
                                         Try
                                             Dim objDBPhoneField As clsFieldPhoneData
                                             objDBPhoneField = Nothing
                                             objDBPhoneField = gOLPhonebookWork.arrFieldPhoneList(intArrayIndex)
                                             If objDBPhoneField.FieldName.Length > 0 Then
-                                                varode.Number = myTable.Rows(i).Item(objDBPhoneField.FieldName)
-                                                varode.Attribute = objDBPhoneField.Attribute
+                                                objNewEntry.Number = myTable.Rows(i).Item(objDBPhoneField.FieldName)
+                                                objNewEntry.Attribute = objDBPhoneField.Attribute
                                             End If
-                                            varode.Number = varode.Number.Replace(",", " ")
+                                            objNewEntry.Number = objNewEntry.Number.Replace(",", " ")
                                         Catch
                                         End Try
 
                                         ' A configured phone attribute is kept; an entry whose field has none becomes
                                         ' Business, or Intern when the number is short enough.
-                                        If varode.Attribute = enumAttribute.Undefined Then
-                                            varode.Attribute = enumAttribute.Business
+                                        If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                            objNewEntry.Attribute = enumAttribute.Business
 
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = enumAttribute.Intern
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = enumAttribute.Intern
                                                 End If
                                             Catch
                                             End Try
                                         End If
 
-                                        Select Case varode.Attribute
+                                        Select Case objNewEntry.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
                                                 If gOLPhonebookWork.CutTrunkAccessCode = True Then
-                                                    varode.Number = prepare_cutaccesscode(varode.Number, False, "")
+                                                    objNewEntry.Number = prepare_cutaccesscode(objNewEntry.Number, False, "")
                                                 End If
                                         End Select
 
-                                        If varode.Server.Length = 0 Then
-                                            Select Case varode.Attribute
+                                        If objNewEntry.Server.Length = 0 Then
+                                            Select Case objNewEntry.Attribute
                                                 Case enumAttribute.DELOGIN, enumAttribute.IP_Phone
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                             End Select
                                         End If
 
                                         If gOLPhonebookWork.FieldID.Length > 0 Then
-                                            varode.ID = myTable.Rows(i).Item(gOLPhonebookWork.FieldID)
+                                            objNewEntry.ID = myTable.Rows(i).Item(gOLPhonebookWork.FieldID)
                                         Else
-                                            varode.ID = varode.Name
+                                            objNewEntry.ID = objNewEntry.Name
                                         End If
 
-                                        varode.ID = varode.ID & varode.AttributeChar
+                                        objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
 
-                                        varode.DataSource = Access
-                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                        objNewEntry.DataSource = Access
+                                        objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
                                     Catch
                                     End Try
 
-                                    If varode.Name.Trim.Length > 0 Then
-                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                            gOLPhonebookWork.Data.Add(varode)
+                                    If objNewEntry.Name.Trim.Length > 0 Then
+                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
                                     End If
                                 Next
@@ -1602,38 +1602,38 @@ Partial Public Class MainForm
 
                             Do While dataread.Read
                                 For intArrayIndex = 0 To gOLPhonebookWork.arrFieldPhoneList.Count - 1
-                                    Dim varode As strucPhonebookData
-                                    varode = New strucPhonebookData
+                                    Dim objNewEntry As strucPhonebookData
+                                    objNewEntry = New strucPhonebookData
                                     Try
                                         Try
-                                            If gOLPhonebookWork.FieldName1.Length > 0 Then varode.Name = Trim(dataread.Item(gOLPhonebookWork.FieldName1))
-                                            If gOLPhonebookWork.FieldName2.Length > 0 Then varode.Name = varode.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName2))
-                                            If gOLPhonebookWork.FieldName3.Length > 0 Then varode.Name = varode.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName3))
+                                            If gOLPhonebookWork.FieldName1.Length > 0 Then objNewEntry.Name = Trim(dataread.Item(gOLPhonebookWork.FieldName1))
+                                            If gOLPhonebookWork.FieldName2.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName2))
+                                            If gOLPhonebookWork.FieldName3.Length > 0 Then objNewEntry.Name = objNewEntry.Name & " " & Trim(dataread.Item(gOLPhonebookWork.FieldName3))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then varode.Address = Trim(dataread.Item(gOLPhonebookWork.FieldAddress1))
-                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress2))
-                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress3))
-                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then varode.Address = varode.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress4))
+                                            If gOLPhonebookWork.FieldAddress1.Length > 0 Then objNewEntry.Address = Trim(dataread.Item(gOLPhonebookWork.FieldAddress1))
+                                            If gOLPhonebookWork.FieldAddress2.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress2))
+                                            If gOLPhonebookWork.FieldAddress3.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress3))
+                                            If gOLPhonebookWork.FieldAddress4.Length > 0 Then objNewEntry.Address = objNewEntry.Address & vbCrLf & Trim(dataread.Item(gOLPhonebookWork.FieldAddress4))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then varode.Email = Trim(dataread.Item(gOLPhonebookWork.FieldEmail))
+                                            If gOLPhonebookWork.FieldEmail.Length > 0 Then objNewEntry.Email = Trim(dataread.Item(gOLPhonebookWork.FieldEmail))
                                         Catch
                                         End Try
 
                                         Try
-                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then varode.Server = Trim(dataread.Item(gOLPhonebookWork.FieldTSAPIServer))
+                                            If gOLPhonebookWork.FieldTSAPIServer.Length > 0 Then objNewEntry.Server = Trim(dataread.Item(gOLPhonebookWork.FieldTSAPIServer))
                                         Catch
                                         End Try
 
                                         Try
-                                            varode.Name = varode.Name.Replace(",", " ")
-                                            varode.Email = varode.Email.Replace(",", " ")
-                                            varode.Server = varode.Server.Replace(",", " ")
+                                            objNewEntry.Name = objNewEntry.Name.Replace(",", " ")
+                                            objNewEntry.Email = objNewEntry.Email.Replace(",", " ")
+                                            objNewEntry.Server = objNewEntry.Server.Replace(",", " ")
 
                                         Catch ex As Exception
                                         End Try
@@ -1643,55 +1643,55 @@ Partial Public Class MainForm
                                             objDBPhoneField = Nothing
                                             objDBPhoneField = gOLPhonebookWork.arrFieldPhoneList(intArrayIndex)
                                             If objDBPhoneField.FieldName.Length > 0 Then
-                                                varode.Number = Trim(dataread.Item(objDBPhoneField.FieldName))
-                                                varode.Attribute = objDBPhoneField.Attribute
+                                                objNewEntry.Number = Trim(dataread.Item(objDBPhoneField.FieldName))
+                                                objNewEntry.Attribute = objDBPhoneField.Attribute
                                             End If
-                                            varode.Number = varode.Number.Replace(",", " ")
+                                            objNewEntry.Number = objNewEntry.Number.Replace(",", " ")
                                         Catch
                                         End Try
 
                                         ' A configured phone attribute is kept; an entry whose field has none becomes
                                         ' Business, or Intern when the number is short enough.
-                                        If varode.Attribute = enumAttribute.Undefined Then
-                                            varode.Attribute = enumAttribute.Business
+                                        If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                            objNewEntry.Attribute = enumAttribute.Business
 
                                             Try
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
-                                                    varode.Attribute = enumAttribute.Intern
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then
+                                                    objNewEntry.Attribute = enumAttribute.Intern
                                                 End If
                                             Catch
                                             End Try
                                         End If
 
-                                        Select Case varode.Attribute
+                                        Select Case objNewEntry.Attribute
                                             Case enumAttribute.Home, enumAttribute.Business, enumAttribute.Mobile, enumAttribute.Pager  'Attribute 1-4
                                                 If gOLPhonebookWork.CutTrunkAccessCode = True Then
-                                                    varode.Number = prepare_cutaccesscode(varode.Number, False, "")
+                                                    objNewEntry.Number = prepare_cutaccesscode(objNewEntry.Number, False, "")
                                                 End If
                                         End Select
 
-                                        If varode.Server.Length = 0 Then
-                                            Select Case varode.Attribute
+                                        If objNewEntry.Server.Length = 0 Then
+                                            Select Case objNewEntry.Attribute
                                                 Case enumAttribute.DELOGIN, enumAttribute.IP_Phone
-                                                    varode.Server = modApplication.SettingsBS.servernamevar
+                                                    objNewEntry.Server = modApplication.SettingsBS.servernamevar
                                             End Select
                                         End If
 
                                         If gOLPhonebookWork.FieldID.Length > 0 Then
-                                            varode.ID = Trim(dataread.Item(gOLPhonebookWork.FieldID))
+                                            objNewEntry.ID = Trim(dataread.Item(gOLPhonebookWork.FieldID))
                                         Else
-                                            varode.ID = varode.Name
+                                            objNewEntry.ID = objNewEntry.Name
                                         End If
 
-                                        varode.ID = varode.ID & varode.AttributeChar
-                                        varode.DataSource = SQL
-                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                        objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
+                                        objNewEntry.DataSource = SQL
+                                        objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
                                     Catch
                                     End Try
 
-                                    If varode.Name.Trim.Length > 0 Then
-                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                            gOLPhonebookWork.Data.Add(varode)
+                                    If objNewEntry.Name.Trim.Length > 0 Then
+                                        If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                            gOLPhonebookWork.Data.Add(objNewEntry)
                                         End If
                                     End If
                                 Next
@@ -1739,7 +1739,7 @@ Partial Public Class MainForm
                 Dim strContactEMail As String = ""
                 Dim strContactAddress As String = ""
                 Dim strCallLog As String = ""
-                Dim varode As strucPhonebookData
+                Dim objNewEntry As strucPhonebookData
 
                 Dim feed As ContactsFeed
                 Dim query As ContactsQuery
@@ -1821,35 +1821,35 @@ Partial Public Class MainForm
                                 ' the contact's first e-mail address and first postal address.
                                 For Each ele In entry.Phonenumbers
                                     Try
-                                        varode = New strucPhonebookData
-                                        varode.Name = strContactName
-                                        varode.Email = strContactEMail
-                                        varode.Address = strContactAddress
+                                        objNewEntry = New strucPhonebookData
+                                        objNewEntry.Name = strContactName
+                                        objNewEntry.Email = strContactEMail
+                                        objNewEntry.Address = strContactAddress
                                         ' Commas in the number become spaces, as in every other
                                         ' branch.
-                                        varode.Number = ele.Value.Replace(",", " ")
+                                        objNewEntry.Number = ele.Value.Replace(",", " ")
                                         Try
-                                            varode.Attribute = enumAttribute.Undefined
+                                            objNewEntry.Attribute = enumAttribute.Undefined
                                             ' Home comes from the flag, and a rel containing
                                             ' "#mobile" overrides it with Mobile. Everything else
                                             ' becomes Business, or Intern when the number is short
                                             ' enough.
-                                            If ele.Home = True Then varode.Attribute = enumAttribute.Home
-                                            If ele.Rel.Contains("#mobile") Then varode.Attribute = enumAttribute.Mobile
-                                            If varode.Attribute = enumAttribute.Undefined Then
-                                                varode.Attribute = enumAttribute.Business
-                                                If varode.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then varode.Attribute = enumAttribute.Intern
+                                            If ele.Home = True Then objNewEntry.Attribute = enumAttribute.Home
+                                            If ele.Rel.Contains("#mobile") Then objNewEntry.Attribute = enumAttribute.Mobile
+                                            If objNewEntry.Attribute = enumAttribute.Undefined Then
+                                                objNewEntry.Attribute = enumAttribute.Business
+                                                If objNewEntry.Number.Length <= modApplication.SettingsBS.intMaxDigitInternalNumber Then objNewEntry.Attribute = enumAttribute.Intern
                                             End If
                                         Catch
                                         End Try
 
-                                        varode.ID = varode.ID & varode.AttributeChar
-                                        varode.DataSource = enumDataSource.Google
-                                        varode.PhoneBookGUID = gOLPhonebookWork.GUID
+                                        objNewEntry.ID = objNewEntry.ID & objNewEntry.AttributeChar
+                                        objNewEntry.DataSource = enumDataSource.Google
+                                        objNewEntry.PhoneBookGUID = gOLPhonebookWork.GUID
 
-                                        If varode.Name.Trim.Length > 0 Then
-                                            If Not modApplication.SettingsBS.NoEntryIfNoNumber Or varode.Number.Length > 0 Then
-                                                gOLPhonebookWork.Data.Add(varode)
+                                        If objNewEntry.Name.Trim.Length > 0 Then
+                                            If Not modApplication.SettingsBS.NoEntryIfNoNumber Or objNewEntry.Number.Length > 0 Then
+                                                gOLPhonebookWork.Data.Add(objNewEntry)
                                             End If
                                         End If
 

@@ -56,13 +56,13 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub OutlookCalendarVisibilityBackGroundWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles OutlookCalendarVisibilityBackGroundWorker.DoWork
         Dim objuser As Object = Nothing
-        Dim intTimeLast As Integer = 0
+        Dim intBusyStatus As Integer = 0
         Dim Data As AllPhoneBooks.strucPhonebookData
         Dim blnresolved As Boolean
         Dim strCalendar As String = ""
         Dim intItem As Integer
         Dim intMinutes As Integer
-        Dim intNewVal As Boolean
+        Dim blnBusy As Boolean
 
         While True
             Try
@@ -84,8 +84,8 @@ Partial Public Class MainForm
 
                                 Data = Books.GetData(Buddy.PhonebookData.ID)
 
-                                intNewVal = False
-                                intTimeLast = 0
+                                blnBusy = False
+                                intBusyStatus = 0
                                 blnresolved = False
 
                                 If Not Data Is Nothing Then
@@ -130,25 +130,25 @@ Partial Public Class MainForm
                                                 ' above 0 means the slot is not free.
                                                 intMinutes = CInt(Now.TimeOfDay.TotalMinutes)
                                                 If Val(strCalendar.Substring(intMinutes, 1)) > 0 Then
-                                                    intNewVal = True
+                                                    blnBusy = True
                                                 End If
 
-                                                intTimeLast = Val(strCalendar.Substring(intMinutes, 1))
+                                                intBusyStatus = Val(strCalendar.Substring(intMinutes, 1))
                                             End If
                                         End If
                                     Catch
                                         ' Nothing gives False and 0 here, so any failure shows the
                                         ' buddy as free.
-                                        intNewVal = Nothing
-                                        intTimeLast = Nothing
+                                        blnBusy = Nothing
+                                        intBusyStatus = Nothing
 
                                     End Try
 
                                     ' Only a change in either value rewrites the buddy and
                                     ' triggers a UI refresh. An unchanged state costs no UI work.
-                                    If Not Buddy.CalendarSet = intNewVal Or Not Buddy.CalendarSet2 = intTimeLast Then
-                                        Buddy.CalendarSet = intNewVal
-                                        Buddy.CalendarSet2 = intTimeLast
+                                    If Not Buddy.CalendarSet = blnBusy Or Not Buddy.CalendarBusyStatus = intBusyStatus Then
+                                        Buddy.CalendarSet = blnBusy
+                                        Buddy.CalendarBusyStatus = intBusyStatus
 
                                         Buddies.ReplaceBuddy(Buddy)
                                         Buddies.ReplaceBuddyInField(Buddy)
@@ -243,9 +243,9 @@ Partial Public Class MainForm
                     ' A TagText matching neither item changes nothing.
                     Select Case strSelected
                         Case StatusVolumeSelect.DropDownItems.Item(0).Tag
-                            goTAPI.VolumeSet2(intStep, 4)
+                            goTAPI.VolumeScale(intStep, 4)
                         Case StatusVolumeSelect.DropDownItems.Item(1).Tag
-                            goTAPI.VolumeSet2(intStep, 5)
+                            goTAPI.VolumeScale(intStep, 5)
                     End Select
 
                 ' TSAPI gets one key press per click instead of a factor. The selected device is

@@ -603,9 +603,9 @@ Partial Public Class MainForm
             Dim strTemp As String = ""
             Dim pb As CustomPanelControl.CustomPanel = CellPanelList(Index)
             Dim BuddyTemp As AllBuddies.strucBuddy = pb.Tag
-            ' CalendarSet2 values 0 to 3 pick texts 1430 to 1433; any other value leaves the
+            ' CalendarBusyStatus values 0 to 3 pick texts 1430 to 1433; any other value leaves the
             ' tooltip empty.
-            Select Case BuddyTemp.CalendarSet2
+            Select Case BuddyTemp.CalendarBusyStatus
                 Case 0
                     strTemp = modResourceLoad.arrRes(modApplication.SettingsBS.resvar, 1430)
                 Case 1

@@ -53,9 +53,9 @@ Partial Public Class MainForm
                         Dim arr() As String = Split(garrACDgroupLogOn(numOpenQueue), "/")
                         Dim listp As Integer
                         Dim ul As Boolean = False
-                        Dim ubouch As Integer = UBound(arr)
+                        Dim intLastIndex As Integer = UBound(arr)
 
-                        For listp = 1 To ubouch
+                        For listp = 1 To intLastIndex
                             Try
                                 jt = New clsJournalTag
 
@@ -150,23 +150,23 @@ Partial Public Class MainForm
 
                         Try
                             Me.Buddylist_PopUp.Enabled = True
-                            Dim cnpo As Integer
-                            Dim cnot As Integer
+                            Dim intPopupOnCount As Integer
+                            Dim intPopupOffCount As Integer
                             ' Tri-state from the children's popup flags. All on means checked,
                             ' all off means unchecked, and a mix means italic with Checked
                             ' left as it was. An empty group passes both tests, and the second
                             ' wins, so it ends unchecked and not italic.
                             For Each Nodex As Windows.Forms.TreeNode In BuddyNode.Nodes
-                                If Nodex.Tag.popup = True Then cnpo += 1
-                                If Nodex.Tag.popup = False Then cnot += 1
+                                If Nodex.Tag.popup = True Then intPopupOnCount += 1
+                                If Nodex.Tag.popup = False Then intPopupOffCount += 1
                             Next
-                            If cnpo = BuddyNode.Nodes.Count Then
+                            If intPopupOnCount = BuddyNode.Nodes.Count Then
                                 Me.Buddylist_PopUp.Checked = True
                             End If
-                            If cnot = BuddyNode.Nodes.Count Then
+                            If intPopupOffCount = BuddyNode.Nodes.Count Then
                                 Me.Buddylist_PopUp.Checked = False
                             End If
-                            If Not cnpo = BuddyNode.Nodes.Count And Not cnot = BuddyNode.Nodes.Count Then
+                            If Not intPopupOnCount = BuddyNode.Nodes.Count And Not intPopupOffCount = BuddyNode.Nodes.Count Then
                                 Me.Buddylist_PopUp.Font = New System.Drawing.Font(Buddylist_PopUp.Font, System.Drawing.FontStyle.Italic)
                             End If
                         Catch
@@ -314,18 +314,18 @@ Partial Public Class MainForm
             End Try
             ' Pickup and DeflectFrom require at least one alerting call on this buddy. This
             ' overrides the group branch, which enables them for any communication.
-            Dim hring As Boolean
+            Dim blnHasAlertingCall As Boolean
 
             Try
                 For Each Comm As AllCommunications.clsCommunication In Buddy.colCommunications
                     If Comm.CallData.ConnectionState = AllCommunications.enumConnectionState.Alerting Then
-                        hring = True
+                        blnHasAlertingCall = True
                         Exit For
                     End If
                 Next
             Catch
             End Try
-            If Not hring Then
+            If Not blnHasAlertingCall Then
                 Me.Buddylist_Pickup.Enabled = False
                 Me.Buddylist_DeflectFrom.Enabled = False
 

@@ -246,9 +246,9 @@ Partial Public Class MainForm
                     ParamB = ParamObject
                     Select Case CurComm.CallData.ConnectionState
                         Case AllCommunications.enumConnectionState.CallForwardigAllActivated
-                            Dim TempIST As Integer = CurComm.CallData.ConnectionSubState
+                            Dim intSubState As Integer = CurComm.CallData.ConnectionSubState
                             ' Substate 1 means on, and any other value means off.
-                            If TempIST = 1 Then
+                            If intSubState = 1 Then
                                 Buddy.DiversionSet = True
                             Else
                                 Buddy.DiversionSet = False
@@ -308,8 +308,8 @@ Partial Public Class MainForm
                     ParamB = ParamObject
                     Select Case CurComm.CallData.ConnectionState
                         Case AllCommunications.enumConnectionState.SetInfoBPOnOff
-                            Dim TempIST As Integer = CurComm.CallData.ConnectionSubState
-                            If TempIST = 1 Then
+                            Dim intSubState As Integer = CurComm.CallData.ConnectionSubState
+                            If intSubState = 1 Then
                                 Buddy.InfoBPSet = True
                             Else
                                 Buddy.InfoBPSet = False
@@ -346,8 +346,8 @@ Partial Public Class MainForm
                             ' info menu. With fewer than three fields the index throws and the
                             ' catch makes that a no-op. It also makes the lookup a no-op when
                             ' ParamB carries no info string.
-                            Dim CLPPP As Array = ParamB.InfoStringBS.Split("|")
-                            If CLPPP(2) = "1" = True Then
+                            Dim arrInfoFields As Array = ParamB.InfoStringBS.Split("|")
+                            If arrInfoFields(2) = "1" = True Then
                                 Dim aCOMM As AllCommunications.clsCommunication
                                 For Each aCOMM In Communications.colCommunications
                                     If aCOMM.UserData Is UserData Then

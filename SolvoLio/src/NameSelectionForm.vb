@@ -56,7 +56,7 @@ Public Class NameSelectionForm
 
         Dim d As Integer
 
-        Dim vanz As Integer
+        Dim intGridHeight As Integer
         Dim oldy As Integer = 0
 
 
@@ -134,11 +134,11 @@ Public Class NameSelectionForm
             ' The popup is as tall as all its rows, cut off at the bottom of the working area. For
             ' example, 5 rows of 22 pixels give 110, but with Top at 950 and a working height of
             ' 1000 only 50 remains.
-            vanz = (Me.DataGrid.Rows(0).Height) * (Me.DataGrid.Rows.Count)
-            If (Me.Top + vanz) >= System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height Then
-                vanz = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - Me.Top
+            intGridHeight = (Me.DataGrid.Rows(0).Height) * (Me.DataGrid.Rows.Count)
+            If (Me.Top + intGridHeight) >= System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height Then
+                intGridHeight = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - Me.Top
             End If
-            Me.Height = vanz
+            Me.Height = intGridHeight
             Me.Width = 400
         Catch
             Me.Height = 18

@@ -130,25 +130,25 @@ Partial Public Class PropertiesForm
 
     Private Sub EmergencyList_Fill()
         'This Sub will fill the list with the Variable strting seperated with commas
-        Dim strUnknow() As String
+        Dim arrEmergencyNumbers() As String
         Dim intLoop As Integer
-        Dim strVBUGHACK As String = ""
+        Dim strEmergencyNumber As String = ""
 
         Try
             ' Sorted is set before filling, so items are placed in sorted order as they are added.
             NumberingPlan_EmergencyList.Sorted = True
-            strUnknow = SettingsBS.EmergencyListvar.Split(",")
+            arrEmergencyNumbers = SettingsBS.EmergencyListvar.Split(",")
 
 
             NumberingPlan_EmergencyList.Items.Clear()
-            For intLoop = 1 To strUnknow.Length
+            For intLoop = 1 To arrEmergencyNumbers.Length
                 Try
-                    strVBUGHACK = strUnknow(intLoop - 1)
-                    strVBUGHACK = strVBUGHACK.Trim
+                    strEmergencyNumber = arrEmergencyNumbers(intLoop - 1)
+                    strEmergencyNumber = strEmergencyNumber.Trim
                     ' Blank pieces, such as the one after a trailing comma, are skipped. The
                     ' untrimmed piece is what gets added, so "112, 110" yields "112" and " 110".
-                    If strVBUGHACK.Length > 0 Then
-                        NumberingPlan_EmergencyList.Items.Add(strUnknow(intLoop - 1))
+                    If strEmergencyNumber.Length > 0 Then
+                        NumberingPlan_EmergencyList.Items.Add(arrEmergencyNumbers(intLoop - 1))
                     End If
                 Catch
                 End Try

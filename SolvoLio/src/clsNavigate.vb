@@ -86,7 +86,7 @@ Public Class clsNavigate
         Dim MaxPage As Integer
         Dim HtmlData As clsHTMLData
         Dim strHTMLDetailed As String
-        Dim strInstringDASTELEFON As String
+        Dim strHitCountText As String
 
         Dim I, II, III, IIII As Integer
         Dim CurrentDelimiter As String
@@ -202,14 +202,14 @@ Public Class clsNavigate
                     I = I + CurrentDelimiter.Length
                     CurrentDelimiter = "</div>"
                     posNextDelimiter = strAllContacts.IndexOf(CurrentDelimiter, I, StringComparison.OrdinalIgnoreCase)
-                    strInstringDASTELEFON = strAllContacts.Substring(I, posNextDelimiter - I)
-                    strInstringDASTELEFON = TakeOnlyText(strInstringDASTELEFON)
-                    strInstringDASTELEFON = strInstringDASTELEFON.Replace("Treffer", "").Replace(vbCr, "").Replace(vbLf, "").Trim
+                    strHitCountText = strAllContacts.Substring(I, posNextDelimiter - I)
+                    strHitCountText = TakeOnlyText(strHitCountText)
+                    strHitCountText = strHitCountText.Replace("Treffer", "").Replace(vbCr, "").Replace(vbLf, "").Trim
 
 
                     ' The paging text must reduce to a plain number. "35 Treffer" becomes 35.
                     ' Anything non-numeric makes CInt throw, which ends all processing.
-                    MaxPage = CInt(strInstringDASTELEFON)
+                    MaxPage = CInt(strHitCountText)
 
                     ' Page loop. intSingleCurrentPage starts at the Integer default of 0 and is
                     ' never reset, so a second URL continues from the first URL's offset.
@@ -708,7 +708,7 @@ Public Class clsNavigate
                     Dim arrData As ArrayList
                     arrData = getHTMLText(strAllContacts)
                     Contact = Nothing
-                    Dim Contactbis As clsContact
+                    Dim contactCopy As clsContact
 
                     Dim posNom As Integer
 
@@ -742,9 +742,9 @@ Public Class clsNavigate
                         If HtmlData.Control.Contains("class='a11'") Then
                             Contact.Phone = HtmlData.Value
 
-                            Contactbis = Contact.Clone
+                            contactCopy = Contact.Clone
                             Contact.alreadyadded = True
-                            ContactAdd(Contactbis, arrListContact)
+                            ContactAdd(contactCopy, arrListContact)
                         End If
                     Next
 

@@ -784,7 +784,7 @@ Public Class clsSIP2
         Dim JiP As Boolean = False
 
         Dim strTo As String = ""
-        Dim CipID As Integer
+        Dim intTransferredCallID As Integer
 
         Dim NewCommFromNumber As AllCommunications.clsCommunication = Nothing
         Dim strNumber As String = ""
@@ -835,7 +835,7 @@ Public Class clsSIP2
 
         Dim mofipin As Object
 
-        Dim doubletmr1 As Double
+        Dim dblWaitStart As Double
 
         Dim DTMFString As String
         Dim DTMFChar As String
@@ -987,7 +987,7 @@ Public Class clsSIP2
                     'transfer call
                     If JiP Then
                         If CurComm.CallData.ConnectionState = AllCommunications.enumConnectionState.Connected Then
-                            CipID = CurComm.CallData.CTI_CallID
+                            intTransferredCallID = CurComm.CallData.CTI_CallID
                             ' The call recorded by LastHoldCallIDSet is referred to the party of
                             ' the current line. HOLD or setAllLinesToHold must therefore have
                             ' recorded the right held call beforehand.
@@ -995,15 +995,15 @@ Public Class clsSIP2
 
                             If ret = 0 Then
                                 'connected call is transferred
-                                doubletmr1 = DateAndTime.Timer
+                                dblWaitStart = DateAndTime.Timer
                                 ' Polls every 50 ms until the transferred call has left the
                                 ' communications list. DoEvents lets UI messages, including
                                 ' further commands, run inside this wait. After 10 seconds, Exit
                                 ' Select leaves the command without clearing the held call.
-                                Do Until Communications.Find(CipID, AllCommunications.enumLookUpBase.CTI_CallID) Is Nothing
+                                Do Until Communications.Find(intTransferredCallID, AllCommunications.enumLookUpBase.CTI_CallID) Is Nothing
                                     Thread.Sleep(50)
                                     Application.DoEvents()
-                                    If DateAndTime.Timer - doubletmr1 > 10 Then
+                                    If DateAndTime.Timer - dblWaitStart > 10 Then
                                         Exit Select 'give up after 10 seconds
                                     End If
                                 Loop

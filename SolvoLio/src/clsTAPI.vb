@@ -67,7 +67,7 @@ Public Class clsTAPI
 
     ''' <summary>
     ''' These are slots in gobjTerminal. AUDIO_RENDER (4) and AUDIO_CAPTURE (5) match the literal
-    ''' indexes used in VolumeSet and VolumeSet2, so the array needs at least six slots before
+    ''' indexes used in VolumeSet and VolumeScale, so the array needs at least six slots before
     ''' terminals are stored.
     ''' </summary>
     Public Const VIDEO_RENDER_0 As Integer = 0
@@ -940,7 +940,7 @@ Part2:
     ''' Scales the current volume of terminal 4 (render) or 5 (capture) by volumevalue and clamps
     ''' the result to 5000..65535.
     ''' </summary>
-    Public Sub VolumeSet2(ByVal volumevalue As Single, ByVal direction As Integer)
+    Public Sub VolumeScale(ByVal volumevalue As Single, ByVal direction As Integer)
         Dim lvolume As Integer
         Try
             Select Case direction

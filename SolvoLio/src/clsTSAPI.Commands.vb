@@ -39,7 +39,7 @@ Partial Public Class clsTSAPI
 
         Dim rest As Long
         Dim endT As Double
-        Dim jlen2 As Long
+        Dim lngChunkStart As Long
         Dim ret As Integer
         Dim Number As String
         Dim pb As AllPhoneBooks.strucPhonebookData
@@ -48,10 +48,10 @@ Partial Public Class clsTSAPI
         Dim c1 As AllCommunications.clsCommunication
         Dim a1 As AllCommunications.clsCommunication
         Dim CTI_Command As String
-        Dim NOTSTransferredN As String
+        Dim strDeflectTarget As String
         Dim bHolded As Boolean
-        Dim jlen As Integer
-        Dim Jlen1 As String
+        Dim intChunkSize As Integer
+        Dim strLengthPrefix As String
 
         ' LastHoldComm is ByRef, so this default is written back to the caller's variable.
         ' TRANSFER, CONFERENCE and CLEAR all read it as the held side.
@@ -89,8 +89,8 @@ Partial Public Class clsTSAPI
                     buffer = strLength & buffer
                     ' The length prefix is the first two characters of dec2longstring of the total
                     ' buffer length.
-                    Jlen1 = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
-                    buffer = sendData & Jlen1 & buffer
+                    strLengthPrefix = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
+                    buffer = sendData & strLengthPrefix & buffer
 
                     ret = cstaAnswerCall(CInt(ACShandle), InvokeID, getConnID(CurComm), buffer)
                     add_ID(ret, devicevar, "cstaAnswerCall Slave", "")
@@ -154,8 +154,8 @@ Partial Public Class clsTSAPI
             Case "DEFLECT"
 
                 If SystemStatusCheck = False Then Exit Sub
-                NOTSTransferredN = ParamObject
-                ret = cstaDeflectCall(dwACSHandle, InvokeID, getConnID(CurComm), NOTSTransferredN, Nothing)
+                strDeflectTarget = ParamObject
+                ret = cstaDeflectCall(dwACSHandle, InvokeID, getConnID(CurComm), strDeflectTarget, Nothing)
                 add_ID(ret, gDevice.Device, "cstaDeflectCall", "")
 
             Case "CALLBACK"
@@ -282,19 +282,19 @@ Partial Public Class clsTSAPI
                 ' once.
                 gDTMFstring = "" ' clear
                 If Len(strRequest) = 0 Then Exit Sub
-                jlen = 11
+                intChunkSize = 11
 
                 Select Case SettingsBS.strPBX.ToUpper
                     Case "BP"
-                        jlen = 11
+                        intChunkSize = 11
                     Case "MDE"
-                        jlen = 6    ' Number of characters to send in one escapeService
+                        intChunkSize = 6    ' Number of characters to send in one escapeService
                 End Select
 
                 str1 = ""
-                ' Digits are sent in chunks of jlen. For example, 14 digits on "MDE" go as 6, 6
+                ' Digits are sent in chunks of intChunkSize. For example, 14 digits on "MDE" go as 6, 6
                 ' and 2 digits starting at positions 1, 7 and 13.
-                For jlen2 = 1 To Len(strRequest) Step jlen
+                For lngChunkStart = 1 To Len(strRequest) Step intChunkSize
                     Select Case SettingsBS.strPBX.ToUpper
                         Case "MDE"
                             buffer = ""
@@ -305,19 +305,19 @@ Partial Public Class clsTSAPI
                             ' The MDE path reads ActiveComm, so it needs an active communication.
                             idPart1 = clsGeneral.dec2longstring2(ActiveComm.CallData.CTI_CallID)
 
-                            ' A last chunk shorter than jlen uses Substring to the end, which
+                            ' A last chunk shorter than intChunkSize uses Substring to the end, which
                             ' avoids reading past the string.
-                            If jlen2 + jlen - 1 <= strRequest.Length Then ' 13.02.2010
-                                str1 = strRequest.Substring(jlen2 - 1, jlen)
+                            If lngChunkStart + intChunkSize - 1 <= strRequest.Length Then ' 13.02.2010
+                                str1 = strRequest.Substring(lngChunkStart - 1, intChunkSize)
                             Else
-                                str1 = strRequest.Substring(jlen2 - 1)     ' 13.02.2010
+                                str1 = strRequest.Substring(lngChunkStart - 1)     ' 13.02.2010
                             End If
 
                             buffer = makeMDEDeviceID(gDevice.Device) & idPart1 & Chr(Len(str1)) & str1
                             buffer = length1 & Microsoft.VisualBasic.Right(clsGeneral.dec2longstring2(Len(buffer)), 2) & buffer
-                            Jlen1 = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
+                            strLengthPrefix = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
 
-                            buffer = sendData & Jlen1 & buffer
+                            buffer = sendData & strLengthPrefix & buffer
                             ret = cstaEscapeService(CInt(ACShandle), InvokeID, buffer)
                             add_ID(ret, gDevice.Device, "cstaEscapeService-send DTMF", "")
                             ' Change to be able to enter DTMF digits faster
@@ -329,7 +329,7 @@ Partial Public Class clsTSAPI
                                 System.Windows.Forms.Application.DoEvents()
                             End While
                         Case Else
-                            'check jlen BC BL 80 DA EC
+                            'check intChunkSize BC BL 80 DA EC
                             buffer = ""
                             sendData = clsGeneral.hex2String("2B 0C 02 89 3D 2A 01") & New String(vbNullChar, 25)
                             strLength = clsGeneral.hex2String("30 82 00 1C")
@@ -337,17 +337,17 @@ Partial Public Class clsTSAPI
                             ' The chunk is trimmed and NUL-terminated, then padded to a
                             ' 12-character field. An 11-digit chunk plus its NUL fills the field
                             ' exactly.
-                            str1 = Trim(Microsoft.VisualBasic.Mid(strRequest, jlen2, jlen)) & vbNullChar
+                            str1 = Trim(Microsoft.VisualBasic.Mid(strRequest, lngChunkStart, intChunkSize)) & vbNullChar
 
                             buffer = buffer & str1.PadRight(12, vbNullChar)
                             buffer = buffer & gDevice.Device.PadRight(16, vbNullChar)
                             buffer = strLength & buffer
-                            Jlen1 = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
+                            strLengthPrefix = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
 
-                            buffer = sendData & Jlen1 & buffer
+                            buffer = sendData & strLengthPrefix & buffer
                             ' InvokeID takes the chunk's start position (1, 12, 23, ...), so each
                             ' chunk's request carries its own ID.
-                            InvokeID = CInt(jlen2)
+                            InvokeID = CInt(lngChunkStart)
                             ret = cstaEscapeService(CInt(ACShandle), InvokeID, buffer)
                             add_ID(ret, gDevice.Device, "cstaEscapeService-send DTMF", "")
                     End Select
@@ -367,12 +367,12 @@ Partial Public Class clsTSAPI
                 buffer = buffer & devicevar & New String(vbNullChar, 12 - gDevice.Device.Length)
                 buffer = buffer & clsGeneral.hex2String("F023")
                 buffer = strLength & buffer
-                Jlen1 = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
-                buffer = sendData & Jlen1 & buffer
+                strLengthPrefix = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
+                buffer = sendData & strLengthPrefix & buffer
 
-                ' jlen2 is not assigned on this path, so InvokeID is 0 here. The same holds in
+                ' lngChunkStart is not assigned on this path, so InvokeID is 0 here. The same holds in
                 ' Case 51.
-                InvokeID = CInt(jlen2)
+                InvokeID = CInt(lngChunkStart)
 
                 ret = cstaEscapeService(CInt(ACShandle), InvokeID, buffer)
                 add_ID(ret, devicevar, "cstaEscapeService-ReqFunction", "")
@@ -417,10 +417,10 @@ Partial Public Class clsTSAPI
                 strLength = clsGeneral.hex2String("30 82 00 10")
                 buffer = buffer & devicevar & New String(vbNullChar, 12 - gDevice.Device.Length)
                 buffer = strLength & buffer
-                Jlen1 = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
+                strLengthPrefix = Left(clsGeneral.dec2longstring(Len(buffer)), 2)
 
-                buffer = sendData & Jlen1 & buffer
-                InvokeID = CInt(jlen2)
+                buffer = sendData & strLengthPrefix & buffer
+                InvokeID = CInt(lngChunkStart)
                 ret = cstaEscapeService(CInt(ACShandle), InvokeID, buffer)
                 add_ID(ret, devicevar, "cstaEscapeService-ACDRelinkPos", "")
 

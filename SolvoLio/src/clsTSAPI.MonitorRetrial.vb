@@ -42,12 +42,12 @@ Partial Public Class clsTSAPI
         End Try
     End Sub
 
-    Public Sub add_ID(ByVal ID As String, ByVal device As String, ByVal command_Renamed As String, Optional ByVal strRegisteredDevice As String = "")
+    Public Sub add_ID(ByVal ID As String, ByVal device As String, ByVal strCommandName As String, Optional ByVal strRegisteredDevice As String = "")
         Dim oInvokeIDTable As New clsInvokeIDTable
         Try
             oInvokeIDTable.strDevice = device
             oInvokeIDTable.strInvokeID = ID
-            oInvokeIDTable.strCommand = command_Renamed
+            oInvokeIDTable.strCommand = strCommandName
             oInvokeIDTable.strRegisteredDevice = strRegisteredDevice
             ' A duplicate ID throws and is logged, and the existing entry stays.
             colInvokeIDTable.Add(oInvokeIDTable, ID)
@@ -75,7 +75,7 @@ Partial Public Class clsTSAPI
         Dim strCalled As String
         Dim backupcon As Long
         Dim newDeviceName As String
-        Dim caller_Renamed As String
+        Dim strCallerName As String
         Dim LIDLength As Long
         Dim i As Long
         Dim oCallData As AllCommunications.clsCallData
@@ -114,13 +114,13 @@ Partial Public Class clsTSAPI
                     Format(Asc(Mid(receiveprivate, 33 + 3 + LIDLength * i, 1)), "00")
 
 
-            caller_Renamed = clsGeneral.Mytrim(Mid(receiveprivate, 37 + LIDLength * i, 21))
+            strCallerName = clsGeneral.Mytrim(Mid(receiveprivate, 37 + LIDLength * i, 21))
             ' evaluate special chars
-            caller_Renamed = clsGeneral.AdaptCharacter(caller_Renamed, 1)
-            caller_Renamed = StrConv(caller_Renamed, VbStrConv.ProperCase)
+            strCallerName = clsGeneral.AdaptCharacter(strCallerName, 1)
+            strCallerName = StrConv(strCallerName, VbStrConv.ProperCase)
             ' Commas are swapped out because the name is embedded in the comma-separated strUMID
             ' below.
-            caller_Renamed = caller_Renamed.Replace(",", ";")
+            strCallerName = strCallerName.Replace(",", ";")
             strCalled = clsGeneral.Mytrim(Mid(receiveprivate, 58 + LIDLength * i, 21))
             ' A non-empty called number replaces the device name for both the queued request and
             ' the event.
@@ -138,7 +138,7 @@ Partial Public Class clsTSAPI
                         oUM.strUMID = crID & "/" & connid1 & "/" & lngInvokeID
                         oUM.intInvokeID = InvokeID
                         oUM.strDeviceSender = newDeviceName
-                        oUM.strName = caller_Renamed
+                        oUM.strName = strCallerName
                         oUM.strDateTime = strDateTime
                         oUM.intMessProperty = intMessType
                         colUMTextReqTable.Add(oUM)
@@ -146,7 +146,7 @@ Partial Public Class clsTSAPI
             End If
 
             ' The field order is fixed by consumers of EVVMSYSUPD. calling is always empty here.
-            strUMID = "EVVMSYSUPD," & strMess & "," & newDeviceName & "," & intMessType & ",0," & calling & ",0," & crID & "/" & connid1 & "/" & lngInvokeID & "," & caller_Renamed & "," & newDeviceName & "," & strDateTime & "," & backupcon
+            strUMID = "EVVMSYSUPD," & strMess & "," & newDeviceName & "," & intMessType & ",0," & calling & ",0," & crID & "/" & connid1 & "/" & lngInvokeID & "," & strCallerName & "," & newDeviceName & "," & strDateTime & "," & backupcon
             oCommunication = New AllCommunications.clsCommunication
             oCallData = New AllCommunications.clsCallData
             oCallData.MessageType = "EVVMSYSUPD"

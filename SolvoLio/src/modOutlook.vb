@@ -270,7 +270,7 @@ Module modOutlook
 
         ' Fills a work book first. Only if the new book can be added does its data get replaced by
         ' the collected entries.
-        WalkAlltemsMakeBackup(gobjOutlookFolder, 1, myPhonebookWork)
+        WalkContactFolders(gobjOutlookFolder, 1, myPhonebookWork)
 
         myBook = New AllPhoneBooks.strucPhonebook
         ' Named after the last folder the walk visited, not necessarily gobjOutlookFolder.
@@ -289,7 +289,7 @@ Module modOutlook
     ''' Recursive walk. Every contact folder found is appended to the same OLPhonebookWork.
     ''' objFolder is left pointing at the last folder visited, and callers read its name afterwards.
     ''' </summary>
-    Public Function WalkAlltemsMakeBackup(ByVal currfolder As Object, ByVal iLevel As Long, ByVal OLPhonebookWork As AllPhoneBooks.strucPhonebook) As Integer
+    Public Function WalkContactFolders(ByVal currfolder As Object, ByVal iLevel As Long, ByVal OLPhonebookWork As AllPhoneBooks.strucPhonebook) As Integer
         Dim iCount As Integer
         Dim items As Object
         Dim i As Integer
@@ -326,7 +326,7 @@ Module modOutlook
 
                     'SUBFOLDEER 
                     Try
-                        If (items(i).Folders.count > 0) Then iResult = WalkAlltemsMakeBackup(items(i), iLevel + 1, OLPhonebookWork)
+                        If (items(i).Folders.count > 0) Then iResult = WalkContactFolders(items(i), iLevel + 1, OLPhonebookWork)
                     Catch ex As Exception
                         MsgBox("Error in OutlookSynch, part 3: " & ex.Message)
                     End Try
@@ -1456,7 +1456,7 @@ Module modOutlook
                                         ' free, 1 tentative, 2 busy, 3 out of office) instead of
                                         ' just free or busy. Only "1" to "3" set CalendarSet. Any
                                         ' other character leaves CalendarSet as it was but still
-                                        ' goes into CalendarSet2. An index beyond the string drops
+                                        ' goes into CalendarBusyStatus. An index beyond the string drops
                                         ' to the Catch and clears CalendarSet.
                                         strStatus = objBud.OLRecipient.FreeBusy(dateTime, 1, True)
 
@@ -1476,7 +1476,7 @@ Module modOutlook
                                                 Case "1", "2", "3"
                                                     objBud.CalendarSet = True
                                             End Select
-                                            objBud.CalendarSet2 = Val(strStatus.Substring(myInt, CInt("1")))
+                                            objBud.CalendarBusyStatus = Val(strStatus.Substring(myInt, CInt("1")))
                                         Catch
                                             objBud.CalendarSet = False
                                         End Try

@@ -736,7 +736,7 @@ Public Module modProfile
                                         NewState = "END"
                                     End If
                                     ' Only the minute digits are kept: a check at 14:05 stores
-                                    ' "05". profile_check_XXXXXXXXXX compares against this to
+                                    ' "05". profile_check_device compares against this to
                                     ' evaluate a profile at most once per minute.
                                     itmProfile.LastCheck = Right(Format(TimeOfDay(), "HHmm"), 2)
                                 End If
@@ -889,7 +889,7 @@ Public Module modProfile
     ''' skipped. checkonly is a Short compared with True, which converts to -1. Callers must pass -1
     ''' (or True) to bypass the once-per-minute limit; passing 1 does not.
     ''' </summary>
-    Public Sub profile_check_XXXXXXXXXX(ByVal CallData As clsTSAPI.strucCallData, ByVal routingdevice As String, ByVal calldeflectnow As Integer, Optional ByRef checkonly As Short = False, Optional ByRef skipbox As Short = False)
+    Public Sub profile_check_device(ByVal CallData As clsTSAPI.strucCallData, ByVal routingdevice As String, ByVal calldeflectnow As Integer, Optional ByRef checkonly As Short = False, Optional ByRef skipbox As Short = False)
         ' check all profiles of one device specified in routingdevice
 
         Dim itmProfile As clsStrucProfile = Nothing

@@ -659,7 +659,7 @@ Module modWAP
         Dim tagvalue As Integer
         Dim str2 As String = ""
         Dim i1 As Integer
-        Dim lngContent As Boolean = False
+        Dim blnReadContent As Boolean = False
 
         Try
             While curPos + 1 < strData.Length
@@ -716,10 +716,10 @@ Module modWAP
                         If att.Type <> enumTagType.UNKNOWN Then
                             ' look for content?
                             If tagvalue = 3 Then
-                                lngContent = True
+                                blnReadContent = True
                             Else
                                 curPos += 1
-                                lngContent = False
+                                blnReadContent = False
                             End If
 
                             ' read character
@@ -731,7 +731,7 @@ Module modWAP
                                 Select Case chrasc
                                     Case &H1
                                         ' end of document
-                                        If Not lngContent And CoutNodes(NodeOrTreeView, enumTagType.ATTRIBUTE) <= 1 Then
+                                        If Not blnReadContent And CoutNodes(NodeOrTreeView, enumTagType.ATTRIBUTE) <= 1 Then
                                             curPos += 1
                                         End If
                                         Exit While
