@@ -601,7 +601,7 @@ namespace PortSIPCoreLibLib
         public void Finalize()
 #pragma warning restore 0465
         {
-            System.Threading.Monitor.Enter((object)this);
+            System.Threading.Monitor.Enter(this);
             try
             {
                 try
@@ -614,7 +614,7 @@ namespace PortSIPCoreLibLib
                         _DPortSIPCoreLibEvents_SinkHelper aEventSinkHelper = (_DPortSIPCoreLibEvents_SinkHelper)this.m_aEventSinkHelpers[index];
                         this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
                     }
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject((object)this.m_ConnectionPoint);
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                 }
                 catch (Exception)
                 {
@@ -622,7 +622,7 @@ namespace PortSIPCoreLibLib
             }
             finally
             {
-                System.Threading.Monitor.Exit((object)this);
+                System.Threading.Monitor.Exit(this);
             }
         }
     }

@@ -120,7 +120,7 @@ Public Class BuddyPopupForm
     Private Sub BuddyPopupForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Try
             Dim myRect As Rectangle = Me.ClientRectangle
-            Dim myRect2 As New Rectangle(0, 0, CType(sender, Object).width, 0)
+            Dim myRect2 As New Rectangle(0, 0, sender.width, 0)
             Dim myBrush As Drawing2D.LinearGradientBrush
             Try
                 ' Two stacked halves form a mirrored gradient. For example, height 64 gives bands

@@ -61,13 +61,13 @@ Public Class UserDataCalendar
             OL_CurrentRecipient = OL_Receipient
             Try
                 ' The default midnight value means no date was given, and it is replaced by today.
-                If CDate(calendarDate) = CDate(#12:00:00 AM#) Then
+                If calendarDate = #12:00:00 AM# Then
                     calendarDate = Today
                     DateTimePicker1.Value = calendarDate
                 Else
                     ' Assigning the picker raises its TextChanged handler, which calls Fill again.
                     ' Setting it only when the date differs keeps that re-entry from repeating.
-                    If Not CDate(calendarDate) = CDate(DateTimePicker1.Value) Then
+                    If Not calendarDate = DateTimePicker1.Value Then
                         DateTimePicker1.Value = calendarDate
                     End If
                 End If
@@ -213,7 +213,7 @@ Public Class UserDataCalendar
 
         ' intColor is -1 whenever the free/busy string gave at least one character. The first slot
         ' always differs from the initial empty strLastBusy.
-        If CInt(intColor) = -1 Then
+        If intColor = -1 Then
 
             Try
                 OL_Folder = gobjNameSpace.GetSharedDefaultFolder(OL_Receipient, 9) ''olFolderCalendar

@@ -290,10 +290,10 @@ Partial Public Class VideoForm
                     CMSendVideo.Checked = Not CMSendVideo.Checked
                     If CMSendVideo.Checked Then
                         SettingsBS.VideoSendvar = True
-                        goSIP.SIPWindow.SIP.sendVideoStream(CInt(goSIP.CallSessions(1).GetSessionId), CInt(1))
+                        goSIP.SIPWindow.SIP.sendVideoStream(CInt(goSIP.CallSessions(1).GetSessionId), 1)
                     Else
                         SettingsBS.VideoSendvar = False
-                        goSIP.SIPWindow.SIP.sendVideoStream(CInt(goSIP.CallSessions(1).GetSessionId), CInt(0))
+                        goSIP.SIPWindow.SIP.sendVideoStream(CInt(goSIP.CallSessions(1).GetSessionId), 0)
 
                     End If
 

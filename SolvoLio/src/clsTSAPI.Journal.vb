@@ -195,11 +195,11 @@ Partial Public Class clsTSAPI
                 Catch
                 End Try
                 JournalData.Device = modApplication.gDevice.Device
-                JournalData.Number = CStr(oCallData.CTI_Caller)
+                JournalData.Number = oCallData.CTI_Caller
                 JournalData.JournalDate = CStr(curTime)
                 ' The raw status text stays only if the status lookup below throws.
-                JournalData.Status = CStr(strStatustext)
-                JournalData.StatusID = CStr(strStatusID)
+                JournalData.Status = strStatustext
+                JournalData.StatusID = strStatusID
                 Try
                     JournalData.Status = modJournal.JournalGetValue_Status(JournalData.TypFine, JournalData.StatusID)
                 Catch
@@ -208,7 +208,7 @@ Partial Public Class clsTSAPI
                 JournalData.DateOrder = Format(curTime, "yyyyMMddHHmmss")
                 ' This ID is what later events for the call match against.
                 JournalData.ID = CStr(oCallData.CTI_CallID)
-                JournalData.StatusID = CStr(strStatusID)
+                JournalData.StatusID = strStatusID
 
 
                 modJournal.Journal_AddToGrid(Nothing, JournalTag)

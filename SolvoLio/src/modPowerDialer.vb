@@ -256,7 +256,7 @@ Module modPowerDialer
                     If strLine.StartsWith(strFlagValueAttempts, StringComparison.OrdinalIgnoreCase) Then
                         bolFlagValueAttempts = True
                         Try
-                            bolTrunkAccessDefault = CBool(clsGeneral.inv_yesno(strLine.Substring(strFlagValueAttempts.Length)))
+                            bolTrunkAccessDefault = clsGeneral.inv_yesno(strLine.Substring(strFlagValueAttempts.Length))
                             SettingsBS.PowerDialerTrunkAccessDefault = bolTrunkAccessDefault
                         Catch
                         End Try
@@ -266,8 +266,8 @@ Module modPowerDialer
                         arrData = Split(strLine, ",")
                         Try
                             PowerDialerData = New clsPowerDialerData()
-                            PowerDialerData.Phone = CType(arrData(0), String)
-                            If UBound(arrData) >= 1 Then PowerDialerData.Name = CType(clsGeneral.prepareFromSend(arrData(1)), String) Else PowerDialerData.Name = ""
+                            PowerDialerData.Phone = arrData(0)
+                            If UBound(arrData) >= 1 Then PowerDialerData.Name = clsGeneral.prepareFromSend(arrData(1)) Else PowerDialerData.Name = ""
                             ' The state is read as a number with Val, matching the numeric value
                             ' write_powerdialer stores.
                             If UBound(arrData) >= 2 Then PowerDialerData.State = CType(Val(arrData(2)), enumPDState) Else PowerDialerData.State = enumPDState.UNUSED
@@ -278,7 +278,7 @@ Module modPowerDialer
                             ' prepareFromSend is the counterpart of prepareToSend in
                             ' write_powerdialer. The note is the last field. With no note field,
                             ' the note becomes strFlag, which is always "".
-                            If UBound(arrData) >= 5 Then PowerDialerData.Note = CType(clsGeneral.prepareFromSend(arrData(5)), String) Else PowerDialerData.Note = strFlag
+                            If UBound(arrData) >= 5 Then PowerDialerData.Note = clsGeneral.prepareFromSend(arrData(5)) Else PowerDialerData.Note = strFlag
                         Catch
                         End Try
                         PhoneBookData = Nothing

@@ -690,7 +690,7 @@ Module modWAP
                             ' generate new node
                             nn = New TreeNode
                             nn.Tag = New clsTagAttribute
-                            nn.Tag = CType(tag, clsTagAttribute)
+                            nn.Tag = tag
                             nn.Text = tag.Name
 
                             NodeOrTreeView.Nodes.Add(nn)
@@ -768,7 +768,7 @@ Module modWAP
                                         ' attach the attribute to the current node (as child node)
                                         nn = New TreeNode
                                         nn.Tag = New clsTagAttribute
-                                        nn.Tag = CType(att, clsTagAttribute)
+                                        nn.Tag = att
                                         nn.Text = att.Name & att.Value
 
 
