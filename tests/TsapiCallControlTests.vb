@@ -112,8 +112,7 @@ Partial Public Class TsapiCallTests
             buddy.WaitFor(57)
             MainWindow.PhoneRichtTextTo.Text = "202"
             PerformItemClick(MainWindow.Comm_Strip1Pickup)
-            Dim call1 As AllCommunications.clsCommunication = WaitForCall(State.Connected)
-            Assert.Equal("203", call1.CallData.CTI_Caller)
+            Assert.Equal("203", WaitForCall(State.Connected).CallData.CTI_Caller)
             Assert.Equal("202", buddy.WaitFor(58)(1))
         End Using
     End Sub
@@ -133,8 +132,7 @@ Partial Public Class TsapiCallTests
             Dim call2 As AllCommunications.clsCommunication = Dial("202")
             PerformItemClick(MainWindow.Comm_Strip1Callback)
             WaitState(call2, State.Idle)
-            Dim back As AllCommunications.clsCommunication = WaitForCall(State.Alerting)
-            Assert.Equal("202", back.CallData.CTI_Caller)
+            Assert.Equal("202", WaitForCall(State.Alerting).CallData.CTI_Caller)
         End Using
     End Sub
 

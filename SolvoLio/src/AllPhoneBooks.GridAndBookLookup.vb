@@ -348,8 +348,6 @@ Partial Public Class AllPhoneBooks
 
 	Public Function GetData(ByVal ID As String) As strucPhonebookData
 
-		Dim tmpData As strucPhonebookData = Nothing
-
 		Try
 			SyncLock Books.colPhonebooks
 				' Books and rows are both walked from last to first, so on a duplicate ID the
@@ -364,8 +362,7 @@ Partial Public Class AllPhoneBooks
 								' skipped by the inner Catch.
 								Dim tmpData2 As strucPhonebookData = CType(tmpPhonebook.DataGrid.Rows(idxRow).Tag, strucPhonebookData)
 								If tmpData2.ID = ID Then
-									tmpData = tmpData2
-									Return tmpData
+									Return tmpData2
 								End If
 							Catch
 
@@ -380,7 +377,7 @@ Partial Public Class AllPhoneBooks
 			modApplication.log_add("FILE", "Error 2 in AllPhoneBooks.GetData: " & ex.Message)
 		End Try
 
-		Return tmpData
+		Return Nothing
 
 	End Function
 

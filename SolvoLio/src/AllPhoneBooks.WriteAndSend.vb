@@ -30,10 +30,8 @@ Partial Public Class AllPhoneBooks
         Dim objPhonebook As strucPhonebook = Nothing
         Dim objPhonebookData As New strucPhonebookData
         Dim arrStrings As ArrayList
-        Dim strReturn As String
 
         arrStrings = New ArrayList
-        strReturn = ""
 
         For Each objPhonebook In Books.colPhonebooks
             ' Result phonebooks are left out of the text entirely.
@@ -173,9 +171,7 @@ Partial Public Class AllPhoneBooks
 
 
         ' When no phonebook is written, the result is an empty string.
-        strReturn = Join(arrStrings.ToArray, vbCrLf)
-
-        Return strReturn
+        Return Join(arrStrings.ToArray, vbCrLf)
 
     End Function
 

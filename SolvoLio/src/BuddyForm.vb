@@ -420,15 +420,13 @@ Public Class BuddyForm
 			Try
 				' Rounded corners when the chrome is shown, radius 1 otherwise.
 				Dim Gpath As GraphicsPath = roundOffRectangle(Me.ClientRectangle, gGUIRadius)
-				Dim ReducedRectRegion As Region = New Region(Gpath)
-				Me.Region = ReducedRectRegion
+				Me.Region = New Region(Gpath)
 			Catch
 			End Try
 		Else
 			Try
 				Dim Gpath As GraphicsPath = roundOffRectangle(Me.ClientRectangle, 1)
-				Dim ReducedRectRegion As Region = New Region(Gpath)
-				Me.Region = ReducedRectRegion
+				Me.Region = New Region(Gpath)
 			Catch
 			End Try
 		End If

@@ -184,19 +184,15 @@ Public Class ControlList
     ''' </summary>
     Public Function GetControlNameFromIndex(ByVal Index As Integer) As String
         SyncLock Me
-            Dim ConName As String
             Dim currentNode As ControlNode
-            ConName = ""
             currentNode = firstNode
             Do While (Not currentNode Is Nothing)
                 If currentNode.MyIndex = Index Then
-                    ConName = currentNode.MyControlName
-                    Return ConName
+                    Return currentNode.MyControlName
                 End If
                 currentNode = currentNode.NextNode
             Loop
-            ConName = CONTROL_NAME_NOT_FOUND
-            Return ConName
+            Return CONTROL_NAME_NOT_FOUND
         End SyncLock
     End Function
 

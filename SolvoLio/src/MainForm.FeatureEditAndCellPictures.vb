@@ -571,8 +571,7 @@ Partial Public Class MainForm
             ' The clicked buddy is stored in the context fields before dispatch, so the calendar
             ' action and the context menu both act on it.
             Dim pb As CustomPanelControl.CustomPanel = CellPanelList(Index)
-            Dim BuddyTemp As AllBuddies.strucBuddy = pb.Tag
-            BuddyContextBuddy = BuddyTemp
+            BuddyContextBuddy = pb.Tag
             BuddyContextcomefrom = BuddyRemoveForm.enmuComeFrom.FIELD
             BuddyContextisagroup = False
 
@@ -653,8 +652,7 @@ Partial Public Class MainForm
         Try
             ' Same context setup as the calendar icon, so the right-click menu acts on this buddy.
             Dim pb As CustomPanelControl.CustomPanel = CellPanelList(Index)
-            Dim BuddyTemp As AllBuddies.strucBuddy = pb.Tag
-            BuddyContextBuddy = BuddyTemp
+            BuddyContextBuddy = pb.Tag
             BuddyContextcomefrom = BuddyRemoveForm.enmuComeFrom.FIELD
             BuddyContextisagroup = False
 

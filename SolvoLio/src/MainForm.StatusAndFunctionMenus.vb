@@ -322,10 +322,9 @@ Partial Public Class MainForm
                     Phone_DeflectOrTransferToPhoneData(Communications.GetSelected, setTo)
 
                 Case Comm_Strip1Mailbox.Name
-                    ' This flag is True when no mailbox number is stored. In that case the
-                    ' properties window opens at the MAILBOX node instead of dialing.
-                    Dim isMailboxSetup As Boolean = SettingsBS.strMailbox.Trim.Length = 0
-                    If isMailboxSetup = True Then
+                    ' When no mailbox number is stored, the properties window opens at the
+                    ' MAILBOX node instead of dialing.
+                    If SettingsBS.strMailbox.Trim.Length = 0 Then
                         Me.Cursor = Cursors.WaitCursor
                         Call OpenPropertiesWindow()
                         PropertiesWindow.SelectNodeWithTag("MAILBOX")

@@ -648,7 +648,6 @@ Public Class SolvoLioLocatorService
 
         Dim letters As Integer = 0
         Dim digits As Integer = 0
-        Dim retValue As enumAddressType
         Dim block As Integer
         Dim bolIsNumber As Boolean
         Dim arrTemp() As String
@@ -658,7 +657,6 @@ Public Class SolvoLioLocatorService
         Try
 
             address = address.Trim
-            retValue = enumAddressType.Undefined
             bolIsNumber = False
 
             For Each Char_ In address.ToCharArray
@@ -683,8 +681,7 @@ Public Class SolvoLioLocatorService
 
             'Only dialable characters and separators: phone number
             If digits = 0 Then
-                retValue = enumAddressType.Phonenumber
-                Return retValue
+                Return enumAddressType.Phonenumber
             End If
 
 
@@ -705,8 +702,7 @@ Public Class SolvoLioLocatorService
                 Next
             End If
             If bolIsNumber = False Then
-                retValue = enumAddressType.IPAddress
-                Return retValue
+                Return enumAddressType.IPAddress
             End If
 
             'Examine if number corresponds to an URI
@@ -717,16 +713,14 @@ Public Class SolvoLioLocatorService
                 bolIsNumber = True
             End If
             If bolIsNumber = False Then
-                retValue = enumAddressType.URI
-                Return retValue
+                Return enumAddressType.URI
             End If
 
             ' A name needs more than one and a half other characters per dialable one. Example:
             ' "Meier 12" has 5 others and 2 dialable, 10 > 6, so Name; "089 ab" has 2 others and 3
             ' dialable, 4 > 9 fails, so Undefined.
             If digits * 2 > letters * 3 Then
-                retValue = enumAddressType.Name
-                Return retValue
+                Return enumAddressType.Name
             End If
 
         Catch
@@ -734,8 +728,7 @@ Public Class SolvoLioLocatorService
 
         ' Reached for mixed input that fits none of the tests and after any exception; GetContact
         ' treats Undefined, IPAddress and URI alike as unusable input.
-        retValue = enumAddressType.Undefined
-        getAddresstype = retValue
+        Return enumAddressType.Undefined
     End Function
 
 
