@@ -99,7 +99,7 @@ Public Class ConnectionInfoForm
 
         '---------------------------------
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(0)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.Device)
             row.Height = 18
             row.Visible = True
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
@@ -122,7 +122,7 @@ Public Class ConnectionInfoForm
         End Try
         '---------------------------------
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(1)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.Tandem)
             row.Height = 18
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
             row.Cells(enumCol.Device + 1).Value = "Tandem"
@@ -145,7 +145,7 @@ Public Class ConnectionInfoForm
 
         '---------------------------------
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(2)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.TSAPIServer)
             row.Height = 18
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
             row.Cells(enumCol.Device + 1).Value = "TSAPIServer"
@@ -177,7 +177,7 @@ Public Class ConnectionInfoForm
 
         '---------------------------------
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(3)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.TAPIServer)
             row.Height = 18
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
             row.Cells(enumCol.Device + 1).Value = "TAPI Server"
@@ -202,7 +202,7 @@ Public Class ConnectionInfoForm
         End Try
         '---------------------------------
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(4)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.SIPRegistrar)
             row.Height = 18
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
             row.Cells(enumCol.Device + 1).Value = "SIP Registrar"
@@ -229,7 +229,7 @@ Public Class ConnectionInfoForm
         '---------------------------------
         'BS-Server
         Try
-            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(5)
+            Dim row As DataGridViewRow = DataGridViewConnection.Rows.Item(enumRow.BackStageServer)
             row.Height = 18
             row.DefaultCellStyle.BackColor = DataGridViewConnection.BackgroundColor
             ' The resource text carries an '&' that a grid cell would display literally.

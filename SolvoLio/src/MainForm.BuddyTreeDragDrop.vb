@@ -173,7 +173,7 @@ Partial Public Class MainForm
                         End Try
                         MsgBox(BuddyData.BuddyName & Chr(13) & Chr(10) & Chr(13) & Chr(10) & arrRes(SettingsBS.resvar, 1302), MsgBoxStyle.Information)
                         Try
-                            If SettingsBS.foregroundvar = 1 Then BuddyWindow.TopMost = True
+                            If SettingsBS.foregroundvar = enumForeground.Permanent Then BuddyWindow.TopMost = True
                         Catch
                         End Try
                     End If

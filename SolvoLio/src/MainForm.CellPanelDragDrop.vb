@@ -91,7 +91,7 @@ Partial Public Class MainForm
                 End Try
                 MsgBox(arrRes(SettingsBS.resvar, 1301))
                 Try
-                    If SettingsBS.foregroundvar = 1 Then
+                    If SettingsBS.foregroundvar = enumForeground.Permanent Then
                         BuddyWindow.TopMost = True
                     End If
 
@@ -331,7 +331,7 @@ Partial Public Class MainForm
                             End Try
                             MsgBox(arrRes(SettingsBS.resvar, 1301))
                             Try
-                                If SettingsBS.foregroundvar = 1 Then
+                                If SettingsBS.foregroundvar = enumForeground.Permanent Then
                                     BuddyWindow.TopMost = True
                                 End If
 
@@ -398,7 +398,7 @@ Partial Public Class MainForm
                             End Try
                             MsgBox(NewBuddy.BuddyName & vbCrLf & vbCrLf & arrRes(SettingsBS.resvar, 1302), MsgBoxStyle.Information)
                             Try
-                                If SettingsBS.foregroundvar = 1 Then
+                                If SettingsBS.foregroundvar = enumForeground.Permanent Then
                                     BuddyWindow.TopMost = True
                                 End If
 

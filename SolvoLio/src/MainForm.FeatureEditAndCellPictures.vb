@@ -518,7 +518,7 @@ Partial Public Class MainForm
                 End If
 
                 Select Case PhonebookData.Attribute
-                    Case 0, AllPhoneBooks.enumAttribute.Mobil
+                    Case AllPhoneBooks.enumAttribute.Undefined, AllPhoneBooks.enumAttribute.Mobil
                         Phonebook_SMS.Visible = True
                         Phonebook_SMS.Enabled = True
                     Case Else

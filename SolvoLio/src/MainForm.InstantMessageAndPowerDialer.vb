@@ -435,14 +435,14 @@ Partial Public Class MainForm
     Private Sub PowerDialerGridView_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PowerDialerGridView.CellClick
         Try
             Select Case e.ColumnIndex
-                Case 0, 1, 2
+                Case enumPDColumn.POSITION, enumPDColumn.POSITIONPIC, enumPDColumn.PHONE
                     For Each oRecord As DataGridViewRow In PowerDialerGridView.Rows
                         ' The RECORD image is cleared on every row first, so only the clicked row
                         ' carries the marker.
-                        oRecord.Cells(1).Value = Nothing
+                        oRecord.Cells(CInt(enumPDColumn.POSITIONPIC)).Value = Nothing
                     Next
 
-                    PowerDialerGridView.Rows(e.RowIndex).Cells(1).Value = ImageListGeneral16.Images("RECORD")
+                    PowerDialerGridView.Rows(e.RowIndex).Cells(CInt(enumPDColumn.POSITIONPIC)).Value = ImageListGeneral16.Images("RECORD")
             End Select
         Catch ex As Exception
         End Try
@@ -454,7 +454,7 @@ Partial Public Class MainForm
     Private Sub PowerDialerGridView_CellMouseEnter(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PowerDialerGridView.CellMouseEnter
         Try
             Select Case e.ColumnIndex
-                Case 7
+                Case enumPDColumn.NOTE
                     ' The hand cursor is set on the whole form, so CellMouseLeave must reset it.
                     Me.Cursor = Cursors.Hand
             End Select
@@ -465,7 +465,7 @@ Partial Public Class MainForm
     Private Sub PowerDialerGridView_CellMouseLeave(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PowerDialerGridView.CellMouseLeave
         Try
             Select Case e.ColumnIndex
-                Case 7
+                Case enumPDColumn.NOTE
                     Me.Cursor = Cursors.Default
             End Select
         Catch : End Try
@@ -475,11 +475,11 @@ Partial Public Class MainForm
     Private Sub PowerDialerGridView_CellValueChanged(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PowerDialerGridView.CellValueChanged
         Try
             Select Case e.ColumnIndex
-                Case 4
-                    ' Column 6 shows the picture for the state in column 4 and is refreshed
+                Case enumPDColumn.STATE
+                    ' Column STATEPIC shows the picture for the state in column STATE and is refreshed
                     ' whenever that state changes.
-                    PowerDialerGridView.Rows(e.RowIndex).Cells(6).Value = getPDPicKey(getPDStateValue(PowerDialerGridView.Rows(e.RowIndex).Cells(4).Value))
-                    PowerDialerGridView.Rows(e.RowIndex).Cells(3).Selected = True
+                    PowerDialerGridView.Rows(e.RowIndex).Cells(CInt(enumPDColumn.STATEPIC)).Value = getPDPicKey(getPDStateValue(PowerDialerGridView.Rows(e.RowIndex).Cells(CInt(enumPDColumn.STATE)).Value))
+                    PowerDialerGridView.Rows(e.RowIndex).Cells(CInt(enumPDColumn.NAME)).Selected = True
 
             End Select
         Catch : End Try

@@ -67,10 +67,10 @@ Partial Public Class MainForm
             Dim gNew As Integer
 
             For Each gr As DataGridViewRow In PowerDialerGridView.Rows
-                ' The status in column 4 is matched against display strings in the current
+                ' The status in column STATE is matched against display strings in the current
                 ' language (row SettingsBS.resvar of arrRes). A row whose status text comes from
                 ' another language row, or any other status, counts only toward All.
-                Select Case gr.Cells(4).Value
+                Select Case gr.Cells(CInt(enumPDColumn.STATE)).Value
                     Case arrRes(SettingsBS.resvar, enumResStr.New)
                         gNew += 1
                     Case arrRes(SettingsBS.resvar, enumResStr.InProgress)
@@ -192,8 +192,8 @@ Partial Public Class MainForm
         Try
             If hti.Type = DataGridViewHitTestType.Cell Then
                 Select Case hti.ColumnIndex
-                    ' Only column 7 opens the note editor. Double-clicks elsewhere do nothing.
-                    Case 7
+                    ' Only column NOTE opens the note editor. Double-clicks elsewhere do nothing.
+                    Case enumPDColumn.NOTE
                         ' The cell must be assigned before the text box Text is set. Setting Text
                         ' raises TextChanged, which writes into PowerDialerNoteCell, so the
                         ' reverse order would copy this note into the previously edited cell.

@@ -103,9 +103,9 @@ Partial Public Class MainForm
                 Journal_ColumnOrderSave()
                 ' If more than one item is checked, the last one wins. If none is checked,
                 ' messageplaytypevar keeps its previous value.
-                If MainWindow.CMS_Journal_VoicePlaySelect1.Checked Then SettingsBS.messageplaytypevar = 1
-                If MainWindow.CMS_Journal_VoicePlaySelect2.Checked Then SettingsBS.messageplaytypevar = 2
-                If MainWindow.CMS_Journal_VoicePlaySelect3.Checked Then SettingsBS.messageplaytypevar = 3
+                If MainWindow.CMS_Journal_VoicePlaySelect1.Checked Then SettingsBS.messageplaytypevar = enumPlay.phoneplay
+                If MainWindow.CMS_Journal_VoicePlaySelect2.Checked Then SettingsBS.messageplaytypevar = enumPlay.deviceplay
+                If MainWindow.CMS_Journal_VoicePlaySelect3.Checked Then SettingsBS.messageplaytypevar = enumPlay.fileplay
             Catch
             End Try
             Try

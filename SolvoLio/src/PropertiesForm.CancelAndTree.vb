@@ -413,7 +413,7 @@ Partial Public Class PropertiesForm
             ' An open UM session is asked to stop streaming, waiting with a limit of 5, before the
             ' dialog goes away. Any error is ignored so closing is never blocked.
             If goTSAPI.UMSessionState > 0 Then
-                goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 0, ""), 5)
+                goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, ""), 5)
             End If
         Catch
         End Try

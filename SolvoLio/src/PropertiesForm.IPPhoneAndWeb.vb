@@ -220,7 +220,7 @@ Partial Public Class PropertiesForm
                     Try
                         pbdata = CType(dgrow.Tag, AllPhoneBooks.strucPhonebookData)
                         Select Case pbdata.Attribute
-                            Case 1, 2, 3, 4
+                            Case AllPhoneBooks.enumAttribute.Home, AllPhoneBooks.enumAttribute.Business, AllPhoneBooks.enumAttribute.Mobile, AllPhoneBooks.enumAttribute.Fax
                                 strNumber = modApplication.prepare_number(pbdata.Number, Nothing)
                             Case Else
                                 strNumber = pbdata.Number

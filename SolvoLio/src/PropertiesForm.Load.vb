@@ -989,13 +989,13 @@ Partial Public Class PropertiesForm
 
 
                 Select Case SettingsBS.intSMSNotification
-                    Case 0
+                    Case enumSMSNotification.AllCallsNoSMS
 
                         SMS_cboNotify.SelectedIndex = 0
-                    Case 1
+                    Case enumSMSNotification.NotificationAfterCallNoResponse
 
                         SMS_cboNotify.SelectedIndex = 1
-                    Case 2
+                    Case enumSMSNotification.AllCallsSMS
 
                         SMS_cboNotify.SelectedIndex = 2
                 End Select

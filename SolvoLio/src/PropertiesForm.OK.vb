@@ -397,7 +397,7 @@ Partial Public Class PropertiesForm
             SettingsBS.maxcol = Val(Buddy_cboCol.Text)
             Dim ontop As Boolean = Buddy_chkOnTop.Checked
             If ontop Then
-                SettingsBS.foregroundvar = 1
+                SettingsBS.foregroundvar = enumForeground.Permanent
             Else
                 SettingsBS.foregroundvar = 0
             End If
@@ -547,11 +547,11 @@ Partial Public Class PropertiesForm
             ' Any other index, including -1, keeps the previous value.
             Select Case SMS_cboNotify.SelectedIndex
                 Case 0
-                    SettingsBS.intSMSNotification = 0
+                    SettingsBS.intSMSNotification = enumSMSNotification.AllCallsNoSMS
                 Case 1
-                    SettingsBS.intSMSNotification = 1
+                    SettingsBS.intSMSNotification = enumSMSNotification.NotificationAfterCallNoResponse
                 Case 2
-                    SettingsBS.intSMSNotification = 2
+                    SettingsBS.intSMSNotification = enumSMSNotification.AllCallsSMS
             End Select
             ' Stored as index plus one. With nothing selected, the value is unchanged.
             Select Case SMS_cboSendvia.SelectedIndex
@@ -675,7 +675,7 @@ Partial Public Class PropertiesForm
 
         'UPDATE
         Try
-            If Update_radMode0.Checked Then SettingsBS.UpdateMode = 0
+            If Update_radMode0.Checked Then SettingsBS.UpdateMode = enumUpdateMode.Background
             If Update_radMode1.Checked Then SettingsBS.UpdateMode = 1
             SettingsBS.UpdateOn = Update_chkOn.Checked
 

@@ -242,8 +242,8 @@ Partial Public Class PropertiesForm
                         ' with argument 0 waits up to 5 seconds, then argument 2 waits up to 20
                         ' seconds. Only then is command "4" sent for the chosen mailbox. PLAY runs
                         ' the same two steps.
-                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 0, ""), 5)
-                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 2, ""), 20)
+                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, ""), 5)
+                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.PlayGreeting, ""), 20)
                     End If
                     goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "4", 5, intMailbox, ""), 5)
                 Case "STOP"
@@ -261,8 +261,8 @@ Partial Public Class PropertiesForm
                     End Select
                 Case "PLAY"
                     If goTSAPI.UMSessionState = 0 Then
-                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 0, ""), 5)
-                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 2, ""), 20)
+                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, ""), 5)
+                        goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.PlayGreeting, ""), 20)
                     End If
                     If goTSAPI.UMhavemessagerecorded = True Then
                         goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "6", 5, intMailbox, ""), 5)
@@ -295,7 +295,7 @@ Partial Public Class PropertiesForm
                     ' Every DELETE ends here, whatever state the session was in. The session is
                     ' closed with opcode 1 and argument 0, and the local state and recorded flag
                     ' are reset without checking the server's answer.
-                    goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 0, ""), 5)
+                    goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, ""), 5)
                     goTSAPI.UMSessionState = 0
                     goTSAPI.UMhavemessagerecorded = False
                     UM_SetGreetingButtons(goTSAPI.UMSessionState)
@@ -321,7 +321,7 @@ Partial Public Class PropertiesForm
                     End If
                     ' ACTIVATE always closes the session and resets the local state, even when
                     ' nothing was recorded.
-                    goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", 1, 0, ""), 5)
+                    goTSAPI.WaitForResponse(goTSAPI.UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, ""), 5)
                     goTSAPI.UMSessionState = 0
                     goTSAPI.UMhavemessagerecorded = False
                     UM_SetGreetingButtons(goTSAPI.UMSessionState)

@@ -551,7 +551,7 @@ Partial Public Class clsTSAPI
                                     ' below are then set for state 0, not 1.
                                     If (prevUMSessionState = 2) And UMplaymessagestarted Then
 
-                                        Call UM_SessionStreaming(gDevice.Device, "", 1, 0, "")
+                                        Call UM_SessionStreaming(gDevice.Device, "", enumStreaming.StopGreeting, enumgreetings.RecordGreeting, "")
 
                                         UMSessionState = 0
 

@@ -432,9 +432,9 @@ Partial Public Class clsTSAPI
         gDevice.TSAPIComputer = SettingsBS.servernamevar
         gDevice.Communications = Communications
 
-        ' Protocols 1 and 5 leave here, after gDevice has already been replaced.
+        ' H323 and SIP leave here, after gDevice has already been replaced.
         Select Case protocolvar
-            Case 1, 5
+            Case enumProtocol.H323, enumProtocol.SIP
                 'no TSAPI for Rectstreekse IOS
                 Exit Sub
             Case Else

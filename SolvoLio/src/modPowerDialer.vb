@@ -19,12 +19,12 @@ Module modPowerDialer
     ''' </summary>
     Public Function getPDStateString(ByVal StateValue As Integer) As String
         Select Case StateValue
-            Case enumPDState.UNUSED : Return arrRes(SettingsBS.resvar, 1515)
-            Case enumPDState.INPROGRESS : Return arrRes(SettingsBS.resvar, 1516)
-            Case enumPDState.FAILED : Return arrRes(SettingsBS.resvar, 1517)
-            Case enumPDState.BLOCKED : Return arrRes(SettingsBS.resvar, 1518)
-            Case enumPDState.DONE : Return arrRes(SettingsBS.resvar, 1519)
-            Case Else : Return arrRes(SettingsBS.resvar, 1515)
+            Case enumPDState.UNUSED : Return arrRes(SettingsBS.resvar, enumResStr.New)
+            Case enumPDState.INPROGRESS : Return arrRes(SettingsBS.resvar, enumResStr.InProgress)
+            Case enumPDState.FAILED : Return arrRes(SettingsBS.resvar, enumResStr.Failed)
+            Case enumPDState.BLOCKED : Return arrRes(SettingsBS.resvar, enumResStr.Blocked)
+            Case enumPDState.DONE : Return arrRes(SettingsBS.resvar, enumResStr.NotReached)
+            Case Else : Return arrRes(SettingsBS.resvar, enumResStr.New)
         End Select
     End Function
     Public Function getPDPicKey(ByVal StateValue As Integer) As Image
@@ -49,11 +49,11 @@ Module modPowerDialer
         Try
             If StateString Is Nothing Then Return enumPDState.UNUSED
             strStateString = StateString.Trim.ToUpper
-            If strStateString = arrRes(SettingsBS.resvar, 1515).ToUpper Then Return enumPDState.UNUSED
-            If strStateString = arrRes(SettingsBS.resvar, 1516).ToUpper Then Return enumPDState.INPROGRESS
-            If strStateString = arrRes(SettingsBS.resvar, 1517).ToUpper Then Return enumPDState.FAILED
-            If strStateString = arrRes(SettingsBS.resvar, 1518).ToUpper Then Return enumPDState.BLOCKED
-            If strStateString = arrRes(SettingsBS.resvar, 1519).ToUpper Then Return enumPDState.DONE
+            If strStateString = arrRes(SettingsBS.resvar, enumResStr.New).ToUpper Then Return enumPDState.UNUSED
+            If strStateString = arrRes(SettingsBS.resvar, enumResStr.InProgress).ToUpper Then Return enumPDState.INPROGRESS
+            If strStateString = arrRes(SettingsBS.resvar, enumResStr.Failed).ToUpper Then Return enumPDState.FAILED
+            If strStateString = arrRes(SettingsBS.resvar, enumResStr.Blocked).ToUpper Then Return enumPDState.BLOCKED
+            If strStateString = arrRes(SettingsBS.resvar, enumResStr.NotReached).ToUpper Then Return enumPDState.DONE
         Catch
         End Try
         Return enumPDState.UNUSED
@@ -116,7 +116,7 @@ Module modPowerDialer
             If gotoNextDialingPosition() = False Then Exit Sub
             PowerDialerTagData = CType(MainWindow.PowerDialerGridView.Rows(getPDCurrentPosition).Tag, clsPowerDialerTag)
             ' Cell 2 is the PHONE column.
-            strNumber = CType(MainWindow.PowerDialerGridView.Rows(getPDCurrentPosition).Cells(2).Value, String)
+            strNumber = CType(MainWindow.PowerDialerGridView.Rows(getPDCurrentPosition).Cells(CInt(enumPDColumn.PHONE)).Value, String)
             If PowerDialerTagData Is Nothing Then PowerDialerTagData = New clsPowerDialerTag
             ' Tag True means the trunk access code is the default one. Otherwise the number's own
             ' access code is cut and the code in the header is put in front of it.
@@ -476,8 +476,7 @@ Module modPowerDialer
             MainWindow.PowerDialerGridView.Invalidate()
             MainWindow.PowerDialerNoteCell = Nothing
             For Each datRow As DataGridViewRow In MainWindow.PowerDialerGridView.Rows
-                ' Cell 7 is the NOTE column.
-                datRow.Cells(7).Selected = False
+                datRow.Cells(CInt(enumPDColumn.NOTE)).Selected = False
             Next
         Catch
         End Try
