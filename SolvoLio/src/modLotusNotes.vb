@@ -603,21 +603,21 @@ CONTLOOP:           lngRet = SQLDataSources(env, SQL_FETCH_NEXT, strDSN, SQL_MAX
     End Function
 
 
-    Public Function AccessGetTableList(ByVal ExcelFileName As String) As ArrayList
-        Dim drSheets As DataRow
+    Public Function AccessGetTableList(ByVal AccessFileName As String) As ArrayList
+        Dim drTable As DataRow
         Dim monAccessConnexion As OleDb.OleDbConnection = Nothing
-        Dim AccessSheetList As New ArrayList
+        Dim AccessTableList As New ArrayList
 
         Dim AccessConnectionString As String = ""
-        Dim sheetExists As Boolean
-        Dim scanSheet As String
-        Dim vSheetName As String
+        Dim tableExists As Boolean
+        Dim scanTable As String
+        Dim vTableName As String
 
 
         Try
 
 
-            AccessConnectionString = AccessGetConnectionString(ExcelFileName)
+            AccessConnectionString = AccessGetConnectionString(AccessFileName)
             monAccessConnexion = New OleDb.OleDbConnection(AccessConnectionString)
 
 
@@ -629,24 +629,24 @@ CONTLOOP:           lngRet = SQLDataSources(env, SQL_FETCH_NEXT, strDSN, SQL_MAX
 
             ' Unlike the Excel and ODBC lists, there is no "$" trimming and no type filter here.
             ' Every row of the schema is listed, whatever its type.
-            For Each drSheets In dbTables.Rows
+            For Each drTable In dbTables.Rows
                 Try
 
-                    vSheetName = drSheets(2)
-                    vSheetName = vSheetName.Replace("'", "")
-                    vSheetName = vSheetName.Replace(ChrW(24), "")
+                    vTableName = drTable(2)
+                    vTableName = vTableName.Replace("'", "")
+                    vTableName = vTableName.Replace(ChrW(24), "")
 
 
-                    sheetExists = False
-                    For Each scanSheet In AccessSheetList
-                        If scanSheet = vSheetName Then
-                            sheetExists = True
+                    tableExists = False
+                    For Each scanTable In AccessTableList
+                        If scanTable = vTableName Then
+                            tableExists = True
                             Exit For
                         End If
 
                     Next
-                    If Not sheetExists Then
-                        AccessSheetList.Add(vSheetName)
+                    If Not tableExists Then
+                        AccessTableList.Add(vTableName)
                     End If
                 Catch
                 End Try
@@ -664,7 +664,7 @@ CONTLOOP:           lngRet = SQLDataSources(env, SQL_FETCH_NEXT, strDSN, SQL_MAX
         End Try
 
 
-        Return AccessSheetList
+        Return AccessTableList
     End Function
 
 
