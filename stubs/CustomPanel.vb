@@ -1,5 +1,5 @@
-' Stands in for the CustomPanelControl library (a third-party custom-painted panel/button control that is not in the
-' first commit and that no registry serves). CustomPanel is a Panel that paints what its members say: a two-colour
+' Stands in for the CustomPanelControl library (a third-party custom-painted panel/button control that is not in this
+' repository and that no registry serves). CustomPanel is a Panel that paints what its members say: a two-colour
 ' gradient (BackColor -> BackColor2) with rounded corners (Curvature, CurveMode), a border (BorderStyle, BorderColor,
 ' BorderWidth), a foreground image and text, a queue bar (BarHeight), and hot/clicked colours under the mouse.
 ' Written from the callers in SolvoLio/src only.

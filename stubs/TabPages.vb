@@ -1,4 +1,4 @@
-' Stands in for the TabPages library (a third-party tab strip control that is not in the first commit and that no
+' Stands in for the TabPages library (a third-party tab strip control that is not in this repository and that no
 ' registry serves). PageCollection draws one tab per TabPage in a row, each with a close cross; a click selects the tab
 ' and raises CurrentPageChanged, the cross raises PageClosing and removes the page unless cancelled, and presses,
 ' releases and double-clicks on a tab raise PageMouseDown, PageMouseUp and PageDoubleClick. MainForm uses it for the

@@ -44,7 +44,7 @@ Partial Public Class AllPhoneBooks
             End Try
 
             Try
-                ' The texts as modResourceLoad.vb:710-715 gives them.
+                ' The texts as modResourceLoad.load_MainWindow gives them.
                 book.Bottom_Select.Text = arrRes(SettingsBS.resvar, 1269)
                 book.Bottom_Close.Text = arrRes(SettingsBS.resvar, 32)
                 If book.DataSource = enumDataSource.Web Then

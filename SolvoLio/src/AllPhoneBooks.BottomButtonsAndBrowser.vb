@@ -71,7 +71,7 @@ Partial Public Class AllPhoneBooks
         InternalNumber = Intern
         ACDnumber = Queue
         Mobil = Mobile
-        Pager = Fax 'external like Home, Business and Mobile ("Attribute 1-4", MainForm.AddressListWorker.vb:813)
+        Pager = Fax 'external like Home, Business and Mobile ("Attribute 1-4", OutlookAddressListBackGroundWorker_DoWork)
         Telephone = Intern ' the devices the BS server monitors (clsStartUpItemViaBSServer; its callers pass Intern)
         Phone = Business
     End Enum
@@ -122,7 +122,7 @@ Partial Public Class AllPhoneBooks
         LinkedIn
         OUTLOOK_CALENDAR = MSOutlookCalendar
         ' The other names the files use for the 16 sources above (same loaders, cache files and
-        ' settings-combo positions; PropertiesForm.PhonebooksAndProfiles.vb:89-104, AllPhoneBooks.WriteAndSend.vb:486-518).
+        ' settings-combo positions; PropertiesForm.Phonebook_SaveOpenPhonebookData, AllPhoneBooks.WriteBook).
         ' VB names ignore case, so SQLSERVER is SQLServer.
         Popup = ResultPhonebook
         CSVFILE = File

@@ -11,7 +11,7 @@ Public Enum enumResStr
     NotReached = 1519
 End Enum
 
-''' <summary>Phone book types that map fields; the type combo index minus 7 (PropertiesForm.ResizeAndPhonebookSources.vb:130), so SQL Server is 0.</summary>
+''' <summary>Phone book types that map fields; the type combo index minus 7 (PropertiesForm.Phonebook_TabControl_SelectedIndexChanged), so SQL Server is 0.</summary>
 Public Enum enumPhoneBook_Type
     SQLServer = 0
     LDAP = 1
@@ -26,7 +26,7 @@ Public Enum enumStreaming
     Send_Greeting_Msg = 9
 End Enum
 
-''' <summary>Control (dwControl) of UM_SessionStreaming for greetings: record 0, play 2 (as PropertiesForm.ProtocolBuddyMailbox.vb:245-246 sends them).</summary>
+''' <summary>Control (dwControl) of UM_SessionStreaming for greetings: record 0, play 2 (as PropertiesForm.UM_VoiceMessageControlling sends them).</summary>
 Public Enum enumgreetings
     RecordGreeting = 0
     PlayRecord = 1
@@ -48,7 +48,7 @@ Public Enum GUIEnumNewCommunicationSelection
     newFax = 3
 End Enum
 
-''' <summary>SettingsBS.messageplaytypevar: the voice play menu items 1-3 (MainForm.WindowAndSplitters.vb:106-108).</summary>
+''' <summary>SettingsBS.messageplaytypevar: the voice play menu items 1-3 (MainForm.Save_WindowsParameter).</summary>
 Public Enum enumPlay
     noplay = 0
     phoneplay = 1

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Password dialog. For PWTyp SUPERUSER the entry must equal SettingsBS.blfmasterpasswordvar,
-''' ignoring case as the password page does (PropertiesForm.PhonePasswordBuddy.vb:252); Password_OK then is True.
+''' ignoring case as the password page does (PropertiesForm.Password_cmdSuperUserOK_Click); Password_OK then is True.
 ''' </summary>
 Public Class PasswordForm
     Inherits System.Windows.Forms.Form

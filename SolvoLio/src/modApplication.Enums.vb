@@ -2,7 +2,7 @@
 Partial Module modApplication
 
     ''' <summary>
-    ''' protocolvar. 1 (H323) and 5 (SIP) are the protocols without TSAPI (clsTSAPI.VoiceAndCrossRef.vb:441).
+    ''' protocolvar. 1 (H323) and 5 (SIP) are the protocols without TSAPI (clsTSAPI.OpenStream).
     ''' The settings dialog loads TAPIH323/TAPISIP and saves TSAPI_H323/TSAPI_SIP for the same
     ''' check boxes, and checkConnectInfo tests TSAPIandSIP and TSAPIandTAPI (TSAPI with the TAPI 3
     ''' H.323 object goTAPI): these names are one value each.
@@ -43,7 +43,7 @@ Partial Module modApplication
     End Enum
 
     ''' <summary>
-    ''' clsTSAPI.UMSessionState (0-3, clsTSAPI.BufferAnalyse.vb:508-538) as UM_SetMessageButtons reads it; the
+    ''' clsTSAPI.UMSessionState (0-3, clsTSAPI.BufferAnalyse) as UM_SetMessageButtons reads it; the
     ''' same numbers as PropertiesForm.UM_SetGreetingButtons, where 3 (wait) starts the record blink.
     ''' </summary>
     Public Enum UMStates

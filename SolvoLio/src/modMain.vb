@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Start of the program. The start form Splash (My.Application) reads the switches in its
 ''' constructor, fades in during Load and then calls objMainApplication_Delegate.Invoke()
-''' (Splash.vb:71), which runs MainApplication below on the UI thread.
+''' (Splash_Load), which runs MainApplication below on the UI thread.
 ''' </summary>
 Module modMain
 
