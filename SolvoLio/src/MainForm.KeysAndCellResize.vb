@@ -26,21 +26,21 @@ Partial Public Class MainForm
                 ' LogOn: Agent_Named_1 / Agent_Named_2
 
                 If Buddy.PhonebookData.Attribute = AllPhoneBooks.enumAttribute.Queue Then
-                    Dim apn As Windows.Forms.ToolStripMenuItem = New Windows.Forms.ToolStripMenuItem
-                    apn.Text = arrRes(SettingsBS.resvar, 1535) & ":"
+                    Dim tsmiLoggedOnHeader As Windows.Forms.ToolStripMenuItem = New Windows.Forms.ToolStripMenuItem
+                    tsmiLoggedOnHeader.Text = arrRes(SettingsBS.resvar, 1535) & ":"
                     ' The text already ends in ":", so the fallback applies when the resource
                     ' has fewer than two characters. An empty resource gives ":", which has
                     ' length 1.
-                    If apn.Text.Length < 3 Then apn.Text = "Logged On:"
+                    If tsmiLoggedOnHeader.Text.Length < 3 Then tsmiLoggedOnHeader.Text = "Logged On:"
 
-                    Dim btaagent As strucButtonTag = New strucButtonTag
-                    btaagent.UseOtherBackGroundInContextMenu = True
+                    Dim btLoggedOnHeader As strucButtonTag = New strucButtonTag
+                    btLoggedOnHeader.UseOtherBackGroundInContextMenu = True
                     ' The LABEL tag keeps this header enabled through the reset loop below,
                     ' which disables every other non-separator item.
-                    btaagent.TagType = "LABEL"
+                    btLoggedOnHeader.TagType = "LABEL"
 
-                    apn.Tag = btaagent
-                    Me.ContextMenuStripBuddylist.Items.Add(apn)
+                    tsmiLoggedOnHeader.Tag = btLoggedOnHeader
+                    Me.ContextMenuStripBuddylist.Items.Add(tsmiLoggedOnHeader)
 
                     Dim Phonedata As New AllPhoneBooks.strucPhonebook
                     Dim jt As New clsJournalTag
@@ -81,7 +81,7 @@ Partial Public Class MainForm
                         ' The header and its trailing separator appear only when at least one
                         ' agent entry was added.
                         If Not ul Then
-                            apn.Visible = False
+                            tsmiLoggedOnHeader.Visible = False
                         Else
                             Me.ContextMenuStripBuddylist.Items.Add(New Windows.Forms.ToolStripSeparator)
                         End If

@@ -36,8 +36,8 @@ Public Class clsTCPConnection
     ''' </summary>
     Public Function StartUpServer() As Integer
         Dim Coding2Use As Integer
-        Dim timeren1 As Double
-        Dim timeren2 As Double
+        Dim dblWaitStart As Double
+        Dim dblLastSend As Double
         Dim strTempResponseKey As String = ""
         Dim sent As Boolean
         Try
@@ -52,11 +52,11 @@ Public Class clsTCPConnection
             SocketClient.Coding2Client = RECEIVECODING.ToString
             SocketClient.Send("GETSERVERNAME" & "," & "1" & "," & RECEIVECODING.ToString & "," & "2" & vbCr)
             sent = True
-            timeren1 = DateAndTime.Timer
-            timeren2 = DateAndTime.Timer
+            dblWaitStart = DateAndTime.Timer
+            dblLastSend = DateAndTime.Timer
             ' Waits up to 20 seconds for strResponseKey to be filled by the reply handler;
             ' DoEvents lets the Invoke from LineReceived run on this thread.
-            Do While (DateAndTime.Timer - timeren1 < 20) And Len(strResponseKey) = 0 And Not BSServerNotAllowed
+            Do While (DateAndTime.Timer - dblWaitStart < 20) And Len(strResponseKey) = 0 And Not BSServerNotAllowed
                 Dim i As Integer
                 For i = 1 To 10
                     Application.DoEvents()
@@ -64,8 +64,8 @@ Public Class clsTCPConnection
                 Next
                 ' Resends after each full two seconds, e.g. 2.3 s elapsed gives Int 2, Mod 2 = 0,
                 ' so the request goes out again.
-                If Int(DateAndTime.Timer - timeren2) Mod 2 = 0 And Int(DateAndTime.Timer - timeren2) > 0 Then
-                    timeren2 = DateAndTime.Timer
+                If Int(DateAndTime.Timer - dblLastSend) Mod 2 = 0 And Int(DateAndTime.Timer - dblLastSend) > 0 Then
+                    dblLastSend = DateAndTime.Timer
                     sent = False
                 End If
                 If Not sent Then
@@ -80,9 +80,9 @@ Public Class clsTCPConnection
                 log_add("TCP", "RemoteAgent Server did not response to GETSERVERNAME")
             Else 'Das Profil vom Servername soll auf den TCPClient gelesen werden.
                 SocketClient.Send("GETSETTINGS," & strResponseKey & "," & SettingsBS.devicevar & "," & SettingsBS.servernamevar & "," & strTempResponseKey & vbCr)
-                timeren1 = DateAndTime.Timer
+                dblWaitStart = DateAndTime.Timer
                 ' Waits up to 10 seconds for settingsreadfinished.
-                Do While DateAndTime.Timer - timeren1 < 10 And Not settingsreadfinished And Not BSServerNotAllowed
+                Do While DateAndTime.Timer - dblWaitStart < 10 And Not settingsreadfinished And Not BSServerNotAllowed
                     Application.DoEvents()
                     Threading.Thread.Sleep(10)
                 Loop
@@ -146,12 +146,12 @@ Public Class clsTCPConnection
         Catch : End Try
     End Sub
     Public Sub WaitForResponseBS(ByVal BSInvokeID As Integer, Optional ByVal WaitSeconds As Integer = 10)
-        Dim timeren As Double
-        timeren = DateAndTime.Timer
+        Dim dblWaitStart As Double
+        dblWaitStart = DateAndTime.Timer
         ' Only one ID is waited on at a time; a call made during DoEvents replaces it.
         WaitForBSInvokeID = BSInvokeID
         WaitForBSInvokeIDOK = False
-        Do While DateAndTime.Timer - timeren < WaitSeconds And Not WaitForBSInvokeIDOK
+        Do While DateAndTime.Timer - dblWaitStart < WaitSeconds And Not WaitForBSInvokeIDOK
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         Loop
