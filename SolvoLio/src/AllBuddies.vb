@@ -892,7 +892,9 @@ Public Class AllBuddies
                     ' The picture is fetched through WebRequest and the call waits for the
                     ' response. Any failure, an empty path included, leaves the cell without a
                     ' picture.
-                    myCustomPanel.ForeGroundImage = Image.FromStream(System.Net.WebRequest.Create(o.PhonebookData.PicturePathName).GetResponse.GetResponseStream)
+                    Using myResponse As System.Net.WebResponse = System.Net.WebRequest.Create(o.PhonebookData.PicturePathName).GetResponse, myImage As Image = Image.FromStream(myResponse.GetResponseStream)
+                        myCustomPanel.ForeGroundImage = New Bitmap(myImage)
+                    End Using
                 Catch
                     myCustomPanel.ForeGroundImage = Nothing
                 End Try
