@@ -131,7 +131,9 @@ Partial Public Class AllPhoneBooks
 
                                     LotusNotesConnect()
                                     ' Errors opening the database or the People view are
-                                    ' swallowed, and the worker is started anyway.
+                                    ' swallowed, and this book is skipped.
+                                    gdomDb = Nothing
+                                    gdomView = Nothing
                                     Try
                                         gdomDb = gdomSession.GETDATABASE("", LotsPath, True)
 
@@ -140,6 +142,7 @@ Partial Public Class AllPhoneBooks
                                     Catch
                                     End Try
 
+                                    If gdomView Is Nothing Then Exit Try
                                     gOLPhonebookWork = Phonebook
                                     boolStart = True
                                     MainWindow.OutlookAddressListBackGroundWorker.RunWorkerAsync()
@@ -493,6 +496,7 @@ Partial Public Class AllPhoneBooks
                 PhonebookData.Number = row.Cells(2).Value.ToString()
 
                 PhonebookData.PicturePathName = row.Cells(4).Value.ToString()
+                PhonebookData.Server = CStr(row.Cells(9).Value)
 
 
 
