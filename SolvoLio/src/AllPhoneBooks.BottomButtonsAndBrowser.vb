@@ -443,6 +443,7 @@ Public Class clsComboIcon
         tamanho = ListaImg1.ImageSize
         Dim tamanhoitem As System.Drawing.Rectangle = New System.Drawing.Rectangle
         tamanhoitem = e.Bounds
+        Using textBrush As New SolidBrush(e.ForeColor)
         Try
 
             ' Items that are not ComboBoxIconItem, and index -1 (no item), throw and are drawn as
@@ -452,18 +453,19 @@ Public Class clsComboIcon
             If Not Item.ImageIndex = -1 Then
                 ImageList.Draw(e.Graphics, tamanhoitem.Left, tamanhoitem.Top, Item.ImageIndex)
                 ' Text is shifted right by the image width so it does not overlap the icon.
-                e.Graphics.DrawString(Item.Text, e.Font, New SolidBrush(e.ForeColor), tamanhoitem.Left + tamanho.Width, tamanhoitem.Top)
+                e.Graphics.DrawString(Item.Text, e.Font, textBrush, tamanhoitem.Left + tamanho.Width, tamanhoitem.Top)
             Else
-                e.Graphics.DrawString(Item.Text, e.Font, New SolidBrush(e.ForeColor), tamanhoitem.Left, tamanhoitem.Top)
+                e.Graphics.DrawString(Item.Text, e.Font, textBrush, tamanhoitem.Left, tamanhoitem.Top)
             End If
         Catch ex As Exception
             If Not e.Index = -1 Then
-                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, New SolidBrush(e.ForeColor), tamanhoitem.Left, tamanhoitem.Top)
+                e.Graphics.DrawString(Me.Items(e.Index).ToString, e.Font, textBrush, tamanhoitem.Left, tamanhoitem.Top)
             Else
-                e.Graphics.DrawString(Me.Text, e.Font, New SolidBrush(e.ForeColor), tamanhoitem.Left, tamanhoitem.Top)
+                e.Graphics.DrawString(Me.Text, e.Font, textBrush, tamanhoitem.Left, tamanhoitem.Top)
             End If
 
         End Try
+        End Using
 
         MyBase.OnDrawItem(e)
 
