@@ -52,6 +52,7 @@ Public Class BuddyCommunicationForm
             Communication.isPickupviaBuddy = True
             Phone_Command("PICKUP", modApplication.Communications.GetSelected, Communication, "", Nothing)
         Catch Ex As Exception
+            If Communication IsNot Nothing Then Communication.isPickupviaBuddy = False
         End Try
     End Sub
 
@@ -90,8 +91,9 @@ Public Class BuddyCommunicationForm
             ' events after the window is gone.
             For Each UserData In Me.colUserData
                 UserData.UnRegisterForBSServerEvents()
+                UserData.Dispose()
             Next
-            UserData.Dispose()
+            Me.colUserData.Clear()
         Catch ex As Exception
 
         End Try
@@ -199,7 +201,11 @@ Public Class BuddyCommunicationForm
             If SettingsBS.strApplyColorImage.Substring(3, 1) = "1" Then
                 ' WebRequest resolves the completed file name, so both file paths and URLs load
                 ' the same way.
-                MainBackgroundImage = Image.FromStream(System.Net.WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse.GetResponseStream)
+                Using Response As System.Net.WebResponse = System.Net.WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse
+                    Using LoadedImage As Image = Image.FromStream(Response.GetResponseStream)
+                        MainBackgroundImage = New Bitmap(LoadedImage)
+                    End Using
+                End Using
                 Me.BackgroundImage = MainBackgroundImage
                 Me.BackgroundImageLayout = CType(SettingsBS.intLayout, ImageLayout)
             Else
@@ -249,6 +255,9 @@ Public Class BuddyCommunicationForm
             ' Initiate can run again on a filled window. Old displays are unregistered and removed
             ' before rows are rebuilt.
             Me.Unregister()
+            For i As Integer = Me.LayoutComms.Controls.Count - 1 To 0 Step -1
+                Me.LayoutComms.Controls(i).Dispose()
+            Next
             Me.LayoutComms.Controls.Clear()
         Catch ex As Exception
         End Try
@@ -485,7 +494,10 @@ Public Class BuddyCommunicationForm
             ' size change or the new size is clipped.
             rounded = modApplication.roundOffRectangle(Me.ClientRectangle, modGUI.gGUIRadius)
             RoundRegion = New Region(rounded)
+            rounded.Dispose()
+            Dim OldRegion As Region = Me.Region
             Me.Region = RoundRegion
+            If OldRegion IsNot Nothing Then OldRegion.Dispose()
         Catch ex As Exception
         End Try
         Me.Invalidate()
@@ -511,9 +523,11 @@ Public Class BuddyCommunicationForm
                     WorkRect.Height = WorkRect.Height / 2
                     captionBrush = New LinearGradientBrush(WorkRect, Color.Transparent, GUIColorHeader2, LinearGradientMode.BackwardDiagonal)
                     e.Graphics.FillRectangle(captionBrush, WorkRect)
+                    captionBrush.Dispose()
                     WorkRect.Location = New Point(WorkRect.Left, WorkRect.Height)
                     captionBrush = New LinearGradientBrush(WorkRect, GUIColorHeader2, Color.Transparent, LinearGradientMode.ForwardDiagonal)
                     e.Graphics.FillRectangle(captionBrush, WorkRect)
+                    captionBrush.Dispose()
                 End If
             Catch ex As Exception
             End Try
@@ -521,6 +535,7 @@ Public Class BuddyCommunicationForm
             captionBrush = New LinearGradientBrush(Me.ClientRectangle, GUIColorHeader1, GUIColorHeader2, LinearGradientMode.BackwardDiagonal)
 
             e.Graphics.FillRectangle(captionBrush, rect)
+            captionBrush.Dispose()
 
             PaintBorder(Me.ClientRectangle, e.Graphics, Me)
 
@@ -576,9 +591,9 @@ Public Class BuddyCommunicationForm
                     ' outline shows where it will land. Drawing the same rectangle a second time
                     ' erases it.
                     frmX = e.X + Me.Left - offsetX
-                    frmY = e.Y + Me.Top - offsetX
-                    frmX = frmLastX
-                    frmY = frmLastY
+                    frmY = e.Y + Me.Top - offsetY
+                    frmLastX = frmX
+                    frmLastY = frmY
                     With rect
                         .Location = New Point(frmX, frmY)
                         .Size = Me.Size
