@@ -128,9 +128,11 @@ Public Class BuddyPopupForm
                 myRect.Height = myRect.Height / 2
                 myBrush = New Drawing2D.LinearGradientBrush(myRect, Color.Transparent, GUIColorChecked, Drawing2D.LinearGradientMode.BackwardDiagonal)
                 e.Graphics.FillRectangle(myBrush, myRect)
+                myBrush.Dispose()
                 myRect.Location = New Point(myRect.Left, myRect.Height)
                 myBrush = New Drawing2D.LinearGradientBrush(myRect, GUIColorChecked, Color.Transparent, Drawing2D.LinearGradientMode.ForwardDiagonal)
                 e.Graphics.FillRectangle(myBrush, myRect)
+                myBrush.Dispose()
             Catch
             End Try
         Catch
