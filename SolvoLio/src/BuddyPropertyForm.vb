@@ -149,6 +149,8 @@ Public Class BuddyPropertyForm
         nY = Me.ToolStripOKCancel.Top - 12
         e.Graphics.DrawLine(lColor2, 0, nY, Me.Width, nY)
         e.Graphics.DrawLine(lColorBorder2, 0, nY + 1, Me.Width, nY + 1)
+        lColor2.Dispose()
+        lColorBorder2.Dispose()
     End Sub
 
     Private Sub cpBackcolor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cpBackcolor.Click
