@@ -27,13 +27,15 @@ Public Class FeatureForm
 
         Try
             If chkTAPI.Checked Then
-                SettingsBS.Feature = SettingsBS.Feature Or EnumFeature.TAPI
                 ' The modem object is built on first enable and reused on later saves.
                 If goTAPIModem Is Nothing Then
                     goTAPIModem = New clsTAPIModem
                 End If
+                SettingsBS.Feature = SettingsBS.Feature Or EnumFeature.TAPI
             End If
-        Catch
+        Catch ex As Exception
+            chkTAPI.Checked = False
+            MsgBox(ex.Message)
         End Try
 
         setFeatureGlobal(EnumFeature.POWERDIALER, chkPowerDialer.Checked)
