@@ -9,13 +9,19 @@ Imports State = SolvoLio.AllCommunications.enumConnectionState
 Partial Public Class TsapiCallTests
 
     ' Hold and retrieve from the call menu; a second dial is a consultation call that holds the first; Hold on the
-    ' held call then alternates (PBX MDE): it is retrieved and the consultation call held.
+    ' held call then alternates (PBX MDE): it is retrieved and the consultation call held. The menu's keypad,
+    ' chosen twice in the call, stays one window.
     <Fact>
     Public Sub HoldRetrieve_ConsultationHolds_HoldOnTheHeldCallAlternates()
         Connect("201")
         SettingsBS.strPBX = "MDE"
         Using other As New Party(port, "202")
             Dim call1 As AllCommunications.clsCommunication = Answered(other, "202")
+            PerformItemClick(MainWindow.Comm_Strip1DTMF)
+            Dim keypad As KeyboardForm = KeyboardWindow
+            PerformItemClick(MainWindow.Comm_Strip1DTMF)
+            Assert.Same(keypad, KeyboardWindow)
+            MainWindow.DTMFKeyboardOpenClose()
             PerformItemClick(MainWindow.Comm_Strip1Hold)
             WaitState(call1, State.Hold)
             PerformItemClick(MainWindow.Comm_Strip1Hold)

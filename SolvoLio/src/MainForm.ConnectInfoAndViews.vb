@@ -336,8 +336,8 @@ Partial Public Class MainForm
     Public Sub DTMFKeyboardOpenClose(Optional ByVal boolOpenForced As Boolean = False)
         Try
             ' If the window is open and not forced, it is hidden, closed and disposed, and the
-            ' reference is set to Nothing. Otherwise a new KeyboardForm is always created, even if
-            ' one exists.
+            ' reference is set to Nothing. Otherwise an existing window is shown again, or a new
+            ' KeyboardForm is created if none exists.
             If KeyboardWindow Is Nothing = False And boolOpenForced = False Then
                 KeyboardWindow.SmoothVisibility.ChangeVisibilty(KeyboardWindow, clsSmoothVisibility.enumVisibility.Hidden, clsSmoothVisibility.enumHiddenMode.Close)
                 KeyboardWindow.Close()
@@ -348,7 +348,7 @@ Partial Public Class MainForm
                 End If
                 KeyboardWindow = Nothing
             Else
-                KeyboardWindow = New KeyboardForm
+                If KeyboardWindow Is Nothing OrElse KeyboardWindow.IsDisposed Then KeyboardWindow = New KeyboardForm
                 KeyboardWindow.TopMost = True
                 KeyboardWindow.SmoothVisibility.ChangeVisibilty(KeyboardWindow, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.DoNothing)
             End If
