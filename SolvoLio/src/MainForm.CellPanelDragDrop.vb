@@ -278,13 +278,21 @@ Partial Public Class MainForm
                         ' The buddies have swapped, so each panel now loads the other buddy's
                         ' picture from its PicturePathName. Any failure to fetch or decode leaves
                         ' the panel without an image.
-                        SourceCustomPanels.ForeGroundImage = System.Drawing.Image.FromStream(System.Net.WebRequest.Create(TargetFieldBuddy.PhonebookData.PicturePathName).GetResponse().GetResponseStream())
+                        Using PicResponse As System.Net.WebResponse = System.Net.WebRequest.Create(TargetFieldBuddy.PhonebookData.PicturePathName).GetResponse()
+                            Using PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
+                                SourceCustomPanels.ForeGroundImage = New System.Drawing.Bitmap(PicImage)
+                            End Using
+                        End Using
 
                     Catch
                         SourceCustomPanels.ForeGroundImage = Nothing
                     End Try
                     Try
-                        TargetCustomPanels.ForeGroundImage = System.Drawing.Image.FromStream(System.Net.WebRequest.Create(SourceFieldBuddy.PhonebookData.PicturePathName).GetResponse().GetResponseStream())
+                        Using PicResponse As System.Net.WebResponse = System.Net.WebRequest.Create(SourceFieldBuddy.PhonebookData.PicturePathName).GetResponse()
+                            Using PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
+                                TargetCustomPanels.ForeGroundImage = New System.Drawing.Bitmap(PicImage)
+                            End Using
+                        End Using
 
                     Catch
                         TargetCustomPanels.ForeGroundImage = Nothing
