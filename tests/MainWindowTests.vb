@@ -54,7 +54,7 @@ Public Class MainWindowTests
     End Sub
 
     ' A new SMS: once the type is SMS, the call buttons' strip is laid out again, so a click where Send SMS
-    ' is drawn lands on it; F2 sends the SMS.
+    ' is drawn lands on it; a text that fills one SMS with the suffix counts as one, with nothing left; F2 sends the SMS.
     <Fact>
     Public Sub NewSms_SendSmsTakesTheClick_F2SendsIt()
         Shown(Sub()
@@ -69,6 +69,8 @@ Public Class MainWindowTests
                       Dim sms As Drawing.Rectangle = .PhoneControlToolStrip_SendSMS.Bounds
                       Assert.Same(.PhoneControlToolStrip_SendSMS, .CommToolStrip1.GetItemAt(sms.X + sms.Width \ 2, sms.Y + sms.Height \ 2))
                       .PhoneRichtTextTo.Text = "001701234567"
+                      .PhoneSMSText.Text = New String("x"c, 138 - SettingsBS.SMSDoNotReplyvar.Length)
+                      Assert.Contains(":    1. SMS  0 ", .PhoneSMSLabel.Text)
                       .PhoneSMSText.Text = "Hello"
                       GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainWindow, {New KeyEventArgs(Keys.F2)})
                   End With

@@ -96,11 +96,14 @@ Partial Public Class MainForm
                 .AppendText(" ")
                 .Select()
                 .SelectionColor = Color.Black
-                .SelectionFont = New Font(.Font.Name, .Font.Size, FontStyle.Regular)
+                Using selFont As New Font(.Font.Name, .Font.Size, FontStyle.Regular)
+                    .SelectionFont = selFont
+                End Using
             End With
 
             PhoneRichtTextTo.Rtf = richtbox.Rtf
         End If
+        richtbox.Dispose()
 
     End Sub
 
@@ -136,8 +139,8 @@ Partial Public Class MainForm
 
         ' Part count and remaining characters use 140 per part: 300 typed characters plus an
         ' 18-character suffix plus 2 give 320, shown as the 3rd SMS with 100 characters left.
-        Dim Text_sms As Integer = CInt(Int(Text_Expres / max) + 1)
-        Dim Text_rest As Integer = max - Text_Expres Mod max
+        Dim Text_sms As Integer = CInt(Int((Text_Expres - 1) / max) + 1)
+        Dim Text_rest As Integer = (max - Text_Expres Mod max) Mod max
         PhoneSMSLabel.Text = arrRes(SettingsBS.resvar, 103) & ":    " & Text_sms & ". SMS  " & Text_rest & " " & arrRes(SettingsBS.resvar, 111)
     End Sub
 
