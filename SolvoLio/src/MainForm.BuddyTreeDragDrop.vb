@@ -30,10 +30,10 @@ Partial Public Class MainForm
         Dim rectBackgroundHeader As System.Drawing.Rectangle
         Dim brush As Drawing2D.LinearGradientBrush
         Dim rect As Drawing.Rectangle
-        ' The rectangle starts at the panel's location in its parent, not at (0,0). The panel at
-        ' (10,40) sized 200x300 is filled from (10,40) with 400x300 after the width is doubled.
-        rectBackground = New Drawing.Rectangle(sender.location, sender.size)
-        rect = New Drawing.Rectangle(sender.location, sender.size)
+        ' The rectangle starts at (0,0) in panel coordinates. A panel sized 200x300 is filled
+        ' from (0,0) with 400x300 after the width is doubled.
+        rectBackground = New Drawing.Rectangle(New Drawing.Point(0, 0), sender.size)
+        rect = New Drawing.Rectangle(New Drawing.Point(0, 0), sender.size)
         rectBackgroundHeader = New Drawing.Rectangle(0, 0, sender.width, WindowCaptionHeight)
         Dim rectClient As Drawing.Rectangle = Me.ClientRectangle
         Try
@@ -41,15 +41,19 @@ Partial Public Class MainForm
             rect.Width = rect.Width * 2
             brush = New System.Drawing.Drawing2D.LinearGradientBrush(rect, GUIColor1, GUIColor2, Drawing2D.LinearGradientMode.BackwardDiagonal)
             e.Graphics.FillRectangle(brush, rect)
+            brush.Dispose()
             rect.Location = New Drawing.Point(rect.Left, rect.Height)
             brush = New System.Drawing.Drawing2D.LinearGradientBrush(rect, GUIColor2, GUIColor1, Drawing2D.LinearGradientMode.ForwardDiagonal)
             e.Graphics.FillRectangle(brush, rect)
+            brush.Dispose()
             ' The brush spans the whole form client area, but only the header strip of height
             ' WindowCaptionHeight is filled, so the header shows just part of the gradient.
             brush = New System.Drawing.Drawing2D.LinearGradientBrush(rectClient, GUIColorHeader1, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
             e.Graphics.FillRectangle(brush, rectBackgroundHeader)
+            brush.Dispose()
             rect = rectBackground
             Dim path As Drawing2D.GraphicsPath = roundOffRectangle(rect, gGUIRadius)
+            If path IsNot Nothing Then path.Dispose()
         Catch
         End Try
     End Sub
