@@ -446,9 +446,10 @@ NextFaxKind:
 
     Private Sub PanelCommunicationNew_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PanelCommunicationNew.Paint
         Try
-            Dim softBlackPen As New Pen(GUIColor1, 2)
-            ' A 2-pixel border in GUIColor1 is drawn around the recipient box.
-            e.Graphics.DrawRectangle(softBlackPen, PhoneRichtTextTo.Bounds)
+            Using softBlackPen As New Pen(GUIColor1, 2)
+                ' A 2-pixel border in GUIColor1 is drawn around the recipient box.
+                e.Graphics.DrawRectangle(softBlackPen, PhoneRichtTextTo.Bounds)
+            End Using
         Catch
         End Try
     End Sub
