@@ -68,8 +68,8 @@ Partial Public Class MainForm
                 e.Graphics.DrawLine(GUIColor1Pen, 0, 0, sender.width - 1, 0)
             End If
             If ToolStripContainerM1.RightToolStripPanel.Controls.Count = 1 Then
-                e.Graphics.DrawLine(GUISplitterbarPen, 0, 0, 0, Me.Width)
-                e.Graphics.DrawLine(GUIColor1Pen, 0, 0, 0, 23)
+                e.Graphics.DrawLine(GUISplitterbarPen, 0, 0, 0, Me.Height)
+                e.Graphics.DrawLine(GUIColor1Pen, 0, 0, 0, sender.Height - 1)
                 e.Graphics.DrawLine(GUIColor1Pen, 0, sender.Height - 1, sender.width - 1, sender.Height - 1)
                 e.Graphics.DrawLine(GUIColor1Pen, sender.width - 1, sender.Height - 1, sender.width - 1, 0)
                 e.Graphics.DrawLine(GUIColor1Pen, 0, 0, sender.width - 1, 0)
@@ -88,9 +88,21 @@ Partial Public Class MainForm
 
 #Region " ControlList CellCheckACD "
 
+    Private CellToolTip As ToolTip
+
+    Private Sub MainForm_CellToolTip_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If CellToolTip IsNot Nothing Then
+            CellToolTip.Dispose()
+            CellToolTip = Nothing
+        End If
+    End Sub
+
     Private Sub CellCheckACD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs, ByRef Index As Integer) Handles CellCheckACD.Click
         Try
-            Dim objToolTip As New ToolTip
+            If CellToolTip Is Nothing Then
+                CellToolTip = New ToolTip
+            End If
+            Dim objToolTip As ToolTip = CellToolTip
             objToolTip.AutoPopDelay = 5000
             objToolTip.InitialDelay = 1000
             objToolTip.ReshowDelay = 500
@@ -110,7 +122,10 @@ Partial Public Class MainForm
 
     Private Sub CellPicLogged_Click(ByVal sender As System.Object, ByVal e As System.EventArgs, ByRef Index As Integer) Handles CellPicLogged.Click
         Try
-            Dim objToolTip As New ToolTip
+            If CellToolTip Is Nothing Then
+                CellToolTip = New ToolTip
+            End If
+            Dim objToolTip As ToolTip = CellToolTip
             objToolTip.AutoPopDelay = 5000
             objToolTip.InitialDelay = 1000
             objToolTip.ReshowDelay = 500
