@@ -374,11 +374,11 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub CommTabPages_DoubleClick(sender As Object, e As EventArgs) Handles CommTabPages.DoubleClick
-        MsgBox("double")
+        System.Diagnostics.Debug.WriteLine("double")
     End Sub
 
     Private Sub CommTabPages_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles CommTabPages.MouseDoubleClick
-        MsgBox("mousedouble")
+        System.Diagnostics.Debug.WriteLine("mousedouble")
     End Sub
 
     Private Sub CommTabPages_PageClosing(page As TabPages.TabPage, ByRef cancel As Boolean) Handles CommTabPages.PageClosing
@@ -466,7 +466,7 @@ Partial Public Class MainForm
         FeatureDiversionEditButtonApply.Visible = True
         DiversionWindow.SmoothVisibility.ChangeVisibilty(DiversionWindow, clsSmoothVisibility.enumVisibility.Visible, clsSmoothVisibility.enumHiddenMode.DoNothing)
         DiversionWindow.BringToFront()
-        DiversionWindow.TopMost = True
+        DiversionWindow.TopMost = SettingsBS.foregroundvar
         '' Query all diversions at the server
         Me.Diversion_UserData.ClearData()
         Diversion_UserData.AttributeComplete = True
