@@ -25,6 +25,8 @@ Partial Public Class MainForm
                 Dim rgPath As Drawing2D.GraphicsPath = modApplication.roundOffRectangle(myBounds, 5)
                 e.Graphics.FillPath(MyBrush, rgPath)
                 e.Graphics.DrawPath(Pens.Gray, rgPath)
+                rgPath.Dispose()
+                MyBrush.Dispose()
             End If
         End Sub
 
