@@ -402,7 +402,8 @@ Partial Public Class MainForm
     ''' Nothing.
     ''' </summary>
     Public Shared Function getBitmap(ByVal left As Integer, ByVal top As Integer, ByVal width As Integer, ByVal height As Integer, ByVal GraphObject As Object) As System.Drawing.Bitmap
-        Dim g2 As System.Drawing.Graphics
+        Dim g2 As System.Drawing.Graphics = Nothing
+        Dim g1 As System.Drawing.Graphics = Nothing
         Dim bm As System.Drawing.Bitmap
 
         Dim dest2 As IntPtr
@@ -413,7 +414,7 @@ Partial Public Class MainForm
 
             bm = New System.Drawing.Bitmap(width, height, g2)
 
-            Dim g1 As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bm)
+            g1 = System.Drawing.Graphics.FromImage(bm)
 
             ' Despite the names, dest2 is the control's DC and serves as the copy source; src2
             ' is the bitmap's DC and is the target.
@@ -425,8 +426,6 @@ Partial Public Class MainForm
                 ' width/height, so the bitmap clips anything larger. left/top pick the origin
                 ' inside the control.
                 BitBlt(src2, 0, 0, GraphObject.ClientRectangle.Width, GraphObject.ClientRectangle.Height, dest2, left, top, &HCC0020)
-                g2.ReleaseHdc(dest2)
-                g1.ReleaseHdc(src2)
 
                 Return bm
             Catch
@@ -435,6 +434,11 @@ Partial Public Class MainForm
             End Try
         Catch
             Return Nothing
+        Finally
+            If src2 <> IntPtr.Zero Then g1.ReleaseHdc(src2)
+            If dest2 <> IntPtr.Zero Then g2.ReleaseHdc(dest2)
+            If Not g1 Is Nothing Then g1.Dispose()
+            If Not g2 Is Nothing Then g2.Dispose()
         End Try
 
     End Function
