@@ -96,11 +96,11 @@ Partial Public Class MainForm
                         ' the four characters after it. For example, a NUL at position 10 gives
                         ' curPos 15, so the payload starts at 0-based index 14.
                         curPos = curPos + 5
-                        modApplication.log_add("WAP", "WAP Push Data: " & clsGeneral.string2hex(modWAP.strData))
                         ' The parser position is reset and the payload is stored before WMLAnalyse
                         ' runs. The tree is cleared first so that it holds only this push's nodes.
                         modWAP.curPos = 0
                         modWAP.strData = strData.Substring(curPos - 1)
+                        modApplication.log_add("WAP", "WAP Push Data: " & clsGeneral.string2hex(modWAP.strData))
 
                         modApplication.Window2.TreeView1.Nodes.Clear()
                         modWAP.WMLAnalyse(modApplication.Window2.TreeView1)
