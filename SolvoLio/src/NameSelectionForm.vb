@@ -122,7 +122,7 @@ Public Class NameSelectionForm
                 Books.FillRowItem(lvItemTag, DataGrid.Rows(d))
             Next
             Try
-                dgc = Phonebook.DataGrid.Columns(1)
+                dgc = Me.DataGrid.Columns(1)
                 Me.DataGrid.Sort(dgc, System.ComponentModel.ListSortDirection.Ascending)
             Catch
             End Try
