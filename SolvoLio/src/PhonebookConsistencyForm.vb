@@ -27,7 +27,7 @@ Public Class PhonebookConsistencyForm
                         Catch
                         End Try
                     Next
-                    If found = False Then cbocell.Items.Add(device.Computer)
+                    If found = False AndAlso device.Computer.Length > 0 Then cbocell.Items.Add(device.Computer)
                 End If
             Catch
             End Try
