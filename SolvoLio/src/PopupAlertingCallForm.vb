@@ -268,15 +268,18 @@ Public Class PopupAlertingCallForm
                         c.Height /= 2
                         fillBrush = New Drawing2D.LinearGradientBrush(c, Color.Transparent, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                         e.Graphics.FillRectangle(fillBrush, c)
+                        fillBrush.Dispose()
                         c.Location = New Point(c.Left, c.Height)
                         fillBrush = New Drawing2D.LinearGradientBrush(c, GUIColorHeader2, Color.Transparent, Drawing2D.LinearGradientMode.ForwardDiagonal)
                         e.Graphics.FillRectangle(fillBrush, c)
+                        fillBrush.Dispose()
                     End If
                 Catch
                 End Try
 
                 fillBrush = New Drawing2D.LinearGradientBrush(Me.ClientRectangle, GUIColorHeader1, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                 e.Graphics.FillRectangle(fillBrush, newRectangle)
+                fillBrush.Dispose()
 
                 Dim c1 As Rectangle = Me.ClientRectangle
                 PaintBorder(c1, e.Graphics, Me)
@@ -290,8 +293,12 @@ Public Class PopupAlertingCallForm
             ' The separator is two 2 px lines in two colours, offset by 1 px, set just above the
             ' button bar.
             Dim punkt3 As Integer = .Height - ToolStripAction.Height - 5
-            e.Graphics.DrawLine(New Pen(GUIColorText1, 2), 10, punkt3, .Width - 10, punkt3)
-            e.Graphics.DrawLine(New Pen(GUIColorText2, 2), 10, punkt3 + 1, .Width - 10, punkt3 + 1)
+            Using pen1 As New Pen(GUIColorText1, 2)
+                e.Graphics.DrawLine(pen1, 10, punkt3, .Width - 10, punkt3)
+            End Using
+            Using pen2 As New Pen(GUIColorText2, 2)
+                e.Graphics.DrawLine(pen2, 10, punkt3 + 1, .Width - 10, punkt3 + 1)
+            End Using
         End With
     End Sub
 
@@ -311,9 +318,9 @@ Public Class PopupAlertingCallForm
 
                 If gDragFullWindows = False Then
                     frmX = e.X + Me.Left - offsetX
-                    frmY = e.Y + Me.Top - offsetX
-                    frmX = frmLastX
-                    frmY = frmLastY
+                    frmY = e.Y + Me.Top - offsetY
+                    frmLastX = frmX
+                    frmLastY = frmY
 
                     rect.Location = New Point(frmX, frmY)
                     rect.Size = Me.Size
