@@ -500,7 +500,7 @@ Partial Public Class PropertiesForm
     End Sub
     Private Sub Buddy_tabPage2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buddy_tabPage2.Resize
         Try
-            Buddy_grpColor.Size = New System.Drawing.Size((Buddy_tabPage2.Width - 2 * Buddy_grpColor.Left - 3), Buddy_tabPage2.Height - 2 * Buddy_grpColor.Top + 3)
+            Buddy_grpColor.Size = New System.Drawing.Size((Buddy_tabPage2.Width - 2 * Buddy_grpColor.Left - 3), Buddy_tabPage2.Height - 2 * Buddy_grpColor.Top - 3)
         Catch
         End Try
     End Sub
