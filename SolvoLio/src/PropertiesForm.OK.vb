@@ -645,7 +645,7 @@ Partial Public Class PropertiesForm
             For i = 0 To Color_cboLayout.Items.Count - 1
                 If Color_cboLayout.Text = Color_cboLayout.Items(i).ToString Then SettingsBS.intLayout = i
             Next
-            SettingsBS.strBackgroundImageFile = Color_cboMyImg.Text
+            SettingsBS.strBackgroundImageFile = ShortenFileName(Color_cboMyImg.Text, appPath)
             SettingsBS.strApplyColorImage = Color_BuildTheColorImageApplyString()
             Color_Set(SettingsBS.intColorType, SettingsBS.strBackgroundImageFile, SettingsBS.intLayout, SettingsBS.strApplyColorImage)
         Catch ex As Exception
