@@ -1203,7 +1203,11 @@ Partial Public Class PropertiesForm
 
                 ' WebRequest accepts both local file paths and web addresses. Any failure leaves
                 ' no preview image.
-                Color_picBackground.Image = Image.FromStream(WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse.GetResponseStream)
+                Using resp As WebResponse = WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse
+                    Using img As Image = Image.FromStream(resp.GetResponseStream)
+                        Color_picBackground.Image = New Bitmap(img)
+                    End Using
+                End Using
 
             Catch
                 Color_picBackground.Image = Nothing
