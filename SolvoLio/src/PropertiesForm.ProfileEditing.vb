@@ -427,7 +427,7 @@ Partial Public Class PropertiesForm : Inherits System.Windows.Forms.Form
                 iRow = row.index()
                 ' Tab between cells and CrLf between rows is the same format the paste routine
                 ' reads, so copied rows paste back unchanged.
-                strText &= Profile_DataGrid.Rows(iRow).Cells(0).Value.ToString & vbTab & Profile_DataGrid.Rows(iRow).Cells(1).Value.ToString
+                strText &= System.Convert.ToString(Profile_DataGrid.Rows(iRow).Cells(0).Value) & vbTab & System.Convert.ToString(Profile_DataGrid.Rows(iRow).Cells(1).Value)
             Next
 
             ' The clipboard is replaced only when there is text to put on it.
