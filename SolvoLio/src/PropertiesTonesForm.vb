@@ -342,7 +342,7 @@ Public Class PropertiesTonesForm
                 Case 0
                     MsgBox(DataGridViewTone.Rows(e.RowIndex).Cells(0).Value.ToString & ": 0 - 10000")
                     DataGridViewTone.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
-                Case 1
+                Case 1, 2
                     MsgBox(DataGridViewTone.Rows(e.RowIndex).Cells(0).Value.ToString & ": 0 - 20000")
                     DataGridViewTone.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = 0
                 Case 3
