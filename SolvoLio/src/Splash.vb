@@ -143,12 +143,14 @@ Public Class Splash
             MyRect.Width = CInt(MyRect.Width * 3)
             Dim myLGradBrush As New Drawing2D.LinearGradientBrush(MyRect, Color.WhiteSmoke, Color.Transparent, Drawing2D.LinearGradientMode.BackwardDiagonal)
             e.Graphics.FillRectangle(myLGradBrush, MyRect)
+            myLGradBrush.Dispose()
 
             ' The lower band starts where the upper one ends, at y = 116, with the same size.
             Dim MyLoc As New Point(MyRect.Left, MyRect.Height - 0)
             MyRect.Location = MyLoc
             myLGradBrush = New Drawing2D.LinearGradientBrush(MyRect, Color.Transparent, Color.LightSlateGray, Drawing2D.LinearGradientMode.ForwardDiagonal)
             e.Graphics.FillRectangle(myLGradBrush, MyRect)
+            myLGradBrush.Dispose()
 
         Catch
         End Try
