@@ -133,6 +133,7 @@ Public Class TraceForm
                             If Window2 Is Nothing Then
                             Else
                                 Window2.Dispose()
+                                Window2 = Nothing
                             End If
                         Catch
                         End Try
@@ -177,6 +178,8 @@ Public Class TraceForm
             Dim yPos As Integer
 
             yPos = cmdClose.Top - 8
+            boxFill.Dispose()
+            boxBorder.Dispose()
 
         Catch
 
