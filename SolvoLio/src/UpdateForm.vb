@@ -164,7 +164,7 @@ Partial Public Class UpdateForm
                     WC.DownloadFile(URLUpdateModified, appPath & "Update.xml")
                 Catch ex2 As Exception
                     log_add("UPDATE", "Cannot download: " & URLUpdateModified & ". " & ex2.Message)
-                    MsgBox(ex.Message)
+                    MsgBox(ex2.Message)
                     WC.Dispose()
                     Exit Sub
                 End Try
