@@ -283,7 +283,13 @@ Partial Public Class UserDataDisplay
                 Cursor = Cursors.WaitCursor
                 ' Lets the wait cursor paint before the blocking request runs on the UI thread.
                 Application.DoEvents()
-                PictureBox1.Image = System.Drawing.Image.FromStream(Net.WebRequest.Create(strHTTP).GetResponse.GetResponseStream)
+                Using resp As Net.WebResponse = Net.WebRequest.Create(strHTTP).GetResponse
+                    Using s As IO.Stream = resp.GetResponseStream
+                        Using img As System.Drawing.Image = System.Drawing.Image.FromStream(s)
+                            PictureBox1.Image = New System.Drawing.Bitmap(img)
+                        End Using
+                    End Using
+                End Using
                 Cursor = Cursors.Default
                 If PictureBox1.Image IsNot Nothing Then
                     PictureBoxDefaultIcon.Visible = False
@@ -310,7 +316,13 @@ Partial Public Class UserDataDisplay
             ' the current source is loaded again.
             d.ShowDialog(Me)
             PictureBox1.Tag = d.FileName
-            PictureBox1.Image = System.Drawing.Image.FromStream(Net.WebRequest.Create(d.FileName).GetResponse.GetResponseStream)
+            Using resp As Net.WebResponse = Net.WebRequest.Create(d.FileName).GetResponse
+                Using s As IO.Stream = resp.GetResponseStream
+                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(s)
+                        PictureBox1.Image = New System.Drawing.Bitmap(img)
+                    End Using
+                End Using
+            End Using
             If PictureBox1.Image IsNot Nothing Then
                 PictureBoxDefaultIcon.Visible = False
             Else
