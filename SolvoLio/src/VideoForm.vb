@@ -120,6 +120,7 @@ Partial Public Class VideoForm
                 PathBase2 = roundOffRectangle(Me.ClientRectangle, gGUIRadius)
                 Dim regionBase2 As New Drawing.Region(PathBase2)
                 Me.Region = regionBase2
+                PathBase2.Dispose()
             Catch
             End Try
         Else
@@ -127,6 +128,7 @@ Partial Public Class VideoForm
                 PathBase2 = roundOffRectangle(Me.ClientRectangle, 1)
                 Dim regionBase2 As New Drawing.Region(PathBase2)
                 Me.Region = regionBase2
+                PathBase2.Dispose()
             Catch
             End Try
         End If
@@ -139,6 +141,7 @@ Partial Public Class VideoForm
         WindowsMinimize.Visible = onoff
         ' The close button stays visible in both modes.
         WindowsClose.Visible = True
+        myPen.Dispose()
       
     End Sub
 
@@ -343,9 +346,11 @@ Partial Public Class VideoForm
                     rctDraw.Height = CInt(rctDraw.Height / 2)
                     gbrBackColor = New Drawing2D.LinearGradientBrush(rctDraw, Color.Transparent, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                     e.Graphics.FillRectangle(gbrBackColor, rctDraw)
+                    gbrBackColor.Dispose()
                     rctDraw.Location = New Point(rctDraw.Left, rctDraw.Height)
                     gbrBackColor = New Drawing2D.LinearGradientBrush(rctDraw, GUIColorHeader2, Color.Transparent, Drawing2D.LinearGradientMode.ForwardDiagonal)
                     e.Graphics.FillRectangle(gbrBackColor, rctDraw)
+                    gbrBackColor.Dispose()
                 End If
             Catch
             End Try
@@ -357,6 +362,7 @@ Partial Public Class VideoForm
                 ' the caption shows only the top slice of the gradient.
                 gbrBackColor = New Drawing2D.LinearGradientBrush(Me.ClientRectangle, GUIColorHeader1, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                 e.Graphics.FillRectangle(gbrBackColor, rctCaption)
+                gbrBackColor.Dispose()
                 PaintBorder(Me.ClientRectangle, e.Graphics, Me)
             End If
 
@@ -386,6 +392,7 @@ Partial Public Class VideoForm
 
             bckBrush = New Drawing2D.LinearGradientBrush(rctVideoReceive, Color.Transparent, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
             e.Graphics.FillRectangle(bckBrush, rctVideoReceive)
+            bckBrush.Dispose()
             e.Graphics.DrawRectangle(myPen, rctVideoReceive)
             ' The text origin is shifted 25 left and 6 up from the centre. For a 160x120 frame at
             ' (0,0), it is drawn at (55,54).
@@ -396,9 +403,12 @@ Partial Public Class VideoForm
             If SettingsBS.VideoShowMirrorvar Then
                 bckBrush = New Drawing2D.LinearGradientBrush(rctVideoSend, Color.Transparent, GUIColorHeader2, Drawing2D.LinearGradientMode.BackwardDiagonal)
                 e.Graphics.FillRectangle(bckBrush, rctVideoSend)
+                bckBrush.Dispose()
                 e.Graphics.DrawRectangle(myPen, rctVideoSend)
                 e.Graphics.DrawString(arrRes(SettingsBS.resvar, 282).Replace("&", ""), MyFonts.FontBigBold, myBrush, CSng(VideoSendLocation.X + VideoSendSize.Width / 2 - 25), CSng(VideoSendLocation.Y + VideoSendSize.Height / 2 - 6))
             End If
+            myBrush.Dispose()
+            myPen.Dispose()
 
         Catch ex As Exception
         End Try
