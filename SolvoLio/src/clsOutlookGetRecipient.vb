@@ -7,7 +7,8 @@ Public Class clsOutlookGetRecipient
     ''' Runs on a worker thread, so Receipient_Resolved is raised there and UI handlers must
     ''' marshal; it fires only when resolved, and failures raise nothing.
     ''' </summary>
-    Private Sub OL_Resolve()
+    Private Sub OL_Resolve(ByVal strName As String)
+        Dim objRecipient As Object
         Try
             Try
                 ' Connects lazily on first use; a failed connect leaves gobjNameSpace Nothing and
@@ -18,9 +19,9 @@ Public Class clsOutlookGetRecipient
             Catch
             End Try
             If Not gobjNameSpace Is Nothing Then
-                OL_Recipient = gobjNameSpace.CreateRecipient(OL_Name)
-                OL_Recipient.Resolve()
-                If OL_Recipient.resolved = True Then RaiseEvent Receipient_Resolved(OL_Recipient)
+                objRecipient = gobjNameSpace.CreateRecipient(strName)
+                objRecipient.Resolve()
+                If objRecipient.resolved = True Then RaiseEvent Receipient_Resolved(objRecipient)
             End If
         Catch
 
@@ -29,12 +30,12 @@ Public Class clsOutlookGetRecipient
 
     ''' <summary>
     ''' Each call starts a new thread and replaces ResolveThread; the name reaches the thread
-    ''' through OL_Name, not as an argument.
+    ''' as an argument.
     ''' </summary>
     Public Sub StartResolve(ByVal strName As String)
         Try
             OL_Name = strName
-            ResolveThread = New System.Threading.Thread(AddressOf OL_Resolve)
+            ResolveThread = New System.Threading.Thread(Sub() OL_Resolve(strName))
             ResolveThread.Start()
         Catch
 
