@@ -310,9 +310,13 @@ Public Class clsTAPIModem
         invokeparams(1) = e
         Try
             ' Invoke runs the delegate on the UI thread and waits for it. If the delegate is unset
-            ' or the window is unavailable, the event is silently lost.
+            ' or the window is unavailable, the event is lost and only logged.
             MainWindow.Invoke(Me.objDataReceivedFromTAPIModem_Delegate, invokeparams)
-        Catch
+        Catch ex As Exception
+            Try
+                log_add("FILE", "TAPI call state event failed: " & ex.Message)
+            Catch
+            End Try
         End Try
 
     End Sub
