@@ -271,8 +271,9 @@ Partial Public Class clsTSAPI
             End Try
         End Try
 
-        ' This snapshot step is outside any Try, so an exception here, for example from a missing
-        ' gDevice, reaches the caller.
+        ' This snapshot step is outside any Try, so an exception here reaches the caller. It is
+        ' skipped when there is no current device.
+        If gDevice Is Nothing Then Exit Sub
         Select Case UCase(SettingsBS.strPBX)
             Case "MDE"
             Case Else
