@@ -260,7 +260,7 @@ Partial Public Class clsTSAPI
                         Anzahl = .RowCount()
                     End While
 
-                    If InCallWasSorted = False Then
+                    If InCallWasSorted = False AndAlso SortedColumn IsNot Nothing Then
                         ' Restores the sort the user had before trimming.
                         .Sort(SortedColumn, sOrder)
                     End If
