@@ -291,6 +291,7 @@ Public Module modProfile
             stream_file.Close()
         Catch
             log_add("PROFILE", "Could not send the profile file to the server")
+            If stream_file IsNot Nothing Then stream_file.Close()
         End Try
 		
 	End Sub
@@ -995,7 +996,7 @@ Public Module modProfile
                             intTime = CShort(ProfileActive)
                         ElseIf typeProfile = 4 OrElse typeProfile = 2 Then
                             ' DataType 2 and 4
-                            If itmProfile.LastCheck <> Right(Format(TimeOfDay(), "HHmm"), 2) Or checkonly = True Then
+                            If (itmProfile.LastCheck <> Right(Format(TimeOfDay(), "HHmm"), 2) Or checkonly = True) AndAlso (typeProfile <> 2 OrElse calldeflectnow <> 1) Then
                                 If itmProfile.LoggedOff = "1" Then
                                     If oDevice.isIPconnected = True Then
                                         strProfileAction = "END"
@@ -1101,7 +1102,7 @@ Public Module modProfile
                                 End If
                             End If
                         ElseIf typeProfile = 3 Then
-                            If itmProfile.LastCheck <> Right(Format(TimeOfDay(), "HHmm"), 2) Or checkonly = True Then
+                            If (itmProfile.LastCheck <> Right(Format(TimeOfDay(), "HHmm"), 2) Or checkonly = True) AndAlso calldeflectnow <> 1 Then
                                 If Val(itmProfile.LoggedOff) <= 0 Or (itmProfile.LoggedOff = "1" AndAlso Not oDevice.isIPconnected) _
                                     Or (itmProfile.LoggedOff = "2" AndAlso oDevice.isIPconnected) _
                                     Or (itmProfile.LoggedOff = "3" AndAlso oDevice.isWorkstationLocked) _
