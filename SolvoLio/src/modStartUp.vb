@@ -676,7 +676,7 @@ Module modStartUp
         '*** Start Update Timer if requested
         Try
             ' 86,400,000 ms is 24 hours. The timer runs even when updates are off, and its tick
-            ' handler checks only UpdateMode.
+            ' handler checks UpdateOn and UpdateMode.
             Update_Timer.Interval = 86400000
             Update_Timer.Enabled = True
             Update_Timer.Start()
@@ -717,6 +717,8 @@ Module modStartUp
             Select Case SettingsBS.URLHelp
                 Case "http://en-ssp.oldportal.example/publish/bp/apps/BackStage/Online/Platinum/Help/Help[LANGUAGE]/index.html"
                     SettingsBS.URLHelp = "http://en-ssp.oldportal.example/publish/bp/apps/BackStage/Online/Platinum/Help/BSPL[LANGUAGE]_html/index.html"
+            End Select
+            Select Case SettingsBS.URLHelp
                 Case "http://en-ssp.oldportal.example/publish/bp/apps/BackStage/Online/Platinum/Help/Help[LANGUAGE]/index.html", _
                      "http://en-ssp.oldportal.example/publish/bp/apps/BackStage/Online/Platinum/Help/BSPL[LANGUAGE]_html/index.html"
                     SettingsBS.URLHelp = "http://www.updateserver.example/apps/BackStage/Online/Platinum/Help/BSPL[LANGUAGE]_html/index.html"
@@ -1526,8 +1528,9 @@ Module modStartUp
 
     Private Sub Update_Timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Update_Timer.Tick
 
-        ' The update window is rebuilt on each daily tick, but only in background mode.
-        If SettingsBS.UpdateMode = enumUpdateMode.Background Then
+        ' The update window is rebuilt on each daily tick, but only when updates are on and in
+        ' background mode.
+        If SettingsBS.UpdateOn AndAlso SettingsBS.UpdateMode = enumUpdateMode.Background Then
             Try
                 UpdateWindow.Dispose()
             Catch
