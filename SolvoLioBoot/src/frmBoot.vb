@@ -69,7 +69,8 @@ Public Class frmBoot
                 ' Waits for Setup.exe to exit, so SolvoLio starts only after the install ends.
                 Shell("""" & appPath + "Setup.exe""", vbNormalFocus, True)
             End If
-        Catch
+        Catch ex As Exception
+            MsgBox("Cannot start Setup.exe: " & ex.Message)
         End Try
 
         'Prima che esca, facciamo partire il SolvoLio VB
