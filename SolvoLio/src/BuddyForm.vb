@@ -251,14 +251,14 @@ Public Class BuddyForm
 				' Screen position of form - offset of cursor in form 
 				'
 				frmX = e.X + Me.Left - offsetX
-				frmY = e.Y + Me.Top - offsetX
+				frmY = e.Y + Me.Top - offsetY
 
 				'
-				' To leave mouse offset unchanged, starting point is
-				' last stored location.
+				' The outline starts at the form; MouseMove erases it from the last stored
+				' location.
 				'
-				frmX = frmLastX
-				frmY = frmLastY
+				frmLastX = frmX
+				frmLastY = frmY
 
 				rect.Location = New Point(frmX, frmY)
 				rect.Size = Me.Size

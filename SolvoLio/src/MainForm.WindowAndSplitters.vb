@@ -343,9 +343,9 @@ Partial Public Class MainForm
                 If gDragFullWindows = False Then
                     'Rechteck zeichnen
                     frmX = e.X + Me.Left - offsetX
-                    frmY = e.Y + Me.Top - offsetX
-                    frmX = frmLastX
-                    frmY = frmLastY
+                    frmY = e.Y + Me.Top - offsetY
+                    frmLastX = frmX
+                    frmLastY = frmY
                     rect.Location = New Point(frmX, frmY)
                     rect.Size = Me.Size
                     ControlPaint.DrawReversibleFrame(rect, Color.Empty, FrameStyle.Thick)
