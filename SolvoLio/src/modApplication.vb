@@ -1320,7 +1320,9 @@ Module modApplication
                 Case 1, 2
                     If Buddy.PhonebookData.PicturePathName.Length > 0 Then
                         Try
-                            BuddyImage = System.Drawing.Image.FromStream(Net.WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse().GetResponseStream())
+                            Using PicResponse As Net.WebResponse = Net.WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse(), PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
+                                BuddyImage = New System.Drawing.Bitmap(PicImage)
+                            End Using
                         Catch
                         End Try
                     End If

@@ -99,7 +99,9 @@ Public Module modGUI
         MainBackgroundImage = Nothing
         Try
             If Mid(ApplyColorImage, 2, 1) = "1" OrElse Mid(ApplyColorImage, 4, 1) = "1" Then
-                MainBackgroundImage = Image.FromStream(Net.WebRequest.Create(clsGeneral.CompleteFileName(ImageFile, appPath)).GetResponse.GetResponseStream)
+                Using Response As Net.WebResponse = Net.WebRequest.Create(clsGeneral.CompleteFileName(ImageFile, appPath)).GetResponse, LoadedImage As Image = Image.FromStream(Response.GetResponseStream)
+                    MainBackgroundImage = New Bitmap(LoadedImage)
+                End Using
             End If
         Catch
         End Try
