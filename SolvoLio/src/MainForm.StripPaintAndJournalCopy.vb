@@ -102,16 +102,15 @@ Partial Public Class MainForm
             If CellToolTip Is Nothing Then
                 CellToolTip = New ToolTip
             End If
-            Dim objToolTip As ToolTip = CellToolTip
-            objToolTip.AutoPopDelay = 5000
-            objToolTip.InitialDelay = 1000
-            objToolTip.ReshowDelay = 500
+            CellToolTip.AutoPopDelay = 5000
+            CellToolTip.InitialDelay = 1000
+            CellToolTip.ReshowDelay = 500
             ' ShowAlways lets the tip appear even when the form is not the active window. The tip
             ' shows after one second of hover and stays for five.
-            objToolTip.ShowAlways = True
+            CellToolTip.ShowAlways = True
             ' The & markers are removed from the resource text because a tooltip shows them
             ' literally, while menus treat them as mnemonics.
-            objToolTip.SetToolTip(CellCheckACD(Index), arrRes(SettingsBS.resvar, 181).Replace("&", ""))
+            CellToolTip.SetToolTip(CellCheckACD(Index), arrRes(SettingsBS.resvar, 181).Replace("&", ""))
         Catch
         End Try
     End Sub
@@ -125,12 +124,11 @@ Partial Public Class MainForm
             If CellToolTip Is Nothing Then
                 CellToolTip = New ToolTip
             End If
-            Dim objToolTip As ToolTip = CellToolTip
-            objToolTip.AutoPopDelay = 5000
-            objToolTip.InitialDelay = 1000
-            objToolTip.ReshowDelay = 500
-            objToolTip.ShowAlways = True
-            objToolTip.SetToolTip(CellPicLogged(Index), arrRes(SettingsBS.resvar, 1076).Replace("&", ""))
+            CellToolTip.AutoPopDelay = 5000
+            CellToolTip.InitialDelay = 1000
+            CellToolTip.ReshowDelay = 500
+            CellToolTip.ShowAlways = True
+            CellToolTip.SetToolTip(CellPicLogged(Index), arrRes(SettingsBS.resvar, 1076).Replace("&", ""))
         Catch
         End Try
     End Sub
