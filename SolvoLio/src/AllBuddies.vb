@@ -892,9 +892,7 @@ Public Class AllBuddies
                     ' The picture is fetched through WebRequest and the call waits for the
                     ' response. Any failure, an empty path included, leaves the cell without a
                     ' picture.
-                    Using myResponse As System.Net.WebResponse = System.Net.WebRequest.Create(o.PhonebookData.PicturePathName).GetResponse, myImage As Image = Image.FromStream(myResponse.GetResponseStream)
-                        myCustomPanel.ForeGroundImage = New Bitmap(myImage)
-                    End Using
+                    myCustomPanel.ForeGroundImage = clsGeneral.LoadImage(o.PhonebookData.PicturePathName)
                 Catch
                     myCustomPanel.ForeGroundImage = Nothing
                 End Try

@@ -201,11 +201,7 @@ Public Class BuddyCommunicationForm
             If SettingsBS.strApplyColorImage.Substring(3, 1) = "1" Then
                 ' WebRequest resolves the completed file name, so both file paths and URLs load
                 ' the same way.
-                Using Response As System.Net.WebResponse = System.Net.WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse
-                    Using LoadedImage As Image = Image.FromStream(Response.GetResponseStream)
-                        MainBackgroundImage = New Bitmap(LoadedImage)
-                    End Using
-                End Using
+                MainBackgroundImage = clsGeneral.LoadImage(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath))
                 Me.BackgroundImage = MainBackgroundImage
                 Me.BackgroundImageLayout = CType(SettingsBS.intLayout, ImageLayout)
             Else

@@ -278,21 +278,13 @@ Partial Public Class MainForm
                         ' The buddies have swapped, so each panel now loads the other buddy's
                         ' picture from its PicturePathName. Any failure to fetch or decode leaves
                         ' the panel without an image.
-                        Using PicResponse As System.Net.WebResponse = System.Net.WebRequest.Create(TargetFieldBuddy.PhonebookData.PicturePathName).GetResponse()
-                            Using PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
-                                SourceCustomPanels.ForeGroundImage = New System.Drawing.Bitmap(PicImage)
-                            End Using
-                        End Using
+                        SourceCustomPanels.ForeGroundImage = clsGeneral.LoadImage(TargetFieldBuddy.PhonebookData.PicturePathName)
 
                     Catch
                         SourceCustomPanels.ForeGroundImage = Nothing
                     End Try
                     Try
-                        Using PicResponse As System.Net.WebResponse = System.Net.WebRequest.Create(SourceFieldBuddy.PhonebookData.PicturePathName).GetResponse()
-                            Using PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
-                                TargetCustomPanels.ForeGroundImage = New System.Drawing.Bitmap(PicImage)
-                            End Using
-                        End Using
+                        TargetCustomPanels.ForeGroundImage = clsGeneral.LoadImage(SourceFieldBuddy.PhonebookData.PicturePathName)
 
                     Catch
                         TargetCustomPanels.ForeGroundImage = Nothing

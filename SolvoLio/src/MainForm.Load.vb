@@ -37,9 +37,7 @@ Partial Public Class MainForm
 					' BuddyImage as Nothing.
 					If Buddy.PhonebookData.PicturePathName.Length > 0 Then
 						Try
-							Using Response As WebResponse = WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse(), Picture As System.Drawing.Image = System.Drawing.Image.FromStream(Response.GetResponseStream())
-								BuddyImage = New System.Drawing.Bitmap(Picture)
-							End Using
+							BuddyImage = clsGeneral.LoadImage(Buddy.PhonebookData.PicturePathName)
 						Catch ex As Exception
 
 						End Try

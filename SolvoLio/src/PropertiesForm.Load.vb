@@ -1203,11 +1203,7 @@ Partial Public Class PropertiesForm
 
                 ' WebRequest accepts both local file paths and web addresses. Any failure leaves
                 ' no preview image.
-                Using resp As WebResponse = WebRequest.Create(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath)).GetResponse
-                    Using img As Image = Image.FromStream(resp.GetResponseStream)
-                        Color_picBackground.Image = New Bitmap(img)
-                    End Using
-                End Using
+                Color_picBackground.Image = clsGeneral.LoadImage(clsGeneral.CompleteFileName(SettingsBS.strBackgroundImageFile, appPath))
 
             Catch
                 Color_picBackground.Image = Nothing

@@ -283,13 +283,7 @@ Partial Public Class UserDataDisplay
                 Cursor = Cursors.WaitCursor
                 ' Lets the wait cursor paint before the blocking request runs on the UI thread.
                 Application.DoEvents()
-                Using resp As Net.WebResponse = Net.WebRequest.Create(strHTTP).GetResponse
-                    Using s As IO.Stream = resp.GetResponseStream
-                        Using img As System.Drawing.Image = System.Drawing.Image.FromStream(s)
-                            PictureBox1.Image = New System.Drawing.Bitmap(img)
-                        End Using
-                    End Using
-                End Using
+                PictureBox1.Image = clsGeneral.LoadImage(strHTTP)
                 Cursor = Cursors.Default
                 If PictureBox1.Image IsNot Nothing Then
                     PictureBoxDefaultIcon.Visible = False
@@ -316,13 +310,7 @@ Partial Public Class UserDataDisplay
             ' the current source is loaded again.
             d.ShowDialog(Me)
             PictureBox1.Tag = d.FileName
-            Using resp As Net.WebResponse = Net.WebRequest.Create(d.FileName).GetResponse
-                Using s As IO.Stream = resp.GetResponseStream
-                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(s)
-                        PictureBox1.Image = New System.Drawing.Bitmap(img)
-                    End Using
-                End Using
-            End Using
+            PictureBox1.Image = clsGeneral.LoadImage(d.FileName)
             If PictureBox1.Image IsNot Nothing Then
                 PictureBoxDefaultIcon.Visible = False
             Else

@@ -549,6 +549,14 @@ Public Class clsGeneral
         Return Icon.FromHandle(New Bitmap(Source).GetHicon)
     End Function
 
+    ''' <summary>The picture at a file path or URL, read through WebRequest. The response is closed at once
+    ''' and a copy is returned, so no file or connection stays open; a failure throws.</summary>
+    Public Shared Function LoadImage(ByVal Address As String) As Image
+        Using Response As System.Net.WebResponse = System.Net.WebRequest.Create(Address).GetResponse(), Picture As Image = Image.FromStream(Response.GetResponseStream())
+            Return New Bitmap(Picture)
+        End Using
+    End Function
+
     ''' <summary>The image scaled so that its longer side is MaxSize pixels.</summary>
     Public Shared Function ImageResize(ByVal Source As Image, ByVal MaxSize As Integer) As Image
         Dim factor As Double = MaxSize / Math.Max(Source.Width, Source.Height)

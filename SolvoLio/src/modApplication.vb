@@ -1320,9 +1320,7 @@ Module modApplication
                 Case 1, 2
                     If Buddy.PhonebookData.PicturePathName.Length > 0 Then
                         Try
-                            Using PicResponse As Net.WebResponse = Net.WebRequest.Create(Buddy.PhonebookData.PicturePathName).GetResponse(), PicImage As System.Drawing.Image = System.Drawing.Image.FromStream(PicResponse.GetResponseStream())
-                                BuddyImage = New System.Drawing.Bitmap(PicImage)
-                            End Using
+                            BuddyImage = clsGeneral.LoadImage(Buddy.PhonebookData.PicturePathName)
                         Catch
                         End Try
                     End If

@@ -99,9 +99,7 @@ Public Module modGUI
         MainBackgroundImage = Nothing
         Try
             If Mid(ApplyColorImage, 2, 1) = "1" OrElse Mid(ApplyColorImage, 4, 1) = "1" Then
-                Using Response As Net.WebResponse = Net.WebRequest.Create(clsGeneral.CompleteFileName(ImageFile, appPath)).GetResponse, LoadedImage As Image = Image.FromStream(Response.GetResponseStream)
-                    MainBackgroundImage = New Bitmap(LoadedImage)
-                End Using
+                MainBackgroundImage = clsGeneral.LoadImage(clsGeneral.CompleteFileName(ImageFile, appPath))
             End If
         Catch
         End Try
