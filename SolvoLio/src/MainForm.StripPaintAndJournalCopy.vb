@@ -88,20 +88,13 @@ Partial Public Class MainForm
 
 #Region " ControlList CellCheckACD "
 
+    ' One tool tip for the ACD and logged-state cells, made on the first click and disposed with the form's
+    ' components.
     Private CellToolTip As ToolTip
-
-    Private Sub MainForm_CellToolTip_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        If CellToolTip IsNot Nothing Then
-            CellToolTip.Dispose()
-            CellToolTip = Nothing
-        End If
-    End Sub
 
     Private Sub CellCheckACD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs, ByRef Index As Integer) Handles CellCheckACD.Click
         Try
-            If CellToolTip Is Nothing Then
-                CellToolTip = New ToolTip
-            End If
+            If CellToolTip Is Nothing Then CellToolTip = New ToolTip(components)
             CellToolTip.AutoPopDelay = 5000
             CellToolTip.InitialDelay = 1000
             CellToolTip.ReshowDelay = 500
@@ -121,9 +114,7 @@ Partial Public Class MainForm
 
     Private Sub CellPicLogged_Click(ByVal sender As System.Object, ByVal e As System.EventArgs, ByRef Index As Integer) Handles CellPicLogged.Click
         Try
-            If CellToolTip Is Nothing Then
-                CellToolTip = New ToolTip
-            End If
+            If CellToolTip Is Nothing Then CellToolTip = New ToolTip(components)
             CellToolTip.AutoPopDelay = 5000
             CellToolTip.InitialDelay = 1000
             CellToolTip.ReshowDelay = 500
