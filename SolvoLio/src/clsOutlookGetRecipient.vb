@@ -1,7 +1,5 @@
 Public Class clsOutlookGetRecipient
     Public ResolveThread As System.Threading.Thread
-    Private OL_Name As String
-    Private OL_Recipient As Object
     Public Event Receipient_Resolved(ByVal OL_Recipient As Object)
     ''' <summary>
     ''' Runs on a worker thread, so Receipient_Resolved is raised there and UI handlers must
@@ -34,7 +32,6 @@ Public Class clsOutlookGetRecipient
     ''' </summary>
     Public Sub StartResolve(ByVal strName As String)
         Try
-            OL_Name = strName
             ResolveThread = New System.Threading.Thread(Sub() OL_Resolve(strName))
             ResolveThread.Start()
         Catch
